@@ -1,0 +1,402 @@
+''' <summary>
+''' Module-level state shared by the staged analysis. RunStep reads Variant, Dimension, CellCount,
+''' ColumnCount, MinGrade, Rank and the load flags from here.
+''' </summary>
+Module SimulationState
+
+    Public Stage As Short
+    Public [Variant] As Short
+    Public CellCount As Integer
+    Public Dimension As Integer
+    Public ColumnCount As Integer
+    Public NodeCount As Integer
+    Public MinGrade As Short
+    Public XScale As Short
+    Public YScale As Short
+    Public ZScale As Short
+    Public Ratio As Double
+    Public Epoch As Integer
+    Public Ids() As Integer
+    Public Lows() As Integer
+    Public Highs() As Integer
+    Public Rank As Short
+    Public IsClosed As Boolean
+    Public Grid(,) As Single
+    Public Pressure As Short
+    Public Temperature As Short
+    Public Density As Short
+    Public IsLocked As Boolean
+    Public Flux As Short
+    Public Diagnostics As Double
+    Public Phase As Short
+    Public IsActive As Boolean
+    Public IsPaused As Boolean
+    Public Matrix(,) As Integer
+    Public Backup(,) As Integer
+    Public Reserve(,) As Integer
+    Public Code As Short
+    Public Velocity As Single
+    Public Drag As Short
+    Public Mass As Double
+    Public IsDirty As Boolean
+    Public Slot As Short
+    Public Label As String
+    Public Alpha As Double
+    Public Beta As Double
+    Public Gamma As Double
+    Public Delta As Double
+    Public Epsilon As Double
+    Public Zeta As Double
+    Public Bias As Single
+    Public Theta As Double
+    Public Span As Short
+    Public Lift As Double
+    Public Shift As Double
+    Public [Step] As Short
+    Public Cap As Short
+    Public Drift As Double
+    Public IsMuted As Boolean
+    Public Offset As Double
+    Public Cursor As Short
+    Public Anchor As Short
+    Public Pivot As Short
+    Public IsRunning As Boolean
+    Public IsSealed As Boolean
+    Public IsHidden As Boolean
+    Public Tier As Short
+    Public Weight As Double
+    Public Scale As Double
+    Public Tag As String
+    Public Margin As Double
+    Public Gain As Double
+    Public Loss As Double
+    Public Quota As Short
+    Public IsOpen As Boolean
+    Public Queue() As Short
+
+    ''' <summary>
+    ''' Clears every field, so Variant becomes 0. RunStep then matches no element case, leaving
+    ''' connectivity unallocated and dofPerNode at 0 until Variant is set again. ResultBuffers and
+    ''' ModelData are not touched.
+    ''' </summary>
+    Public Sub ResetAll()
+        Stage = 0
+        [Variant] = 0
+        CellCount = 0
+        Dimension = 0
+        ColumnCount = 0
+        NodeCount = 0
+        MinGrade = 0
+        XScale = 0
+        YScale = 0
+        ZScale = 0
+        Ratio = 0
+        Epoch = 0
+        Ids = Nothing
+        Lows = Nothing
+        Highs = Nothing
+        Rank = 0
+        IsClosed = False
+        Grid = Nothing
+        Pressure = 0
+        Temperature = 0
+        Density = 0
+        IsLocked = False
+        Flux = 0
+        Diagnostics = 0
+        Phase = 0
+        IsActive = False
+        IsPaused = False
+        Matrix = Nothing
+        Backup = Nothing
+        Reserve = Nothing
+        Code = 0
+        Velocity = 0
+        Drag = 0
+        Mass = 0
+        IsDirty = False
+        Slot = 0
+        Label = Nothing
+        Alpha = 0
+        Beta = 0
+        Gamma = 0
+        Delta = 0
+        Epsilon = 0
+        Zeta = 0
+        Bias = 0
+        Theta = 0
+        Span = 0
+        Lift = 0
+        Shift = 0
+        [Step] = 0
+        Cap = 0
+        Drift = 0
+        IsMuted = False
+        Offset = 0
+        Cursor = 0
+        Anchor = 0
+        Pivot = 0
+        IsRunning = False
+        IsSealed = False
+        IsHidden = False
+        Tier = 0
+        Weight = 0
+        Scale = 0
+        Tag = Nothing
+        Margin = 0
+        Gain = 0
+        Loss = 0
+        Quota = 0
+        IsOpen = False
+        Queue = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Runs every construction stage in order, solving one stiffness system per stage. solverKind 1
+    ''' uses the banded solver and 2 the profile Cholesky solver.
+    ''' </summary>
+    Public Sub RunStep(ByRef solverKind As Short)
+        Dim elementCount, localNodeCount As Integer
+        Dim j As Short
+        Dim dofStart(), dofEnd() As Integer
+        Dim profile() As Double
+        Dim connectivity(,) As Integer
+        Dim dofPerNode As Short
+        Dim segmentMatrix(,) As Double
+        Dim extraDofs, localNode As Short
+        Dim layerStress(,,), layerStrain(,,) As Double
+        Dim nodeValues(,) As Double
+        Dim flowVector(), mappedVector() As Double
+        Dim mappedValues(,), flowPairs(,) As Double
+        Dim stageIndex As Short
+        Dim i, dofCount As Integer
+        Dim loadVector() As Double
+        Dim stiffness(,) As Double
+        Dim columnHeights() As Integer
+        Dim stageLoads(,), geoDisplacements(,), boltMatrix(,) As Double
+        Dim boltCount As Short
+        Dim flowQuads(,) As Double
+
+        ' Stage and Iteration are fixed at 1 for the whole run. Stage is passed unchanged to the
+        ' bolt routines on every stage.
+        Stage = 1
+        ResultBuffers.Iteration = 1
+        ' Element variant sets connectivity width and dofs per node: 1→6/1, 2→12/3, 3→8/4, 4→16/4.
+        ' Table row bounds scale with Dimension, e.g. Variant 2 with Dimension 10 gives TableZ
+        ' rows 0..41.
+        Select Case [Variant]
+            Case 1
+                ReDim connectivity(Dimension, 6)
+                dofPerNode = 1
+                ReDim ModelData.TableZ(Dimension + 2 - 1, ModelData.CountAs)
+                ReDim ModelData.TableAA(CInt(3.0 * Dimension + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.TableAF(Dimension + 2 - 1, ModelData.CountAt)
+                ReDim ModelData.TableAG(CInt(3.0 * Dimension + 2 - 1), ModelData.CountAv)
+            Case 2
+                ReDim connectivity(Dimension, 12)
+                dofPerNode = 3
+                ReDim ModelData.TableZ(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAs)
+                ReDim ModelData.TableAA(CInt(6.0 * Dimension + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.TableAF(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAt)
+                ReDim ModelData.TableAG(CInt(6.0 * Dimension + 2 - 1), ModelData.CountAv)
+            Case 3
+                ReDim connectivity(Dimension, 8)
+                dofPerNode = 4
+                ReDim ModelData.TableZ(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAs)
+                ReDim ModelData.TableAA(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.TableAF(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAt)
+                ReDim ModelData.TableAG(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAv)
+            Case 4
+                ReDim connectivity(Dimension, 16)
+                ReDim ModelData.TableZ(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAs)
+                ReDim ModelData.TableAA(CInt(8.0 * Dimension + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.TableAF(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAt)
+                ReDim ModelData.TableAG(CInt(8.0 * Dimension + 2 - 1), ModelData.CountAv)
+                dofPerNode = 4
+        End Select
+
+        ' First index 0..4 is fixed, independent of variant. Only the per-node dimension varies
+        ' with dofPerNode.
+        ReDim layerStress(4, Dimension, dofPerNode)
+        ReDim layerStrain(4, Dimension, dofPerNode)
+        ReDim nodeValues(Dimension, dofPerNode)
+        FiniteElementKernels.AssembleElementMatrices(layerStress, layerStrain, dofPerNode, Dimension)
+        For i = 1 To Dimension
+            For j = 1 To dofPerNode
+                nodeValues(i, j) = 0
+            Next
+        Next
+
+        ' Two entries per cell for the flow vectors. dofCount is reused per stage below with a
+        ' different meaning.
+        dofCount = 2 * CellCount
+        ReDim flowVector(dofCount)
+        FiniteElementKernels.ClearVector(flowVector, dofCount)
+        ReDim mappedVector(dofCount)
+        FiniteElementKernels.ClearVector(mappedVector, dofCount)
+
+        ReDim stageLoads(UBound(ModelData.LinerElementTypes, 1), 6)
+        For i = 1 To UBound(ModelData.LinerElementTypes, 1)
+            For j = 1 To 6
+                stageLoads(i, j) = 0
+            Next
+        Next
+
+        ' Rows are compacted: the k-th bolt whose model type matches fills row k. Rows past
+        ' boltCount stay as allocated.
+        ReDim boltMatrix(UBound(ModelData.BoltElementTypes, 1), 2)
+        boltCount = 0
+        For i = 1 To UBound(ModelData.BoltElementTypes, 1)
+            If ModelData.BoltElementTypes(i).ModelType = StringTable.Lookup(24055) Then
+                boltCount = boltCount + 1
+                For j = 1 To 2
+                    boltMatrix(boltCount, j) = 0
+                Next
+            End If
+        Next
+
+        ReDim geoDisplacements(UBound(ModelData.GeosyntheticElementTypes, 1), 2)
+        For i = 1 To UBound(ModelData.GeosyntheticElementTypes, 1)
+            For j = 1 To 2
+                geoDisplacements(i, j) = 0
+            Next
+        Next
+
+        ReDim flowPairs(UBound(ModelData.LinerElementTypes, 1), 2)
+        ReDim flowQuads(UBound(ModelData.LinerElementTypes, 1), 4)
+        ReDim mappedValues(UBound(ModelData.LinerElementTypes, 1), 6)
+        For i = 1 To UBound(ModelData.LinerElementTypes, 1)
+            flowPairs(i, 1) = 0
+            flowPairs(i, 2) = 0
+            flowQuads(i, 1) = 0
+            flowQuads(i, 2) = 0
+            flowQuads(i, 3) = 0
+            flowQuads(i, 4) = 0
+        Next
+
+        ' Dropped here and reallocated per stage inside the loop. The sizes depend on Segments,
+        ' which Initialize sets up.
+        ModelData.TableAB = Nothing
+        ModelData.TableAL = Nothing
+        If [Variant] = 1 Or [Variant] = 2 Then
+            BoltSegmentSolver.Initialize()
+        Else
+            ElementGeometry.Initialize()
+        End If
+
+        For stageIndex = 1 To CShort(UBound(ModelData.StagedTypes, 1))
+            ' Allocated only once, so its contents carry over from one stage into the next.
+            If stageIndex = 1 Then
+                ReDim segmentMatrix(UBound(BoltSegmentSolver.Segments, 1), 6)
+                For i = 1 To UBound(BoltSegmentSolver.Segments, 1)
+                    For j = 1 To 6
+                        segmentMatrix(i, j) = 0
+                    Next
+                Next
+            End If
+            ' Six columns per staged type plus column 0. For example, 3 stages give columns 0..18
+            ' and Segments+1 rows.
+            ReDim ModelData.TableAL(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
+            ReDim ModelData.TableAB(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
+            DaltaBex.Solver.ElementWorkspace.SetStatusText(StringTable.Lookup(24543) & CStr(CInt(stageIndex)))
+            ' Reallocated before numbering each stage. The extra-dof count below reads LocalName
+            ' from it.
+            ReDim ModelData.NodeNums(CellCount)
+
+            ExcavationStageSolver.BuildLocalNumbering(stageIndex, localNodeCount, elementCount)
+            ReDim dofStart(localNodeCount)
+            ReDim dofEnd(localNodeCount)
+            ' Two displacement dofs per numbered node before any liner extras.
+            dofCount = 2 * localNodeCount
+            ExcavationStageSolver.ClearFixedDisplacements(localNodeCount, MinGrade, dofStart, dofEnd, stageIndex)
+            ExcavationStageSolver.AssignDofIndices(localNodeCount, dofCount, dofStart, dofEnd)
+            ' Epoch keeps the node-only dof count; the liner extras are added afterwards.
+            Epoch = dofCount
+            ExcavationStageSolver.BuildGlobalDofMap(Epoch, dofStart, dofEnd)
+
+            ' Each liner node on an element active by this stage adds dofs. It adds 3 if its
+            ' global node has no local number or lies beyond NodeTypes, otherwise 1. For example,
+            ' one of each gives 4.
+            extraDofs = 0
+            For i = 1 To UBound(ModelData.NodeLinerTypes, 1)
+                localNode = CShort(ModelData.NodeLinerTypes(i).LocalNode)
+                For j = 1 To CShort(UBound(ModelData.LinerElementTypes, 1))
+                    If ModelData.LinerElementTypes(j).Stage <= stageIndex Then
+                        If localNode = ModelData.LinerElementTypes(j).LNodes(1) Or localNode = ModelData.LinerElementTypes(j).LNodes(2) Then
+                            ' VB Or evaluates both sides, so NodeNums(GlobalNode) is indexed even
+                            ' when GlobalNode exceeds NodeTypes. GlobalNode must stay within
+                            ' 0..CellCount.
+                            If ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) Then
+                                extraDofs = extraDofs + 3
+                            Else
+                                extraDofs = extraDofs + 1
+                            End If
+                            ' Count each liner node once, at its first matching element.
+                            Exit For
+                        End If
+                    End If
+                Next
+            Next
+
+            dofCount = dofCount + extraDofs
+            ReDim loadVector(dofCount)
+            For i = 1 To dofCount
+                loadVector(i) = 0
+            Next
+
+            ' Any other solverKind skips assembly and solve. Stress recovery then sees the zeroed
+            ' loadVector.
+            Select Case solverKind
+                Case 1
+                    ' Second dimension is the band width, not dofCount.
+                    ReDim stiffness(dofCount, ColumnCount)
+                    StiffnessAssembler.AnalysisState(dofPerNode, Rank, Dimension, dofCount, ColumnCount, stiffness, loadVector, connectivity, dofStart, dofEnd, IsClosed, layerStress, stageIndex)
+                    StiffnessAssembler.ApplyNodalLoads(Pressure, stiffness, dofStart, dofEnd)
+                    ExcavationStageSolver.AccumulateStageLoads(Temperature, dofStart, dofEnd, loadVector, stageIndex)
+                    StiffnessAssembler.ApplyBoundaryPenalties(Density, stiffness, dofStart, dofEnd, loadVector)
+                    MatrixSolvers.ForwardEliminate(ColumnCount, dofCount, stiffness, loadVector)
+                    DaltaBex.Solver.ElementWorkspace.SetProgressMaximum(Integer.MaxValue)
+                    DaltaBex.Solver.ElementWorkspace.SetProgressValue(Integer.MaxValue)
+                Case 2
+                    ReDim columnHeights(dofCount)
+                    StiffnessAssembler.AssembleGlobalSystem(dofPerNode, Rank, elementCount, dofCount, profile, columnHeights, loadVector, connectivity, dofStart, dofEnd, IsLocked, stageIndex, nodeValues)
+                    StiffnessAssembler.ApplyStageForces(Pressure, columnHeights, profile, dofStart, dofEnd, stageIndex)
+                    ExcavationStageSolver.AccumulateStageLoads(Temperature, dofStart, dofEnd, loadVector, stageIndex)
+                    ' And evaluates both sides, so StagedConstructionSeismic needs an entry for
+                    ' every stage even when Count is not 2.
+                    If ResultBuffers.Count = 2 And ModelData.StagedConstructionSeismic(stageIndex).Action = StringTable.Lookup(24526) Then
+                        ExcavationStageSolver.AssembleTractionForces(ResultBuffers.Index, stageIndex, ResultBuffers.Sequence, dofStart, dofEnd, loadVector)
+                    End If
+                    ExcavationStageSolver.AccumulateElementStresses(Flux, dofStart, dofEnd, loadVector, stageIndex)
+                    StiffnessAssembler.ApplyPointLoads(Density, columnHeights, profile, dofStart, dofEnd, loadVector, stageIndex)
+                    ExcavationStageSolver.ApplyExcavationLoads(stageIndex, dofPerNode, Rank, dofStart, dofEnd, layerStress, loadVector)
+                    ' All load and point-load terms must already be in profile and loadVector.
+                    ' ApplyPointLoads alters both, so it has to precede factoring.
+                    MatrixSolvers.FactorCholeskyBand(profile, columnHeights, dofCount)
+                    DaltaBex.Solver.ElementWorkspace.SetProgressMaximum(Integer.MaxValue)
+                    MatrixSolvers.SolveCholeskyBand(profile, loadVector, columnHeights, dofCount)
+                    DaltaBex.Solver.ElementWorkspace.SetProgressValue(Integer.MaxValue)
+            End Select
+
+            ' After the solve, loadVector is handed on as the stage result for stress recovery and
+            ' every call below.
+            StressRecovery.ComputeStresses(Rank, loadVector, dofStart, dofEnd, elementCount, connectivity, layerStress, layerStrain, stageIndex, nodeValues)
+            ElementAssembler.AssembleElements(Rank, Dimension, stageIndex, 0)
+            ' On the first stage, a paused run records zero flows instead of accumulating them.
+            If IsPaused And stageIndex = 1 Then
+                FiniteElementKernels.ClearVector(flowVector, 2 * CellCount)
+            Else
+                ElementMath.AccumulateFlows(flowVector, loadVector, CellCount, dofStart, dofEnd, stageIndex, flowPairs, flowQuads)
+            End If
+            ElementMath.CopyMappedValues(mappedVector, mappedValues, loadVector, CellCount, dofStart, dofEnd, stageIndex)
+            ElementMath.FillIndexTable(CellCount, dofStart, dofEnd, flowVector, stageIndex)
+            BoltSegmentSolver.BuildElementMatrices(stageIndex, mappedVector, segmentMatrix, Stage, Nothing)
+            BoltSegmentSolver.AssembleElementMatrices(stageIndex, mappedVector, boltMatrix, Stage, Nothing)
+            BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes, 1), flowVector, stageIndex, flowPairs, flowQuads, loadVector, stageLoads)
+            BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes, 1), flowVector, stageIndex, loadVector, geoDisplacements)
+        Next
+        ' Clears the per-stage status text once all stages finish.
+        DaltaBex.Solver.ElementWorkspace.SetStatusText("")
+    End Sub
+
+End Module
