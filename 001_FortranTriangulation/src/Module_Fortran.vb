@@ -132,6 +132,14 @@ Friend Module TriangulationIO
     Private _nodeCount As Integer
     Private _elementCount As Integer
 
+    ''' <summary>
+    ''' Takes the node and element counts from the shared tables; RebuildTriangulation works on them.
+    ''' </summary>
+    Public Sub RefreshMesh()
+        _nodeCount = UBound(FortranTriangulation.Module_VariabiliPubbliche.ListaVertici)
+        _elementCount = UBound(FortranTriangulation.Module_VariabiliPubbliche.ElementiDXF)
+    End Sub
+
     '----------------------------------------------------------------------
     Public Function RebuildTriangulation() As Boolean
         '=======================================================================
@@ -159,7 +167,7 @@ Friend Module TriangulationIO
         nodeCount = _nodeCount
         elementCount = _elementCount
 
-        Select Case FortranTriangulation.Module_VariabiliPubbliche.ElementType
+        Select Case FortranTriangulation.Module_VariabiliPubbliche.Elements_Type
             Case 1
                 nodesPerElement = 3
             Case 2
@@ -173,18 +181,18 @@ Friend Module TriangulationIO
         ' Arrays are used from index 1; index 0 is unused.
         ReDim coords(dims, nodeCount)
         For i = 1 To nodeCount
-            coords(1, i) = FortranTriangulation.Module_VariabiliPubbliche.Points(i).X
-            coords(2, i) = FortranTriangulation.Module_VariabiliPubbliche.Points(i).Y
+            coords(1, i) = FortranTriangulation.Module_VariabiliPubbliche.ListaVertici(i).X
+            coords(2, i) = FortranTriangulation.Module_VariabiliPubbliche.ListaVertici(i).Y
         Next
 
         ReDim conn(nodesPerElement, elementCount)
         For i = 1 To elementCount
             For j = 1 To nodesPerElement
-                conn(j, i) = FortranTriangulation.Module_VariabiliPubbliche.Elements(i).Nodes(j)
+                conn(j, i) = FortranTriangulation.Module_VariabiliPubbliche.ElementiDXF(i).Nodes(j)
             Next
         Next
 
-        Select Case FortranTriangulation.Module_VariabiliPubbliche.ElementType
+        Select Case FortranTriangulation.Module_VariabiliPubbliche.Elements_Type
             Case 1
                 ReDim neighbours(3, elementCount)
                 TriangleTables.BuildNeighbourTable(elementCount, conn, neighbours)
@@ -193,7 +201,7 @@ Friend Module TriangulationIO
                 EdgeTables.BuildEdgeTable(elementCount, conn, neighbours)
             Case 3
                 ReDim neighbours(4, elementCount)
-                QuadTables.BuildNeighbourTable(elementCount, conn, neighbours)
+                Triangulator2.BuildNeighbourTable(elementCount, conn, neighbours)
             Case 4
                 ReDim neighbours(4, elementCount)
                 Triangulator2.BuildNeighbourTable(elementCount, conn, neighbours)
@@ -202,7 +210,7 @@ Friend Module TriangulationIO
         ' The counting step must run before the fill step because it produces adjCount, which
         ' sizes the adjacency array.
         ReDim pointers(nodeCount + 1)
-        Select Case FortranTriangulation.Module_VariabiliPubbliche.ElementType
+        Select Case FortranTriangulation.Module_VariabiliPubbliche.Elements_Type
             Case 1
                 TriangleTables.CountTriangleNeighbours(nodeCount, elementCount, conn, neighbours, adjCount, pointers)
             Case 2
@@ -214,7 +222,7 @@ Friend Module TriangulationIO
         End Select
 
         ReDim adjacency(adjCount)
-        Select Case FortranTriangulation.Module_VariabiliPubbliche.ElementType
+        Select Case FortranTriangulation.Module_VariabiliPubbliche.Elements_Type
             Case 1
                 TriangleTables.FillNeighbourLists(nodeCount, elementCount, conn, neighbours, adjCount, pointers, adjacency)
             Case 2
@@ -235,10 +243,10 @@ Friend Module TriangulationIO
         NodeRenumbering.ReorderCoordinates(nodeCount, coords, perm)
 
         For i = 1 To nodeCount
-            ' Id is reset so that it matches the new position of the point.
-            FortranTriangulation.Module_VariabiliPubbliche.Points(i).Id = i
-            FortranTriangulation.Module_VariabiliPubbliche.Points(i).X = coords(1, i)
-            FortranTriangulation.Module_VariabiliPubbliche.Points(i).Y = coords(2, i)
+            ' Name is reset so that it matches the new position of the point.
+            FortranTriangulation.Module_VariabiliPubbliche.ListaVertici(i).Name = i
+            FortranTriangulation.Module_VariabiliPubbliche.ListaVertici(i).X = coords(1, i)
+            FortranTriangulation.Module_VariabiliPubbliche.ListaVertici(i).Y = coords(2, i)
         Next
 
         For i = 1 To nodesPerElement
@@ -247,11 +255,11 @@ Friend Module TriangulationIO
                 ' invPerm maps an old node number to its new one. Each entry is read once before
                 ' it is replaced, so no node is mapped twice.
                 conn(i, j) = invPerm(oldNode)
-                FortranTriangulation.Module_VariabiliPubbliche.Elements(j).Nodes(i) = conn(i, j)
+                FortranTriangulation.Module_VariabiliPubbliche.ElementiDXF(j).Nodes(i) = conn(i, j)
             Next
         Next
 
-        FortranTriangulation.Module_VariabiliPubbliche.Bandwidth = bandwidth + 1
+        FortranTriangulation.Module_VariabiliPubbliche.LSB = bandwidth + 1
 
         Erase coords
         Erase conn

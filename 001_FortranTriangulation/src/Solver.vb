@@ -264,7 +264,7 @@ Partial Public Class Solver
                     If i < .indexNodes.Count - 1 Then lastLayer &= ","
                 Next i
                 Material(j).Description = lastLayer
-                Material(j).LayerProp = If(.isHole, Tmp2001, Tmp2004)
+                Material(j).LayerProp = If(.isHole, Tmp2004, Tmp2001)
                 Material(j).MaterialType = .tipoMateriale + 1
             End With
         Next j
@@ -387,7 +387,7 @@ Partial Public Class Solver
 
         ' TMPREG(K, node) = 1 marks that region K uses that node. After BubbleSortREGION, each
         ' entry multiplies the node index in TMPNodes, so an entry of 0 yields 0 there.
-        Dim TMPREG(NumRegions, TMPNumNodes) As Short
+        Dim TMPREG(NumRegions, NumNodes) As Short
         For K As Integer = 1 To NumRegions
             For M As Integer = 1 To RegionsColl(K).NodeCount - 1
                 TMPREG(K, RegionsColl(K).NodeIndices(M)) = 1
@@ -535,6 +535,17 @@ Partial Public Class Solver
         Return ELems
     End Function
 
+    ''' <summary>
+    ''' Nodes 0-based, the inverse of AssegnaNodi.
+    ''' </summary>
+    Public Function GetNodes() As PointF()
+        Dim Nodi(UBound(ListaVertici) - 1) As PointF
+        For i As Integer = 1 To UBound(ListaVertici)
+            Nodi(i - 1) = New PointF(ListaVertici(i).X, ListaVertici(i).Y)
+        Next i
+        Return Nodi
+    End Function
+
     Public Function GetLSB() As Integer
         Return LSB
     End Function
@@ -675,6 +686,20 @@ Partial Public Class Solver
                 End If
             Next j
         Next i
+    End Sub
+
+    ''' <summary>
+    ''' Marks with -1 in Table(i, v) each edge v -> next of region i's ring that is also an edge of
+    ''' region j, so that the triangulator treats it as an interface between the two regions.
+    ''' </summary>
+    Private Sub CompareRegions(ByVal i As Short, ByVal j As Short, ByRef Table(,) As Short)
+        For m As Integer = 1 To RegionsColl(i).NodeCount - 1
+            Dim a As Short = RegionsColl(i).NodeIndices(m), z As Short = RegionsColl(i).NodeIndices(m + 1)
+            For n As Integer = 1 To RegionsColl(j).NodeCount - 1
+                Dim p As Short = RegionsColl(j).NodeIndices(n), q As Short = RegionsColl(j).NodeIndices(n + 1)
+                If (a = p And z = q) Or (a = q And z = p) Then Table(i, a) = -1
+            Next n
+        Next m
     End Sub
 
     Public Sub AssegnaElementType(ByVal elemType As Integer)

@@ -453,10 +453,10 @@ Partial Friend Class Triangulator
 
         'Areas of the new triangles.
         Opposite = links(VertexRow, links(NextRow, NewTri1))
-        areas(NewTri1) = TriangleArea(points(1, Vertex2), points(2, Vertex2), points(1, Vertex1), points(2, Vertex1), points(1, Opposite), points(2, Opposite))
+        areas(NewTri1) = InteriorAngle(points(1, Vertex2), points(2, Vertex2), points(1, Vertex1), points(2, Vertex1), points(1, Opposite), points(2, Opposite))
         areas(triangle1) = areas(triangle1) - areas(NewTri1)
         Opposite = links(VertexRow, links(NextRow, NewTri2))
-        areas(NewTri2) = TriangleArea(points(1, Vertex1), points(2, Vertex1), points(1, Vertex2), points(2, Vertex2), points(1, Opposite), points(2, Opposite))
+        areas(NewTri2) = InteriorAngle(points(1, Vertex1), points(2, Vertex1), points(1, Vertex2), points(2, Vertex2), points(1, Opposite), points(2, Opposite))
         areas(triangle2) = areas(triangle2) - areas(NewTri2)
 
         'New region.

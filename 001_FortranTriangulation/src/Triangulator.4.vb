@@ -197,7 +197,7 @@ Partial Friend Class Triangulator
                     Do
                         nextEdge = edges(nextRow, current)
                         currentInside = (edges(polygonRow, edges(twinRow, nextEdge)) = boundary)
-                        If Not (previousInside < reflexLimit Or currentInside < reflexLimit Or edgeValues(nextEdge) < reflexLimit) Then Exit Do
+                        If (previousInside Or currentInside) And edgeValues(nextEdge) > reflexLimit Then Exit Do
                         current = nextEdge
                         previousInside = currentInside
                     Loop

@@ -282,7 +282,7 @@ Partial Friend Class Triangulator
             rightY0 = nodes(2, rightList(rightPos + rightOffset))
             rightX1 = nodes(1, rightList(rightPos + 1 + rightOffset))
             rightY1 = nodes(2, rightList(rightPos + 1 + rightOffset))
-            side = SideOfSegment(rightX1, rightY1, rightX0, rightY0, leftX0, leftY0, leftX1, leftY1)
+            side = SwapTest(rightX1, rightY1, rightX0, rightY0, leftX0, leftY0, leftX1, leftY1)
             If checkSides Then
                 offset = 0
                 firstFlag = ComputeEdgeFlag(leftX0, leftY0, rightX0, rightY0, rightX1, rightY1, offset)

@@ -455,7 +455,7 @@ Failure:
         originY = 0.0
         ' Swaps the ends when the turn measured at the origin from ahead to behind exceeds a half
         ' turn.
-        If limit < ComputeTurnAngle(x(ahead + xOffset), y(ahead + yOffset), originX, originY, x(behind + xOffset), y(behind + yOffset)) Then
+        If limit < InteriorAngle(x(ahead + xOffset), y(ahead + yOffset), originX, originY, x(behind + xOffset), y(behind + yOffset)) Then
             pick = behind
             behind = ahead
             ahead = pick
@@ -510,8 +510,8 @@ Failure:
                     Else
                         rightLimit = angles(link)
                     End If
-                    angleAtLeft = ComputeTurnAngle(x(rightIndex + xOffset), y(rightIndex + yOffset), x(leftIndex + xOffset), y(leftIndex + yOffset), x(leftIndex + 1 + xOffset), y(leftIndex + 1 + yOffset))
-                    angleAtRight = ComputeTurnAngle(x(leftIndex + xOffset), y(leftIndex + yOffset), x(rightIndex + xOffset), y(rightIndex + yOffset), x(rightIndex + 1 + xOffset), y(rightIndex + 1 + yOffset))
+                    angleAtLeft = InteriorAngle(x(rightIndex + xOffset), y(rightIndex + yOffset), x(leftIndex + xOffset), y(leftIndex + yOffset), x(leftIndex + 1 + xOffset), y(leftIndex + 1 + yOffset))
+                    angleAtRight = InteriorAngle(x(leftIndex + xOffset), y(leftIndex + yOffset), x(rightIndex + xOffset), y(rightIndex + yOffset), x(rightIndex + 1 + xOffset), y(rightIndex + 1 + yOffset))
                     ' These are the four angles the diagonal cuts from the two end corners.
                     smallest = MinOf4(angleAtLeft, leftLimit - angleAtLeft, angleAtRight, rightLimit - angleAtRight)
                     If best <= smallest Then
@@ -556,7 +556,7 @@ Failure:
             End If
         Next
         yStart = workOffset + count + 1
-        FindFarthestPair(selected, work, workOffset + 1, work, yStart, firstIndex, secondIndex, measure)
+        FindExtremePoints(selected, work, workOffset + 1, work, yStart, firstIndex, secondIndex, measure)
         ' When the pair search sets ErrorCode, every output is left untouched.
         If ErrorCode = 0 Then
             If firstIndex > secondIndex Then
