@@ -11,6 +11,80 @@ Partial Friend Module BoltSegmentSolver
         Segments = Nothing
 
     End Sub
+    ''' <summary>
+    ''' Cuts every bolt that is not anchored (anchored bolts are bars between their two plane
+    ''' elements) into one segment per host element it crosses, taking the host's first nCorners
+    ''' nodes as a convex polygon, and fills Segments from index 1 with the bolt material's
+    ''' constants.
+    ''' </summary>
+    Public Sub Initialize(Optional nCorners As Short = 3)
+        Dim b, e, k As Integer
+        Dim t0, t1, tk, num, den, area, dx, dy, ax, ay As Double
+        Dim n As Integer = 0
+        ReDim Segments(0)
+        For b = 1 To UBound(ModelData.BoltElementTypes)
+            With ModelData.BoltElementTypes(b)
+                If .ModelType = StringTable.GetString(22847) Then Continue For
+                dx = .x(2) - .x(1)
+                dy = .Y(2) - .Y(1)
+                If dx = 0 And dy = 0 Then Continue For
+                For e = 1 To UBound(ModelData.ElementTypes)
+                    ' The sign of the polygon's area puts "inside" on the same side of every edge.
+                    area = 0
+                    For k = 1 To nCorners
+                        area += ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k)).x * ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k Mod nCorners + 1)).Y - ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k Mod nCorners + 1)).x * ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k)).Y
+                    Next
+                    t0 = 0
+                    t1 = 1
+                    For k = 1 To nCorners
+                        ax = ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k Mod nCorners + 1)).x - ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k)).x
+                        ay = ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k Mod nCorners + 1)).Y - ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k)).Y
+                        num = Math.Sign(area) * (ax * (.Y(1) - ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k)).Y) - ay * (.x(1) - ModelData.NodeTypes(ModelData.ElementTypes(e).Nodes(k)).x))
+                        den = Math.Sign(area) * (ax * dy - ay * dx)
+                        If den = 0 Then
+                            If num < 0 Then t1 = -1
+                        Else
+                            tk = -num / den
+                            If den > 0 Then t0 = Math.Max(t0, tk) Else t1 = Math.Min(t1, tk)
+                        End If
+                    Next
+                    If t1 - t0 > 0.000001 Then
+                        n += 1
+                        ReDim Preserve Segments(n)
+                        Segments(n).PlaneElem = e
+                        Segments(n).X1 = .x(1) + t0 * dx
+                        Segments(n).Y1 = .Y(1) + t0 * dy
+                        Segments(n).x2 = .x(1) + t1 * dx
+                        Segments(n).y2 = .Y(1) + t1 * dy
+                        Segments(n).lung = (t1 - t0) * Math.Sqrt(dx * dx + dy * dy)
+                        Segments(n).Beta = Math.Atan(dy / dx)
+                        Segments(n).YoungModulus = ModelData.BeamMaterialTypes(.MaterialType).YoungModulus
+                        Segments(n).area = ModelData.BeamMaterialTypes(.MaterialType).area
+                        Segments(n).ShearArea = ModelData.BeamMaterialTypes(.MaterialType).ShearArea
+                        Segments(n).ShearModulus = ModelData.BeamMaterialTypes(.MaterialType).ShearModulus
+                        Segments(n).InertialMoment = ModelData.BeamMaterialTypes(.MaterialType).InertialMoment
+                        Segments(n).Stage = .Stage
+                        Segments(n).MaterialType = .MaterialType
+                        Segments(n).Behaviour = .Behaviour
+                        Segments(n).Yielded = False
+                    End If
+                Next
+            End With
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Truss stiffness of geosynthetic bar element between its two nodes, in global axes.
+    ''' </summary>
+    Public Sub AssembleBarElement(ByRef RMC(,) As Double, ByRef element As Integer)
+        Dim x1, y1, x2, y2 As Double
+        x1 = ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(element).Nodes(1)).x
+        y1 = ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(element).Nodes(1)).Y
+        x2 = ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(element).Nodes(2)).x
+        y2 = ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(element).Nodes(2)).Y
+        FillTrussStiffness(ModelData.BeamMaterialTypes(ModelData.GeosyntheticElementTypes(element).MaterialType).YoungModulus, ModelData.BeamMaterialTypes(ModelData.GeosyntheticElementTypes(element).MaterialType).area, Math.Sqrt((x2 - x1) ^ 2 + (y2 - y1) ^ 2), Math.Atan((y2 - y1) / (x2 - x1)), RMC)
+    End Sub
+
     'funzione per verificare i punti di intersezione tra gli elementi
     Public Function SegmentsIntersect(ByRef x1 As Double, ByRef y1 As Double, ByRef x2 As Double, ByRef y2 As Double, ByRef x3 As Double, ByRef y3 As Double, ByRef x4 As Double, ByRef y4 As Double) As Boolean
 
@@ -344,5 +418,73 @@ Partial Friend Module BoltSegmentSolver
         MultiplyAccumulate(prod, spf, 12, 4, 12, deriv)
 
     End Sub
+
+    Public Sub AssembleQuad4Matrices(ByRef cst(,) As Double, ByRef deriv(,) As Double, ByRef obcn As Integer, ByRef x As Double, ByRef y As Double, ByRef xp As Double, ByRef yp As Double)
+        AssembleQuadMatrices(cst, deriv, obcn, x, y, xp, yp, 4)
+    End Sub
+
+    Public Sub AssembleQuad8Matrices(ByRef cst(,) As Double, ByRef deriv(,) As Double, ByRef obcn As Integer, ByRef x As Double, ByRef y As Double, ByRef xp As Double, ByRef yp As Double)
+        AssembleQuadMatrices(cst, deriv, obcn, x, y, xp, yp, 8)
+    End Sub
+
+    'interpola gli spostamenti degli estremi dell'asta sui nodi del quadrilatero a 4 o 8 nodi
+    'e restituisce nella matrice deriv il prodotto Nt * cst * N, come BuildLinearTriangle
+    Private Sub AssembleQuadMatrices(cst(,) As Double, deriv(,) As Double, obcn As Integer, x As Double, y As Double, xp As Double, yp As Double, nNodes As Integer)
+        Dim spf(4, 2 * nNodes), spft(2 * nNodes, 4), prod(2 * nNodes, 4) As Double
+        Dim px() As Double = {x, xp}
+        Dim py() As Double = {y, yp}
+        Dim xc(4), yc(4), jac(2, 2) As Double
+        Dim ksi, eta, det, fx, fy, sf As Double
+        Dim e, k, it As Integer
+        For k = 1 To 4
+            xc(k) = ModelData.NodeTypes(ModelData.ElementTypes(obcn).Nodes(k)).x
+            yc(k) = ModelData.NodeTypes(ModelData.ElementTypes(obcn).Nodes(k)).Y
+        Next
+        For e = 0 To 1
+            ' Newton on the bilinear map of the corners (straight sides), nodes 1-4 at (-1,-1),
+            ' (1,-1), (1,1), (-1,1).
+            ksi = 0
+            eta = 0
+            For it = 1 To 20
+                fx = -px(e)
+                fy = -py(e)
+                jac = New Double(2, 2) {}
+                For k = 1 To 4
+                    sf = 0.25 * (1 + QuadSign(k, 1) * ksi) * (1 + QuadSign(k, 2) * eta)
+                    fx += sf * xc(k)
+                    fy += sf * yc(k)
+                    jac(1, 1) += 0.25 * QuadSign(k, 1) * (1 + QuadSign(k, 2) * eta) * xc(k)
+                    jac(1, 2) += 0.25 * QuadSign(k, 2) * (1 + QuadSign(k, 1) * ksi) * xc(k)
+                    jac(2, 1) += 0.25 * QuadSign(k, 1) * (1 + QuadSign(k, 2) * eta) * yc(k)
+                    jac(2, 2) += 0.25 * QuadSign(k, 2) * (1 + QuadSign(k, 1) * ksi) * yc(k)
+                Next
+                det = jac(1, 1) * jac(2, 2) - jac(1, 2) * jac(2, 1)
+                ksi -= (jac(2, 2) * fx - jac(1, 2) * fy) / det
+                eta -= (jac(1, 1) * fy - jac(2, 1) * fx) / det
+            Next
+            For k = 1 To nNodes
+                If nNodes = 4 Then
+                    sf = 0.25 * (1 + QuadSign(k, 1) * ksi) * (1 + QuadSign(k, 2) * eta)
+                ElseIf k <= 4 Then
+                    sf = 0.25 * (1 + QuadSign(k, 1) * ksi) * (1 + QuadSign(k, 2) * eta) * (QuadSign(k, 1) * ksi + QuadSign(k, 2) * eta - 1)
+                ElseIf k Mod 2 = 1 Then
+                    ' nodes 5 and 7 lie on eta = -1 and +1, nodes 6 and 8 on ksi = +1 and -1
+                    sf = 0.5 * (1 - ksi * ksi) * (1 + If(k = 5, -1, 1) * eta)
+                Else
+                    sf = 0.5 * (1 - eta * eta) * (1 + If(k = 6, 1, -1) * ksi)
+                End If
+                spf(2 * e + 1, 2 * k - 1) = sf
+                spf(2 * e + 2, 2 * k) = sf
+            Next
+        Next
+        TransposeCopy(spf, spft, 4, 2 * nNodes)
+        MultiplyAccumulate(spft, cst, 2 * nNodes, 4, 4, prod)
+        MultiplyAccumulate(prod, spf, 2 * nNodes, 4, 2 * nNodes, deriv)
+    End Sub
+
+    ' segno di ksi (dir = 1) o di eta (dir = 2) nel nodo d'angolo k
+    Private Function QuadSign(k As Integer, dir As Integer) As Integer
+        Return If(dir = 1, If(k = 2 Or k = 3, 1, -1), If(k >= 3, 1, -1))
+    End Function
 
 End Module

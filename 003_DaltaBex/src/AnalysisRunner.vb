@@ -237,8 +237,8 @@ Module AnalysisRunner
             ReDim externalLoads(neq)
             ReDim stepDisp(neq)
 
-            DaltaBex.Solver.ElementWorkspace.SetProgressMax(maxIterations)
-            DaltaBex.Solver.ElementWorkspace.SetProgressMin(0)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(maxIterations)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
 
             ' pointLoads is created only when Density is nonzero. Otherwise it stays Nothing and
             ' is passed as Nothing to AccumulateLoads.
@@ -263,7 +263,7 @@ Module AnalysisRunner
             End If
             ' The factorisation happens once per stage. The load steps reuse it unless Width is 1.
             MatrixSolvers.FactorCholeskyBand(kv, kdiag, neq)
-            DaltaBex.Solver.ElementWorkspace.SetFactorValue(Integer.MaxValue)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
 
             ' Each step adds an equal fraction: Mass 4 gives load factors 0.25, 0.5, 0.75 and 1.0.
             ' The fraction stays 1/Mass even when stepCount steps are used, so Mass 10 with
@@ -289,16 +289,16 @@ Module AnalysisRunner
 
             ' Only the progress display depends on this. The loop bound is loadSteps either way.
             If stepCount <> 0 Then
-                DaltaBex.Solver.ElementWorkspace.SetStepMax(loadSteps)
+                DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar4MaxChanged(loadSteps)
             Else
-                DaltaBex.Solver.ElementWorkspace.SetStepMax(1)
+                DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar4MaxChanged(1)
             End If
 
             ' With loadSteps 0 no step runs, but the end-of-stage storage below still runs.
             For loadStep = 1 To loadSteps
                 loadFactor += stepFactor
-                DaltaBex.Solver.ElementWorkspace.SetStepValue(loadStep)
-                DaltaBex.Solver.ElementWorkspace.SetStepText(StringTable.GetString(23788) & stage & StringTable.GetString(23765) & loadStep & StringTable.GetString(23737) & Math.Round(loadFactor, 4))
+                DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar4ValChanged(loadStep)
+                DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel4TextChanged(StringTable.GetString(23788) & stage & StringTable.GetString(23765) & loadStep & StringTable.GetString(23737) & Math.Round(loadFactor, 4))
                 FiniteElementKernels.ClearVector(residual, neq)
                 FiniteElementKernels.ClearVector(dispIncrement, neq)
                 FiniteElementKernels.ClearVector(externalLoads, neq)
@@ -326,8 +326,8 @@ Module AnalysisRunner
                 iteration = 0
                 Do
                     iteration += 1
-                    DaltaBex.Solver.ElementWorkspace.SetProgressValue(iteration)
-                    DaltaBex.Solver.ElementWorkspace.SetProgressText(StringTable.GetString(23697) & iteration & StringTable.GetString(23693) & Math.Round(residualRatio, 7))
+                    DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(iteration)
+                    DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel3TextChanged(StringTable.GetString(23697) & iteration & StringTable.GetString(23693) & Math.Round(residualRatio, 7))
                     ' On the first pass dispIncrement holds this step's load increment, and
                     ' residual is still zero from the start of the step. Later passes clear
                     ' dispIncrement, so only the out-of-balance force drives the solve.
@@ -1157,13 +1157,13 @@ Module AnalysisRunner
                     boltIndex += 1
                     Select Case SimulationState.[Variant]
                         Case 1
-                            BoltSegmentSolver.AssembleFrameElement(kBolt, iel)
+                            ElementGeometry.ComputeProperties(kBolt, iel)
                             StiffnessAssembler.ScatterElementVector(kv, kBolt, SimulationState.Matrix, kdiag, 12, boltIndex)
                         Case 2
                             ElementGeometry.ComputeProperties(kBolt, iel)
                             StiffnessAssembler.ScatterElementVector(kv, kBolt, SimulationState.Matrix, kdiag, 24, boltIndex)
                         Case 3
-                            BoltSegmentSolver.AssembleFrameElement(kBolt, iel)
+                            ElementGeometry.ComputeProperties(kBolt, iel)
                             StiffnessAssembler.ScatterElementVector(kv, kBolt, SimulationState.Matrix, kdiag, 16, boltIndex)
                         Case 4
                             ElementGeometry.ComputeProperties(kBolt, iel)
@@ -1714,9 +1714,9 @@ Module AnalysisRunner
             ExcavationStageSolver.AccumulateUniformLoads(UBound(ModelData.SinkLoads), nodeMap, heads, stage)
             StiffnessAssembler.AccumulateDistributedLoads(SimulationState.Cap, kdiag, kv, nodeMap, heads, stage)
             MatrixSolvers.FactorCholeskyBand(kv, kdiag, neq)
-            DaltaBex.Solver.ElementWorkspace.SetFactorValue(Integer.MaxValue)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
             MatrixSolvers.SolveCholeskyBand(kv, heads, kdiag, neq)
-            DaltaBex.Solver.ElementWorkspace.SetProgressValue(Integer.MaxValue)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(Integer.MaxValue)
             SolveBandedSystem(kvCopy, heads, flows, kdiag)
             ReDim ModelData.TableAJ(SimulationState.CellCount + 10 - 1, ModelData.TableAJ.GetLength(1) - 1)
             ' nodeDim is passed as the integration-point count for velocities: 1, 3, 4 or 4 by
@@ -2133,9 +2133,9 @@ Module AnalysisRunner
                 End If
                 If SimulationState.Phase = 1 Then
                     MatrixSolvers.FactorCholeskyBand(kv, kdiag, neq)
-                    DaltaBex.Solver.ElementWorkspace.SetFactorValue(Integer.MaxValue)
+                    DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
                     MatrixSolvers.SolveCholeskyBand(kv, heads, kdiag, neq)
-                    DaltaBex.Solver.ElementWorkspace.SetProgressValue(Integer.MaxValue)
+                    DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(Integer.MaxValue)
                 End If
                 ' The cycle cap is checked before remapping, so dryness from the last solve is not
                 ' recorded.
@@ -2282,9 +2282,9 @@ Module AnalysisRunner
             kv(i) = 0
         Next
 
-        DaltaBex.Solver.ElementWorkspace.SetElementMax(nels)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar1MaxChanged(nels)
         For iel = 1 To nels
-            DaltaBex.Solver.ElementWorkspace.SetElementValue(iel)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar1ValChanged(iel)
             For i = 1 To nod
                 coord(i, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).Nodes(i)).x
                 coord(i, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).Nodes(i)).Y
@@ -2335,11 +2335,11 @@ Module AnalysisRunner
         Dim j, i, kj, ki, li As Integer
         Dim x As Double
         Dim lj, last, stopAt, k As Integer
-        DaltaBex.Solver.ElementWorkspace.SetFactorMax(neq)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2MaxChanged(neq)
         kv(1) = Math.Sqrt(kv(1))
         last = neq
         For i = 2 To last
-            DaltaBex.Solver.ElementWorkspace.SetFactorValue(i)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(i)
             ki = kdiag(i) - i
             ' li is the first column stored in row i. For example, kdiag(1) = 1 and kdiag(2) = 3
             ' give ki = 1 and li = 1, so row 2 spans columns 1 to 2.
@@ -2378,12 +2378,12 @@ Module AnalysisRunner
         Dim x As Double
         Dim last As Integer
         Dim k, m As Integer
-        DaltaBex.Solver.ElementWorkspace.SetProgressMax(neq)
-        DaltaBex.Solver.ElementWorkspace.SetProgressMin(0)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(neq)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
         loads(1) = loads(1) / kv(1)
         last = neq
         For i = 2 To last
-            DaltaBex.Solver.ElementWorkspace.SetProgressValue(i)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(i)
             ki = kdiag(i) - i
             li = kdiag(i - 1) - ki + 1
             x = loads(i)

@@ -3,7 +3,7 @@ Partial Module BoltSegmentSolver
     ''' For every active anchor, interpolates values at its two ends inside their host soil elements
     ''' and passes the results on. flag = 1 goes to AssembleFrameElement and any other flag to
     ''' ComputeElementEndForces. An anchor is active when ModelType is "Slas" and Stage is at most
-    ''' serv. SimulationState.AnalysisMode selects the element shape functions: 1 three-node
+    ''' serv. SimulationState.[Variant] selects the element shape functions: 1 three-node
     ''' triangle, 2 six-node triangle, 3 four-node quadrilateral, 4 eight-node quadrilateral. Any
     ''' other value matches no case and nothing is passed on.
     ''' </summary>
@@ -20,23 +20,23 @@ Partial Module BoltSegmentSolver
         Dim A1, B1, C1, Fi2a, Fi2b As Double
         Dim tt, LJP, IKSJ As Integer
         ' IKS is the 1-based ordinal of the anchor among those passing the filter, in
-        ' ShellElements order, and both callees receive it. Changing the filter or the loop order
+        ' BoltElementTypes order, and both callees receive it. Changing the filter or the loop order
         ' renumbers every later anchor.
         IKS = 0
-        ' Index 0 of ShellElements is never visited. With only index 0 present, the body does not
+        ' Index 0 of BoltElementTypes is never visited. With only index 0 present, the body does not
         ' run.
-        For Last = 1 To UBound(ModelData.ShellElements)
+        For Last = 1 To UBound(ModelData.BoltElementTypes)
             ' End 1 lies in PlaneElement(1) and end 2 in PlaneElement(2). These coordinates are
             ' read for every anchor, including ones the stage filter then skips.
-            XI1 = ModelData.ShellElements(Last).x(1)
-            Y1 = ModelData.ShellElements(Last).Y(1)
-            XI2 = ModelData.ShellElements(Last).x(2)
-            Y2 = ModelData.ShellElements(Last).Y(2)
-            Select Case SimulationState.AnalysisMode
+            XI1 = ModelData.BoltElementTypes(Last).x(1)
+            Y1 = ModelData.BoltElementTypes(Last).Y(1)
+            XI2 = ModelData.BoltElementTypes(Last).x(2)
+            Y2 = ModelData.BoltElementTypes(Last).Y(2)
+            Select Case SimulationState.[Variant]
                 Case 1
                     ' And evaluates both sides. Stage <= serv keeps an anchor active in every
                     ' stage from its installation stage on.
-                    If ModelData.ShellElements(Last).ModelType = "Slas" And ModelData.ShellElements(Last).Stage <= serv Then
+                    If ModelData.BoltElementTypes(Last).ModelType = "Slas" And ModelData.BoltElementTypes(Last).Stage <= serv Then
                         ReDim X(12, 1)
                         ReDim A(4, 12)
                         ReDim V(4, 1)
@@ -58,18 +58,18 @@ Partial Module BoltSegmentSolver
                         ReDim o(3, 2)
                         ' G holds node x and o holds node y. The first index is the local node;
                         ' the second selects end 1 or end 2.
-                        G(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1)).x
-                        o(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1)).Y
-                        G(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2)).x
-                        o(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2)).Y
-                        G(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3)).x
-                        o(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3)).Y
-                        G(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1)).x
-                        o(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1)).Y
-                        G(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2)).x
-                        o(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2)).Y
-                        G(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3)).x
-                        o(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3)).Y
+                        G(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1)).x
+                        o(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1)).Y
+                        G(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2)).x
+                        o(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2)).Y
+                        G(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3)).x
+                        o(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3)).Y
+                        G(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1)).x
+                        o(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1)).Y
+                        G(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2)).x
+                        o(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2)).Y
+                        G(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3)).x
+                        o(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3)).Y
                         ' Area coordinates of end 1 come from Cramer's rule. The shared
                         ' denominator is x1(y3-y2) + x2(y1-y3) + x3(y2-y1), a signed double area,
                         ' so the weights do not depend on whether the nodes run clockwise. A
@@ -117,32 +117,32 @@ Partial Module BoltSegmentSolver
                         ' MatrixAI rows are offset by one from node numbers, so node k is row k+1.
                         ' Every value is divided by 100 before interpolation; a stored 250 enters
                         ' as 2.5.
-                        X(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
-                        X(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
-                        X(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
-                        X(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
-                        X(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
-                        X(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
-                        X(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
-                        X(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
-                        X(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
-                        X(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
-                        X(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
-                        X(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
+                        X(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
+                        X(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
+                        X(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
+                        X(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
+                        X(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
+                        X(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
+                        X(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
+                        X(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
+                        X(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
+                        X(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
+                        X(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
+                        X(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
                         ' nodi stores two entries per node, 2k-1 then 2k, in the same component
                         ' order as A's odd and even columns. Node 7 uses entries 13 and 14.
-                        N(1, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) - 1)
-                        N(2, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1))
-                        N(3, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) - 1)
-                        N(4, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2))
-                        N(5, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) - 1)
-                        N(6, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3))
-                        N(7, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) - 1)
-                        N(8, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1))
-                        N(9, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) - 1)
-                        N(10, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2))
-                        N(11, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) - 1)
-                        N(12, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3))
+                        N(1, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) - 1)
+                        N(2, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1))
+                        N(3, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) - 1)
+                        N(4, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2))
+                        N(5, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) - 1)
+                        N(6, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3))
+                        N(7, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) - 1)
+                        N(8, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1))
+                        N(9, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) - 1)
+                        N(10, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2))
+                        N(11, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) - 1)
+                        N(12, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3))
                         ' Both products pass 4 rows, the column count of A, and 1 column; only the
                         ' variables carrying these values are shuffled between the calls. V and u
                         ' were just ReDim'd to zero, so they hold the product whether the routine
@@ -167,7 +167,7 @@ Partial Module BoltSegmentSolver
                         End If
                     End If
                 Case 2
-                    If ModelData.ShellElements(Last).ModelType = "Slas" And ModelData.ShellElements(Last).Stage <= serv Then
+                    If ModelData.BoltElementTypes(Last).ModelType = "Slas" And ModelData.BoltElementTypes(Last).Stage <= serv Then
                         ' Six nodes per element give 12 entries per element and 24 for the pair.
                         ReDim X(24, 1)
                         ReDim A(4, 24)
@@ -183,18 +183,18 @@ Partial Module BoltSegmentSolver
                         ReDim B(2, 6)
                         ReDim G(3, 2)
                         ReDim o(3, 2)
-                        G(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1)).x
-                        o(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1)).Y
-                        G(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2)).x
-                        o(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2)).Y
-                        G(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3)).x
-                        o(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3)).Y
-                        G(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1)).x
-                        o(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1)).Y
-                        G(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2)).x
-                        o(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2)).Y
-                        G(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3)).x
-                        o(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3)).Y
+                        G(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1)).x
+                        o(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1)).Y
+                        G(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2)).x
+                        o(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2)).Y
+                        G(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3)).x
+                        o(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3)).Y
+                        G(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1)).x
+                        o(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1)).Y
+                        G(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2)).x
+                        o(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2)).Y
+                        G(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3)).x
+                        o(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3)).Y
                         ' Area coordinates come from the three corner nodes only. The quadratic
                         ' interpolation is therefore exact only when Nodes(4) to Nodes(6) sit at
                         ' the edge midpoints.
@@ -246,54 +246,54 @@ Partial Module BoltSegmentSolver
                         A(4, 22) = B(2, 5)
                         A(4, 24) = B(2, 6)
                         IKSI = 2 * serv - 2
-                        X(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
-                        X(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
-                        X(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
-                        X(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
-                        X(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
-                        X(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
-                        X(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
-                        X(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
-                        X(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(5) + 1, 1 + IKSI)) / 100.0#
-                        X(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(5) + 1, 2 + IKSI)) / 100.0#
-                        X(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(6) + 1, 1 + IKSI)) / 100.0#
-                        X(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(6) + 1, 2 + IKSI)) / 100.0#
-                        X(13, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
-                        X(14, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
-                        X(15, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
-                        X(16, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
-                        X(17, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
-                        X(18, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
-                        X(19, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
-                        X(20, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
-                        X(21, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(5) + 1, 1 + IKSI)) / 100.0#
-                        X(22, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(5) + 1, 2 + IKSI)) / 100.0#
-                        X(23, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(6) + 1, 1 + IKSI)) / 100.0#
-                        X(24, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(6) + 1, 2 + IKSI)) / 100.0#
-                        N(1, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) - 1)
-                        N(2, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1))
-                        N(3, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) - 1)
-                        N(4, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2))
-                        N(5, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) - 1)
-                        N(6, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3))
-                        N(7, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4) - 1)
-                        N(8, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4))
-                        N(9, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(5) - 1)
-                        N(10, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(5))
-                        N(11, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(6) - 1)
-                        N(12, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(6))
-                        N(13, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) - 1)
-                        N(14, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1))
-                        N(15, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) - 1)
-                        N(16, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2))
-                        N(17, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) - 1)
-                        N(18, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3))
-                        N(19, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4) - 1)
-                        N(20, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4))
-                        N(21, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(5) - 1)
-                        N(22, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(5))
-                        N(23, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(6) - 1)
-                        N(24, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(6))
+                        X(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
+                        X(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
+                        X(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
+                        X(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
+                        X(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
+                        X(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
+                        X(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
+                        X(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
+                        X(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(5) + 1, 1 + IKSI)) / 100.0#
+                        X(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(5) + 1, 2 + IKSI)) / 100.0#
+                        X(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(6) + 1, 1 + IKSI)) / 100.0#
+                        X(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(6) + 1, 2 + IKSI)) / 100.0#
+                        X(13, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
+                        X(14, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
+                        X(15, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
+                        X(16, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
+                        X(17, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
+                        X(18, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
+                        X(19, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
+                        X(20, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
+                        X(21, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(5) + 1, 1 + IKSI)) / 100.0#
+                        X(22, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(5) + 1, 2 + IKSI)) / 100.0#
+                        X(23, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(6) + 1, 1 + IKSI)) / 100.0#
+                        X(24, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(6) + 1, 2 + IKSI)) / 100.0#
+                        N(1, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) - 1)
+                        N(2, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1))
+                        N(3, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) - 1)
+                        N(4, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2))
+                        N(5, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) - 1)
+                        N(6, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3))
+                        N(7, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4) - 1)
+                        N(8, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4))
+                        N(9, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(5) - 1)
+                        N(10, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(5))
+                        N(11, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(6) - 1)
+                        N(12, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(6))
+                        N(13, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) - 1)
+                        N(14, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1))
+                        N(15, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) - 1)
+                        N(16, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2))
+                        N(17, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) - 1)
+                        N(18, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3))
+                        N(19, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4) - 1)
+                        N(20, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4))
+                        N(21, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(5) - 1)
+                        N(22, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(5))
+                        N(23, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(6) - 1)
+                        N(24, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(6))
                         tt = 4
                         LJP = 24
                         IKSJ = 1
@@ -309,7 +309,7 @@ Partial Module BoltSegmentSolver
                         End If
                     End If
                 Case 3
-                    If ModelData.ShellElements(Last).ModelType = "Slas" And ModelData.ShellElements(Last).Stage <= serv Then
+                    If ModelData.BoltElementTypes(Last).ModelType = "Slas" And ModelData.BoltElementTypes(Last).Stage <= serv Then
                         ' Four nodes per element give 8 entries per element and 16 for the pair.
                         ReDim X(16, 1)
                         ReDim A(4, 16)
@@ -325,22 +325,22 @@ Partial Module BoltSegmentSolver
                         ReDim B(2, 4)
                         ReDim G(4, 2)
                         ReDim o(4, 2)
-                        G(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1)).x
-                        o(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1)).Y
-                        G(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2)).x
-                        o(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2)).Y
-                        G(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3)).x
-                        o(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3)).Y
-                        G(4, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4)).x
-                        o(4, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4)).Y
-                        G(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1)).x
-                        o(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1)).Y
-                        G(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2)).x
-                        o(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2)).Y
-                        G(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3)).x
-                        o(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3)).Y
-                        G(4, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4)).x
-                        o(4, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4)).Y
+                        G(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1)).x
+                        o(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1)).Y
+                        G(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2)).x
+                        o(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2)).Y
+                        G(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3)).x
+                        o(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3)).Y
+                        G(4, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4)).x
+                        o(4, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4)).Y
+                        G(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1)).x
+                        o(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1)).Y
+                        G(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2)).x
+                        o(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2)).Y
+                        G(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3)).x
+                        o(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3)).Y
+                        G(4, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4)).x
+                        o(4, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4)).Y
                         ' Inverse bilinear map for end 1. With x = (Fi11 + ξ·Fi13 + η·Fi12 +
                         ' ξη·Fi14) / 4, nodes 1 to 4 map to the natural corners (-1,-1), (1,-1),
                         ' (1,1), (-1,1). In this case Fi1 and Fi2 hold ξ and η, not area
@@ -435,38 +435,38 @@ Partial Module BoltSegmentSolver
                         A(4, 14) = B(2, 3)
                         A(4, 16) = B(2, 4)
                         IKSI = 2 * serv - 2
-                        X(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
-                        X(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
-                        X(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
-                        X(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
-                        X(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
-                        X(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
-                        X(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
-                        X(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
-                        X(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
-                        X(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
-                        X(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
-                        X(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
-                        X(13, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
-                        X(14, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
-                        X(15, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
-                        X(16, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
-                        N(1, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) - 1)
-                        N(2, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1))
-                        N(3, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) - 1)
-                        N(4, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2))
-                        N(5, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) - 1)
-                        N(6, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3))
-                        N(7, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4) - 1)
-                        N(8, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4))
-                        N(9, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) - 1)
-                        N(10, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1))
-                        N(11, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) - 1)
-                        N(12, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2))
-                        N(13, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) - 1)
-                        N(14, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3))
-                        N(15, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4) - 1)
-                        N(16, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4))
+                        X(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
+                        X(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
+                        X(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
+                        X(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
+                        X(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
+                        X(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
+                        X(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
+                        X(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
+                        X(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
+                        X(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
+                        X(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
+                        X(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
+                        X(13, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
+                        X(14, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
+                        X(15, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
+                        X(16, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
+                        N(1, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) - 1)
+                        N(2, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1))
+                        N(3, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) - 1)
+                        N(4, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2))
+                        N(5, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) - 1)
+                        N(6, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3))
+                        N(7, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4) - 1)
+                        N(8, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4))
+                        N(9, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) - 1)
+                        N(10, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1))
+                        N(11, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) - 1)
+                        N(12, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2))
+                        N(13, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) - 1)
+                        N(14, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3))
+                        N(15, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4) - 1)
+                        N(16, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4))
                         tt = 4
                         LJP = 16
                         IKSJ = 1
@@ -482,7 +482,7 @@ Partial Module BoltSegmentSolver
                         End If
                     End If
                 Case 4
-                    If ModelData.ShellElements(Last).ModelType = "Slas" And ModelData.ShellElements(Last).Stage <= serv Then
+                    If ModelData.BoltElementTypes(Last).ModelType = "Slas" And ModelData.BoltElementTypes(Last).Stage <= serv Then
                         ' Eight nodes per element give 16 entries per element and 32 for the pair.
                         ReDim X(32, 1)
                         ReDim A(4, 32)
@@ -498,22 +498,22 @@ Partial Module BoltSegmentSolver
                         ReDim B(2, 8)
                         ReDim G(4, 2)
                         ReDim o(4, 2)
-                        G(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1)).x
-                        o(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1)).Y
-                        G(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2)).x
-                        o(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2)).Y
-                        G(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3)).x
-                        o(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3)).Y
-                        G(4, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4)).x
-                        o(4, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4)).Y
-                        G(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1)).x
-                        o(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1)).Y
-                        G(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2)).x
-                        o(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2)).Y
-                        G(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3)).x
-                        o(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3)).Y
-                        G(4, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4)).x
-                        o(4, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4)).Y
+                        G(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1)).x
+                        o(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1)).Y
+                        G(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2)).x
+                        o(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2)).Y
+                        G(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3)).x
+                        o(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3)).Y
+                        G(4, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4)).x
+                        o(4, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4)).Y
+                        G(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1)).x
+                        o(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1)).Y
+                        G(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2)).x
+                        o(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2)).Y
+                        G(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3)).x
+                        o(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3)).Y
+                        G(4, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4)).x
+                        o(4, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4)).Y
                         ' Natural coordinates come from the four corner nodes only. The eight-node
                         ' interpolation is therefore exact only for straight edges with Nodes(5)
                         ' to Nodes(8) at their midpoints.
@@ -614,70 +614,70 @@ Partial Module BoltSegmentSolver
                         A(4, 30) = B(2, 7)
                         A(4, 32) = B(2, 8)
                         IKSI = 2 * serv - 2
-                        X(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
-                        X(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
-                        X(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
-                        X(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
-                        X(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
-                        X(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
-                        X(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
-                        X(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
-                        X(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(5) + 1, 1 + IKSI)) / 100.0#
-                        X(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(5) + 1, 2 + IKSI)) / 100.0#
-                        X(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(6) + 1, 1 + IKSI)) / 100.0#
-                        X(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(6) + 1, 2 + IKSI)) / 100.0#
-                        X(13, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(7) + 1, 1 + IKSI)) / 100.0#
-                        X(14, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(7) + 1, 2 + IKSI)) / 100.0#
-                        X(15, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(8) + 1, 1 + IKSI)) / 100.0#
-                        X(16, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(8) + 1, 2 + IKSI)) / 100.0#
-                        X(17, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
-                        X(18, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
-                        X(19, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
-                        X(20, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
-                        X(21, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
-                        X(22, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
-                        X(23, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
-                        X(24, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
-                        X(25, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(5) + 1, 1 + IKSI)) / 100.0#
-                        X(26, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(5) + 1, 2 + IKSI)) / 100.0#
-                        X(27, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(6) + 1, 1 + IKSI)) / 100.0#
-                        X(28, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(6) + 1, 2 + IKSI)) / 100.0#
-                        X(29, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(7) + 1, 1 + IKSI)) / 100.0#
-                        X(30, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(7) + 1, 2 + IKSI)) / 100.0#
-                        X(31, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(8) + 1, 1 + IKSI)) / 100.0#
-                        X(32, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(8) + 1, 2 + IKSI)) / 100.0#
-                        N(1, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1) - 1)
-                        N(2, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(1))
-                        N(3, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2) - 1)
-                        N(4, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(2))
-                        N(5, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3) - 1)
-                        N(6, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(3))
-                        N(7, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4) - 1)
-                        N(8, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(4))
-                        N(9, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(5) - 1)
-                        N(10, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(5))
-                        N(11, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(6) - 1)
-                        N(12, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(6))
-                        N(13, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(7) - 1)
-                        N(14, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(7))
-                        N(15, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(8) - 1)
-                        N(16, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(1)).Nodes(8))
-                        N(17, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1) - 1)
-                        N(18, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(1))
-                        N(19, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2) - 1)
-                        N(20, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(2))
-                        N(21, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3) - 1)
-                        N(22, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(3))
-                        N(23, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4) - 1)
-                        N(24, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(4))
-                        N(25, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(5) - 1)
-                        N(26, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(5))
-                        N(27, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(6) - 1)
-                        N(28, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(6))
-                        N(29, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(7) - 1)
-                        N(30, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(7))
-                        N(31, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(8) - 1)
-                        N(32, 1) = nodi(2 * ModelData.ElementIndex(ModelData.ShellElements(Last).PlaneElement(2)).Nodes(8))
+                        X(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
+                        X(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
+                        X(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
+                        X(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
+                        X(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
+                        X(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
+                        X(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
+                        X(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
+                        X(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(5) + 1, 1 + IKSI)) / 100.0#
+                        X(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(5) + 1, 2 + IKSI)) / 100.0#
+                        X(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(6) + 1, 1 + IKSI)) / 100.0#
+                        X(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(6) + 1, 2 + IKSI)) / 100.0#
+                        X(13, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(7) + 1, 1 + IKSI)) / 100.0#
+                        X(14, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(7) + 1, 2 + IKSI)) / 100.0#
+                        X(15, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(8) + 1, 1 + IKSI)) / 100.0#
+                        X(16, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(8) + 1, 2 + IKSI)) / 100.0#
+                        X(17, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) + 1, 1 + IKSI)) / 100.0#
+                        X(18, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) + 1, 2 + IKSI)) / 100.0#
+                        X(19, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) + 1, 1 + IKSI)) / 100.0#
+                        X(20, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) + 1, 2 + IKSI)) / 100.0#
+                        X(21, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) + 1, 1 + IKSI)) / 100.0#
+                        X(22, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) + 1, 2 + IKSI)) / 100.0#
+                        X(23, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4) + 1, 1 + IKSI)) / 100.0#
+                        X(24, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4) + 1, 2 + IKSI)) / 100.0#
+                        X(25, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(5) + 1, 1 + IKSI)) / 100.0#
+                        X(26, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(5) + 1, 2 + IKSI)) / 100.0#
+                        X(27, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(6) + 1, 1 + IKSI)) / 100.0#
+                        X(28, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(6) + 1, 2 + IKSI)) / 100.0#
+                        X(29, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(7) + 1, 1 + IKSI)) / 100.0#
+                        X(30, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(7) + 1, 2 + IKSI)) / 100.0#
+                        X(31, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(8) + 1, 1 + IKSI)) / 100.0#
+                        X(32, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(8) + 1, 2 + IKSI)) / 100.0#
+                        N(1, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1) - 1)
+                        N(2, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(1))
+                        N(3, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2) - 1)
+                        N(4, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(2))
+                        N(5, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3) - 1)
+                        N(6, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(3))
+                        N(7, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4) - 1)
+                        N(8, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(4))
+                        N(9, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(5) - 1)
+                        N(10, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(5))
+                        N(11, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(6) - 1)
+                        N(12, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(6))
+                        N(13, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(7) - 1)
+                        N(14, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(7))
+                        N(15, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(8) - 1)
+                        N(16, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(1)).Nodes(8))
+                        N(17, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1) - 1)
+                        N(18, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(1))
+                        N(19, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2) - 1)
+                        N(20, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(2))
+                        N(21, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3) - 1)
+                        N(22, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(3))
+                        N(23, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4) - 1)
+                        N(24, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(4))
+                        N(25, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(5) - 1)
+                        N(26, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(5))
+                        N(27, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(6) - 1)
+                        N(28, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(6))
+                        N(29, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(7) - 1)
+                        N(30, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(7))
+                        N(31, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(8) - 1)
+                        N(32, 1) = nodi(2 * ModelData.ElementTypes(ModelData.BoltElementTypes(Last).PlaneElement(2)).Nodes(8))
                         tt = 4
                         LJP = 32
                         IKSJ = 1

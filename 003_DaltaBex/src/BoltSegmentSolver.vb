@@ -5,7 +5,7 @@ Partial Friend Module BoltSegmentSolver
     ''' <summary>
     ''' Evaluates the shape functions of the two plane elements of shell ShellIndex, the first at
     ''' (XMedio1, YMedio1) and the second at (XMedio2, YMedio2). It then writes Pᵀ · InputMatrix · P
-    ''' into ResultMatrix. AnalysisMode chooses the element: 1 three-node triangle, 2 six-node
+    ''' into ResultMatrix. SimulationState.Variant chooses the element: 1 three-node triangle, 2 six-node
     ''' triangle, 3 four-node quadrilateral, 4 eight-node quadrilateral. Any other value leaves
     ''' ResultMatrix untouched. Arrays are used from index 1, and the scalar arguments are ByRef but
     ''' only read. The points must be in the same x–y coordinates as the nodes.
@@ -48,7 +48,7 @@ Partial Friend Module BoltSegmentSolver
         Dim j As Short
 #End Region
 
-        Select Case SimulationState.AnalysisMode
+        Select Case SimulationState.[Variant]
             Case 1
                 ReDim ProjectionMatrix(4, 12)
                 ReDim TransposedProjectionMatrix(12, 4)
@@ -67,18 +67,18 @@ Partial Friend Module BoltSegmentSolver
                 ' Column 1 of x12_12 and y34_12 holds the first plane element and column 2 the
                 ' second; the row is the local node number. Node order fixes which weight goes
                 ' into which column.
-                x12_12(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(1)).x
-                y34_12(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(1)).Y
-                x12_12(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(2)).x
-                y34_12(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(2)).Y
-                x12_12(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(3)).x
-                y34_12(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(3)).Y
-                x12_12(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(1)).x
-                y34_12(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(1)).Y
-                x12_12(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(2)).x
-                y34_12(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(2)).Y
-                x12_12(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(3)).x
-                y34_12(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(3)).Y
+                x12_12(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(1)).x
+                y34_12(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(1)).Y
+                x12_12(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(2)).x
+                y34_12(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(2)).Y
+                x12_12(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(3)).x
+                y34_12(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(3)).Y
+                x12_12(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(1)).x
+                y34_12(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(1)).Y
+                x12_12(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(2)).x
+                y34_12(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(2)).Y
+                x12_12(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(3)).x
+                y34_12(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(3)).Y
 
                 ' CsiAtt and EtaAtt are the area coordinates of nodes 1 and 2 at (XMedio1,
                 ' YMedio1), and node 3 gets 1 minus both. The shared denominator is minus twice
@@ -145,18 +145,18 @@ Partial Friend Module BoltSegmentSolver
                 ReDim x12_12(3, 2)
                 ReDim y34_12(3, 2)
 
-                x12_12(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(1)).x
-                y34_12(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(1)).Y
-                x12_12(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(2)).x
-                y34_12(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(2)).Y
-                x12_12(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(3)).x
-                y34_12(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(3)).Y
-                x12_12(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(1)).x
-                y34_12(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(1)).Y
-                x12_12(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(2)).x
-                y34_12(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(2)).Y
-                x12_12(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(3)).x
-                y34_12(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(3)).Y
+                x12_12(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(1)).x
+                y34_12(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(1)).Y
+                x12_12(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(2)).x
+                y34_12(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(2)).Y
+                x12_12(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(3)).x
+                y34_12(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(3)).Y
+                x12_12(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(1)).x
+                y34_12(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(1)).Y
+                x12_12(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(2)).x
+                y34_12(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(2)).Y
+                x12_12(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(3)).x
+                y34_12(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(3)).Y
 
                 CsiAtt = (-y34_12(2, 1) * XMedio1 + x12_12(3, 1) * y34_12(2, 1) + y34_12(3, 1) * XMedio1 + x12_12(2, 1) * YMedio1 - x12_12(2, 1) * y34_12(3, 1) - x12_12(3, 1) * YMedio1) / (-x12_12(1, 1) * y34_12(2, 1) + x12_12(1, 1) * y34_12(3, 1) + x12_12(3, 1) * y34_12(2, 1) + x12_12(2, 1) * y34_12(1, 1) - x12_12(2, 1) * y34_12(3, 1) - x12_12(3, 1) * y34_12(1, 1))
                 EtaAtt = (y34_12(1, 1) * XMedio1 - x12_12(3, 1) * y34_12(1, 1) - y34_12(3, 1) * XMedio1 - x12_12(1, 1) * YMedio1 + x12_12(1, 1) * y34_12(3, 1) + x12_12(3, 1) * YMedio1) / (-x12_12(1, 1) * y34_12(2, 1) + x12_12(1, 1) * y34_12(3, 1) + x12_12(3, 1) * y34_12(2, 1) + x12_12(2, 1) * y34_12(1, 1) - x12_12(2, 1) * y34_12(3, 1) - x12_12(3, 1) * y34_12(1, 1))
@@ -231,22 +231,22 @@ Partial Friend Module BoltSegmentSolver
                 ReDim x12_12(4, 2)  'array con coordinate dei 4 nodi dei due elementi
                 ReDim y34_12(4, 2)
 
-                x12_12(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(1)).x
-                y34_12(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(1)).Y
-                x12_12(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(2)).x
-                y34_12(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(2)).Y
-                x12_12(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(3)).x
-                y34_12(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(3)).Y
-                x12_12(4, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(4)).x
-                y34_12(4, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(4)).Y
-                x12_12(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(1)).x
-                y34_12(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(1)).Y
-                x12_12(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(2)).x
-                y34_12(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(2)).Y
-                x12_12(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(3)).x
-                y34_12(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(3)).Y
-                x12_12(4, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(4)).x
-                y34_12(4, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(4)).Y
+                x12_12(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(1)).x
+                y34_12(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(1)).Y
+                x12_12(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(2)).x
+                y34_12(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(2)).Y
+                x12_12(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(3)).x
+                y34_12(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(3)).Y
+                x12_12(4, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(4)).x
+                y34_12(4, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(4)).Y
+                x12_12(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(1)).x
+                y34_12(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(1)).Y
+                x12_12(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(2)).x
+                y34_12(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(2)).Y
+                x12_12(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(3)).x
+                y34_12(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(3)).Y
+                x12_12(4, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(4)).x
+                y34_12(4, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(4)).Y
 
                 ' The bilinear map is written as 4·x = Sigy1 + ξ·Sigy3 + η·Sigy2 + ξ·η·Sigy4 and
                 ' 4·y = Sigx1 + ξ·Sigx3 + η·Sigx2 + ξ·η·Sigx4. The Sigy terms come from the x
@@ -399,22 +399,22 @@ Partial Friend Module BoltSegmentSolver
                 ReDim x12_12(4, 2)
                 ReDim y34_12(4, 2)
 
-                x12_12(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(1)).x
-                y34_12(1, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(1)).Y
-                x12_12(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(2)).x
-                y34_12(2, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(2)).Y
-                x12_12(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(3)).x
-                y34_12(3, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(3)).Y
-                x12_12(4, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(4)).x
-                y34_12(4, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(1)).Nodes(4)).Y
-                x12_12(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(1)).x
-                y34_12(1, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(1)).Y
-                x12_12(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(2)).x
-                y34_12(2, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(2)).Y
-                x12_12(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(3)).x
-                y34_12(3, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(3)).Y
-                x12_12(4, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(4)).x
-                y34_12(4, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.ShellElements(ShellIndex).PlaneElement(2)).Nodes(4)).Y
+                x12_12(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(1)).x
+                y34_12(1, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(1)).Y
+                x12_12(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(2)).x
+                y34_12(2, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(2)).Y
+                x12_12(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(3)).x
+                y34_12(3, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(3)).Y
+                x12_12(4, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(4)).x
+                y34_12(4, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(1)).Nodes(4)).Y
+                x12_12(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(1)).x
+                y34_12(1, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(1)).Y
+                x12_12(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(2)).x
+                y34_12(2, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(2)).Y
+                x12_12(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(3)).x
+                y34_12(3, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(3)).Y
+                x12_12(4, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(4)).x
+                y34_12(4, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.BoltElementTypes(ShellIndex).PlaneElement(2)).Nodes(4)).Y
 
                 Sigy1 = x12_12(1, 1) + x12_12(2, 1) + x12_12(3, 1) + x12_12(4, 1)
                 Sigy2 = -x12_12(1, 1) - x12_12(2, 1) + x12_12(3, 1) + x12_12(4, 1)

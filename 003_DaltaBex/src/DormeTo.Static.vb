@@ -336,7 +336,7 @@ Module ElementAssembler
 
         End Select
 
-        ElementWorkspace.InitLoadingSnap(ele)
+        FrmAnalysisEventManager.RaiseProgressBar1MaxChanged(ele)
 
         ' Source rows: ct+1 to ct+NCORNER. Variant 2 steps 4 rows per element for 3 values, so
         ' element 1 uses rows 2 to 4. Variants 3 and 4 step 5 rows for 4 values, so rows 2 to 5.
@@ -368,7 +368,7 @@ Module ElementAssembler
                 ReDim U1(NCORNER, Nmax)
         End Select
 
-        ElementWorkspace.LoadElementSnap(reg)
+        FrmAnalysisEventManager.RaiseProgressBar1ValChanged(reg)
 
         'carica parametri
         For i = 1 To NCORNER

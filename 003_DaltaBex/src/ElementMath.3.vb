@@ -82,7 +82,7 @@ Partial Module ElementMath
         '===================================================================================================
 
         ' Define the number of nodes and degrees of freedom depending on the type of element
-        Select Case SimulationState.AnalysisMode
+        Select Case SimulationState.[Variant]
             ' Modes 1 to 4 are the only ones handled. Any other value leaves the node,
             ' degree-of-freedom and Gauss point counts at zero, so the plane-element loops do
             ' nothing.
@@ -114,7 +114,7 @@ Partial Module ElementMath
         ReDim BTMatrix(NoDofE, NoStress)
 
         ' Define the Gauss quadrature depending on the type of element
-        Select Case SimulationState.AnalysisMode
+        Select Case SimulationState.[Variant]
             Case 1
                 NumberGaussPoints = 1
                 ReDim XC(NumberGaussPoints, 2)
@@ -152,8 +152,8 @@ Partial Module ElementMath
 
             ' For example, coefficient 1 = 200 and coefficient 2 = 0.25 give 4 * 1.25 / 600 =
             ' 0.00833.
-            Compliance = 4 * (1 + SimulationState.MaterialCoefficients(2, ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).MaterialType)) / (3 * SimulationState.MaterialCoefficients(1, ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).MaterialType))
-            FiniteElementKernels.BuildElasticityMatrixAxisymmetric(ElasticMatrix, SimulationState.MaterialCoefficients(1, ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).MaterialType), SimulationState.MaterialCoefficients(2, ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).MaterialType))
+            Compliance = 4 * (1 + SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType)) / (3 * SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType))
+            FiniteElementKernels.BuildElasticityMatrixAxisymmetric(ElasticMatrix, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType))
 
             ' Obtain the displacements of the element
             For Ni = 1 To NoDofE
@@ -167,15 +167,15 @@ Partial Module ElementMath
             Next Ni
 
             For Ni = 1 To NodesPerElement
-                NodeCoords(Ni, 1) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).Nodes(Ni)).X
-                NodeCoords(Ni, 2) = ModelData.NodeTable(ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).Nodes(Ni)).Y
+                NodeCoords(Ni, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).Nodes(Ni)).X
+                NodeCoords(Ni, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).Nodes(Ni)).Y
             Next Ni
 
             ' Loop over Gauss Points
             For Ni = 1 To NumberGaussPoints
 
                 ' Calculate the Shape Functions
-                Select Case SimulationState.AnalysisMode
+                Select Case SimulationState.[Variant]
                     Case 1
                         FiniteElementKernels.ComputeLinearShapeDerivatives(FD, Fp, XC, Ni)
                     Case 2
@@ -206,40 +206,40 @@ Partial Module ElementMath
                     StrainIncrement(Nj) = StrainIncrement(Nj) - Stn(Nj, Ni, ElemCount)
                 Next Nj
 
-                Strains(1) = StrainIncrement(1) + Ss(1, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                Strains(2) = StrainIncrement(2) + Ss(2, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                Strains(3) = StrainIncrement(3) + Ss(3, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                Strains(4) = StrainIncrement(4) + Ss(4, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
+                Strains(1) = StrainIncrement(1) + Ss(1, ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                Strains(2) = StrainIncrement(2) + Ss(2, ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                Strains(3) = StrainIncrement(3) + Ss(3, ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                Strains(4) = StrainIncrement(4) + Ss(4, ModelData.LocalElements(ElemCount).GlobalName, Ni)
 
                 ' Calculate the trial stresses
                 StiffnessAssembler.MultiplyMatrixVector(ElasticMatrix, StrainIncrement, NoStress, NoStress, StressIncrement)
                 ' Component 3 receives no BarAForce term, while components 1, 2 and 4 do.
-                Stresses(1) = StressIncrement(1) + Se(1, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) - BarAForce(ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                Stresses(2) = StressIncrement(2) + Se(2, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) - BarAForce(ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                Stresses(3) = StressIncrement(3) + Se(3, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                Stresses(4) = StressIncrement(4) + Se(4, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) - BarAForce(ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
+                Stresses(1) = StressIncrement(1) + Se(1, ModelData.LocalElements(ElemCount).GlobalName, Ni) - BarAForce(ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                Stresses(2) = StressIncrement(2) + Se(2, ModelData.LocalElements(ElemCount).GlobalName, Ni) - BarAForce(ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                Stresses(3) = StressIncrement(3) + Se(3, ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                Stresses(4) = StressIncrement(4) + Se(4, ModelData.LocalElements(ElemCount).GlobalName, Ni) - BarAForce(ModelData.LocalElements(ElemCount).GlobalName, Ni)
 
                 ComputeStressInvariants(Stresses, MeanStress, DeviatoricStress, LodeAngle)
 
                 ' The criterion name is written to the shared state at every Gauss point, so it
                 ' always reflects the element being processed.
-                SimulationState.FailureCriteriaName = ModelData.SectionTable(ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).MaterialType).FailureCriteria
-                FailCriterion = SimulationState.FailureCriteriaName
+                SimulationState.Label = ModelData.StrengthMaterialTypes(ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType).FailureCriteria
+                FailCriterion = SimulationState.Label
 
                 If FailCriterion = StringTable.Lookup(23010) Then
                     ' For example, DeviatoricStress 10 and coefficient 5 equal to 4 give 10 -
                     ' 6.928 = 3.07, which is at or beyond yield.
-                    YieldFunction = DeviatoricStress - Sqrt(3) * SimulationState.MaterialCoefficients(5, ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).MaterialType)
+                    YieldFunction = DeviatoricStress - Sqrt(3) * SimulationState.Grid(5, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType)
 
                     ' In this branch the trial stress is rebuilt with BarAForce added rather than
                     ' subtracted. The whole stress, not a correction, is then copied to
                     ' StressCorrection, so the integration below uses the full stress whenever
                     ' YieldFunction >= 0.
                     If ElemCountBar = 1 Or ElemCountBeam = ElemCountArch Then
-                        Stresses(1) = StressIncrement(1) + Se(1, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) + BarAForce(ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                        Stresses(2) = StressIncrement(2) + Se(2, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) + BarAForce(ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                        Stresses(3) = StressIncrement(3) + Se(3, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                        Stresses(4) = StressIncrement(4) + Se(4, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) + BarAForce(ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
+                        Stresses(1) = StressIncrement(1) + Se(1, ModelData.LocalElements(ElemCount).GlobalName, Ni) + BarAForce(ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                        Stresses(2) = StressIncrement(2) + Se(2, ModelData.LocalElements(ElemCount).GlobalName, Ni) + BarAForce(ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                        Stresses(3) = StressIncrement(3) + Se(3, ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                        Stresses(4) = StressIncrement(4) + Se(4, ModelData.LocalElements(ElemCount).GlobalName, Ni) + BarAForce(ModelData.LocalElements(ElemCount).GlobalName, Ni)
                         FiniteElementKernels.CopyVectorRange(Stresses, StressCorrection, NoStress)
                     ElseIf YieldFunction >= 0 Then
                         Coef1 = 0
@@ -271,19 +271,19 @@ Partial Module ElementMath
                 ElseIf FailCriterion = StringTable.Lookup(23005) Then
                     ' The check below reads YieldFunction after this call, which receives
                     ' coefficients 7 and 6 and the three invariants.
-                    RotateStressComponents(SimulationState.MaterialCoefficients(7, ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).MaterialType), SimulationState.MaterialCoefficients(6, ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).MaterialType), MeanStress, DeviatoricStress, LodeAngle, YieldFunction)
+                    RotateStressComponents(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), SimulationState.Grid(6, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), MeanStress, DeviatoricStress, LodeAngle, YieldFunction)
 
                     If ElemCountBar = 1 Or ElemCountBeam = ElemCountArch Then
                         ' Unlike the criterion above, this rebuild has no BarAForce term.
-                        Stresses(1) = StressIncrement(1) + Se(1, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                        Stresses(2) = StressIncrement(2) + Se(2, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                        Stresses(3) = StressIncrement(3) + Se(3, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
-                        Stresses(4) = StressIncrement(4) + Se(4, ModelData.PlaneIndex(ElemCount).GlobalName, Ni)
+                        Stresses(1) = StressIncrement(1) + Se(1, ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                        Stresses(2) = StressIncrement(2) + Se(2, ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                        Stresses(3) = StressIncrement(3) + Se(3, ModelData.LocalElements(ElemCount).GlobalName, Ni)
+                        Stresses(4) = StressIncrement(4) + Se(4, ModelData.LocalElements(ElemCount).GlobalName, Ni)
                         FiniteElementKernels.CopyVectorRange(Stresses, StressCorrection, NoStress)
                     ElseIf YieldFunction >= 0 Then
                         ' Coefficient 8 enters only through these factors, which set the P, Q and
                         ' Theta weights of the plastic matrix.
-                        ComputeShearFactors(SimulationState.MaterialCoefficients(8, ModelData.ElementIndex(ModelData.PlaneIndex(ElemCount).GlobalName).MaterialType), DeviatoricStress, LodeAngle, Coef1, Coef2, Coef3)
+                        ComputeShearFactors(SimulationState.Grid(8, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), DeviatoricStress, LodeAngle, Coef1, Coef2, Coef3)
                         BuildQuadShapeMatrices(Stresses, DerivativeP, DerivativeQ, DerivativeTheta)
                         For Row = 1 To NoStress
                             For Col = 1 To NoStress
@@ -303,7 +303,7 @@ Partial Module ElementMath
                 If YieldFunction >= 0 Then
                     ' Only points at or beyond yield add to the element force vector.
                     StiffnessAssembler.MultiplyMatrixVector(BTMatrix, StressCorrection, NoDofE, NoStress, BTSigma)
-                    If SimulationState.AnalysisMode = 3 Or SimulationState.AnalysisMode = 4 Then
+                    If SimulationState.[Variant] = 3 Or SimulationState.[Variant] = 4 Then
                         ' Modes 3 and 4 use the full product. Modes 1 and 2 halve it, since the
                         ' reference triangle has half the area of the reference square.
                         IntegrationWeight = DetXJ * WXC(Ni)
@@ -318,14 +318,14 @@ Partial Module ElementMath
                 ' Under the same condition as the rebuilds above, the stored arrays Se and Ss for
                 ' this point are overwritten with the rebuilt stresses.
                 If ElemCountBar = 1 Or ElemCountBeam = ElemCountArch Then
-                    Se(1, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) = Stresses(1)
-                    Se(2, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) = Stresses(2)
-                    Se(3, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) = Stresses(3)
-                    Se(4, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) = Stresses(4)
-                    Ss(1, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) = Stresses(1)
-                    Ss(2, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) = Stresses(2)
-                    Ss(3, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) = Stresses(3)
-                    Ss(4, ModelData.PlaneIndex(ElemCount).GlobalName, Ni) = Stresses(4)
+                    Se(1, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(1)
+                    Se(2, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(2)
+                    Se(3, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(3)
+                    Se(4, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(4)
+                    Ss(1, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(1)
+                    Ss(2, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(2)
+                    Ss(3, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(3)
+                    Ss(4, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(4)
                 End If
 
             Next Ni 'Ni loop for numerical integration
@@ -341,25 +341,25 @@ Partial Module ElementMath
             '--------------------------------------------------------------------------------------------------------------
             ' BOLTS WITHIN THE ELEMENT
             '--------------------------------------------------------------------------------------------------------------
-            For Ni = 1 To UBound(BoltSegmentSolver.BeamElements, 1)
+            For Ni = 1 To UBound(BoltSegmentSolver.Segments, 1)
                 ' This loop runs inside the plane-element loop. It handles only bolts whose
                 ' PlaneElem is the current element, and assembles their forces through this
                 ' element's ElemConn row.
-                If BoltSegmentSolver.BeamElements(Ni).Stage <= Stage Then
-                    If BoltSegmentSolver.BeamElements(Ni).Behaviour = StringTable.Lookup(22986) And BoltSegmentSolver.BeamElements(Ni).PlaneElem = ModelData.PlaneIndex(ElemCount).GlobalName Then
-                        If Abs(BeamForce(Ni, 1)) > ModelData.MaterialTable(BoltSegmentSolver.BeamElements(Ni).MaterialType).YieldStrength Then
+                If BoltSegmentSolver.Segments(Ni).Stage <= Stage Then
+                    If BoltSegmentSolver.Segments(Ni).Behaviour = StringTable.Lookup(22986) And BoltSegmentSolver.Segments(Ni).PlaneElem = ModelData.LocalElements(ElemCount).GlobalName Then
+                        If Abs(BeamForce(Ni, 1)) > ModelData.BeamMaterialTypes(BoltSegmentSolver.Segments(Ni).MaterialType).YieldStrength Then
                             ' The released force goes in only on the first pass where the bolt
                             ' exceeds yield. Yielded then stays True while it remains above yield
                             ' and drops back to False below it, so a later exceedance releases
                             ' force again.
-                            If Not BoltSegmentSolver.BeamElements(Ni).Yielded Then
+                            If Not BoltSegmentSolver.Segments(Ni).Yielded Then
                                 ' A yielded bolt releases an equal and opposite pair of forces
                                 ' along Beta. For example, a force of 100 with Beta = 0 gives
                                 ' (100, 0, -100, 0), which sums to zero.
-                                LocalForces(1, 1) = Abs(Abs(BeamForce(Ni, 1)) - 0.0 * ModelData.MaterialTable(BoltSegmentSolver.BeamElements(Ni).MaterialType).YieldStrength) * Cos(BoltSegmentSolver.BeamElements(Ni).Beta)
-                                LocalForces(2, 1) = Abs(Abs(BeamForce(Ni, 1)) - 0.0 * ModelData.MaterialTable(BoltSegmentSolver.BeamElements(Ni).MaterialType).YieldStrength) * Sin(BoltSegmentSolver.BeamElements(Ni).Beta)
-                                LocalForces(3, 1) = -Abs(Abs(BeamForce(Ni, 1)) - 0.0 * ModelData.MaterialTable(BoltSegmentSolver.BeamElements(Ni).MaterialType).YieldStrength) * Cos(BoltSegmentSolver.BeamElements(Ni).Beta)
-                                LocalForces(4, 1) = -Abs(Abs(BeamForce(Ni, 1)) - 0.0 * ModelData.MaterialTable(BoltSegmentSolver.BeamElements(Ni).MaterialType).YieldStrength) * Sin(BoltSegmentSolver.BeamElements(Ni).Beta)
+                                LocalForces(1, 1) = Abs(Abs(BeamForce(Ni, 1)) - 0.0 * ModelData.BeamMaterialTypes(BoltSegmentSolver.Segments(Ni).MaterialType).YieldStrength) * Cos(BoltSegmentSolver.Segments(Ni).Beta)
+                                LocalForces(2, 1) = Abs(Abs(BeamForce(Ni, 1)) - 0.0 * ModelData.BeamMaterialTypes(BoltSegmentSolver.Segments(Ni).MaterialType).YieldStrength) * Sin(BoltSegmentSolver.Segments(Ni).Beta)
+                                LocalForces(3, 1) = -Abs(Abs(BeamForce(Ni, 1)) - 0.0 * ModelData.BeamMaterialTypes(BoltSegmentSolver.Segments(Ni).MaterialType).YieldStrength) * Cos(BoltSegmentSolver.Segments(Ni).Beta)
+                                LocalForces(4, 1) = -Abs(Abs(BeamForce(Ni, 1)) - 0.0 * ModelData.BeamMaterialTypes(BoltSegmentSolver.Segments(Ni).MaterialType).YieldStrength) * Sin(BoltSegmentSolver.Segments(Ni).Beta)
                                 BuildElementMatrices(Ni, LocalForces, BarForces)
                                 For Nj = 1 To NoDofE
                                     If ElemConn(ElemCount, Nj) <> 0 Then
@@ -367,9 +367,9 @@ Partial Module ElementMath
                                     End If
                                 Next Nj
                             End If
-                            BoltSegmentSolver.BeamElements(Ni).Yielded = True
+                            BoltSegmentSolver.Segments(Ni).Yielded = True
                         Else
-                            BoltSegmentSolver.BeamElements(Ni).Yielded = False
+                            BoltSegmentSolver.Segments(Ni).Yielded = False
                         End If
                     End If
                 End If
@@ -381,21 +381,21 @@ Partial Module ElementMath
         ' SHELL ELEMENTS
         '------------------------------------------------------------------------------------------------------------------
         ShellCount = 0
-        For Ni = 1 To UBound(ModelData.ShellElements, 1)
-            If ModelData.ShellElements(Ni).Stage <= Stage Then
-                If ModelData.ShellElements(Ni).Behaviour = StringTable.Lookup(22986) And ModelData.ShellElements(Ni).ModelType = StringTable.Lookup(22978) Then
+        For Ni = 1 To UBound(ModelData.BoltElementTypes, 1)
+            If ModelData.BoltElementTypes(Ni).Stage <= Stage Then
+                If ModelData.BoltElementTypes(Ni).Behaviour = StringTable.Lookup(22986) And ModelData.BoltElementTypes(Ni).ModelType = StringTable.Lookup(22978) Then
                     ' ShellCount counts only shells that pass both filters. ArchForce rows follow
-                    ' that count, not Ni, so the order of ShellElements must match the row order
+                    ' that count, not Ni, so the order of BoltElementTypes must match the row order
                     ' of ArchForce.
                     ShellCount = ShellCount + 1
-                    If Abs(ArchForce(ShellCount, 1)) > ModelData.MaterialTable(ModelData.ShellElements(Ni).MaterialType).YieldStrength Then
-                        If Not ModelData.ShellElements(Ni).Yielded Then
+                    If Abs(ArchForce(ShellCount, 1)) > ModelData.BeamMaterialTypes(ModelData.BoltElementTypes(Ni).MaterialType).YieldStrength Then
+                        If Not ModelData.BoltElementTypes(Ni).Yielded Then
                             ' A member with equal X ends is vertical and would divide by zero, so
                             ' it takes 1.57079635 (about Pi/2) directly. Atan returns angles only
                             ' in (-Pi/2, Pi/2), so the sign of the force comes from the pairs
                             ' below, not from the angle.
-                            If ModelData.ShellElements(Ni).X(2) - ModelData.ShellElements(Ni).X(1) <> 0 Then
-                                Angle = Atan((ModelData.ShellElements(Ni).Y(2) - ModelData.ShellElements(Ni).Y(1)) / (ModelData.ShellElements(Ni).X(2) - ModelData.ShellElements(Ni).X(1)))
+                            If ModelData.BoltElementTypes(Ni).X(2) - ModelData.BoltElementTypes(Ni).X(1) <> 0 Then
+                                Angle = Atan((ModelData.BoltElementTypes(Ni).Y(2) - ModelData.BoltElementTypes(Ni).Y(1)) / (ModelData.BoltElementTypes(Ni).X(2) - ModelData.BoltElementTypes(Ni).X(1)))
                             Else
                                 Angle = 1.57079635
                             End If
@@ -404,7 +404,7 @@ Partial Module ElementMath
                             LocalForces(3, 1) = -Abs(Abs(ArchForce(ShellCount, 1))) * Cos(Angle)
                             LocalForces(4, 1) = -Abs(Abs(ArchForce(ShellCount, 1))) * Sin(Angle)
 
-                            Select Case SimulationState.AnalysisMode
+                            Select Case SimulationState.[Variant]
                                 Case 1
                                     ShellDof = 12
                                 Case 2
@@ -421,16 +421,16 @@ Partial Module ElementMath
                             ReDim BarForces(ShellDof, 1)
                             AssembleElementMatrix(Ni, LocalForces, BarForces)
                             For Nj = 1 To ShellDof
-                                ' Shell equation numbers come from PlateNodeIndex row Ni, and zero
+                                ' Shell equation numbers come from SimulationState.Matrix row Ni, and zero
                                 ' entries are skipped.
-                                If SimulationState.PlateNodeIndex(Ni, Nj) <> 0 Then
-                                    NodalForces(SimulationState.PlateNodeIndex(Ni, Nj)) = NodalForces(SimulationState.PlateNodeIndex(Ni, Nj)) + BarForces(Nj, 1)
+                                If SimulationState.Matrix(Ni, Nj) <> 0 Then
+                                    NodalForces(SimulationState.Matrix(Ni, Nj)) = NodalForces(SimulationState.Matrix(Ni, Nj)) + BarForces(Nj, 1)
                                 End If
                             Next Nj
                         End If
-                        ModelData.ShellElements(Ni).Yielded = True
+                        ModelData.BoltElementTypes(Ni).Yielded = True
                     Else
-                        ModelData.ShellElements(Ni).Yielded = False
+                        ModelData.BoltElementTypes(Ni).Yielded = False
                     End If
                 End If
             End If
@@ -439,13 +439,13 @@ Partial Module ElementMath
         '------------------------------------------------------------------------------------------------------------------
         ' DAMPER ELEMENTS
         '------------------------------------------------------------------------------------------------------------------
-        For Ni = 1 To UBound(ModelData.DamperElements, 1)
-            If ModelData.DamperElements(Ni).Stage <= Stage Then
-                If ModelData.DamperElements(Ni).Behaviour = StringTable.Lookup(22986) Then
-                    If Abs(Vi(Ni, 1)) > ModelData.MaterialTable(ModelData.DamperElements(Ni).MaterialType).YieldStrength Then
-                        If Not ModelData.DamperElements(Ni).Yielded Then
-                            If ModelData.NodeTable(ModelData.DamperElements(Ni).Nodes(2)).X - ModelData.NodeTable(ModelData.DamperElements(Ni).Nodes(1)).X <> 0 Then
-                                Angle = Atan((ModelData.NodeTable(ModelData.DamperElements(Ni).Nodes(2)).Y - ModelData.NodeTable(ModelData.DamperElements(Ni).Nodes(1)).Y) / (ModelData.NodeTable(ModelData.DamperElements(Ni).Nodes(2)).X - ModelData.NodeTable(ModelData.DamperElements(Ni).Nodes(1)).X))
+        For Ni = 1 To UBound(ModelData.GeosyntheticElementTypes, 1)
+            If ModelData.GeosyntheticElementTypes(Ni).Stage <= Stage Then
+                If ModelData.GeosyntheticElementTypes(Ni).Behaviour = StringTable.Lookup(22986) Then
+                    If Abs(Vi(Ni, 1)) > ModelData.BeamMaterialTypes(ModelData.GeosyntheticElementTypes(Ni).MaterialType).YieldStrength Then
+                        If Not ModelData.GeosyntheticElementTypes(Ni).Yielded Then
+                            If ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(2)).X - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(1)).X <> 0 Then
+                                Angle = Atan((ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(1)).Y) / (ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(2)).X - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(1)).X))
                             Else
                                 Angle = 1.57079635
                             End If
@@ -454,16 +454,16 @@ Partial Module ElementMath
                             LocalForces(3, 1) = -Abs(Vi(Ni, 1)) * Cos(Angle)
                             LocalForces(4, 1) = -Abs(Vi(Ni, 1)) * Sin(Angle)
                             For Nj = 1 To 4
-                                ' Dampers take their four equation numbers from ShellNodeIndex row
+                                ' Dampers take their four equation numbers from SimulationState.Backup row
                                 ' Ni, one for each LocalForces component.
-                                If SimulationState.ShellNodeIndex(Ni, Nj) <> 0 Then
-                                    NodalForces(SimulationState.ShellNodeIndex(Ni, Nj)) = NodalForces(SimulationState.ShellNodeIndex(Ni, Nj)) + LocalForces(Nj, 1)
+                                If SimulationState.Backup(Ni, Nj) <> 0 Then
+                                    NodalForces(SimulationState.Backup(Ni, Nj)) = NodalForces(SimulationState.Backup(Ni, Nj)) + LocalForces(Nj, 1)
                                 End If
                             Next Nj
                         End If
-                        ModelData.DamperElements(Ni).Yielded = True
+                        ModelData.GeosyntheticElementTypes(Ni).Yielded = True
                     Else
-                        ModelData.DamperElements(Ni).Yielded = False
+                        ModelData.GeosyntheticElementTypes(Ni).Yielded = False
                     End If
                 End If
             End If

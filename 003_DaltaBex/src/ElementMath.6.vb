@@ -4,7 +4,7 @@ Partial Module ElementMath
     ''' <summary>
     ''' Builds the shape-function matrix at both end points of a beam segment lying in a plane
     ''' element. It then passes pointValues (x1, y1, x2, y2 components) through its transpose into
-    ''' nodalValues. The element type is taken from SimulationState.AnalysisMode rather than from
+    ''' nodalValues. The element type is taken from SimulationState.[Variant] rather than from
     ''' the element itself.
     ''' </summary>
     Public Sub BuildElementMatrices(ByRef elementNo As Integer, ByRef pointValues As Double(,), ByRef nodalValues As Double(,))
@@ -21,23 +21,23 @@ Partial Module ElementMath
 
         ' Mode 1 is the 3-node triangle, 2 the 6-node triangle, 3 the 4-node quadrilateral and 4
         ' the 8-node quadrilateral. Any other value leaves nodalValues untouched.
-        Select Case SimulationState.AnalysisMode
+        Select Case SimulationState.[Variant]
             Case 1
                 ReDim shapeMatrix(4, 6)
                 ReDim shapeTransposed(6, 4)
                 ReDim shapeValues(2, 3)
                 ReDim X(3)
                 ReDim Y(3)
-                X(1) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(1)).x
-                Y(1) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(1)).Y
-                X(2) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(2)).x
-                Y(2) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(2)).Y
-                X(3) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(3)).x
-                Y(3) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(3)).Y
-                x1 = BoltSegmentSolver.BeamElements(idx).X1
-                y1 = BoltSegmentSolver.BeamElements(idx).Y1
-                x2 = BoltSegmentSolver.BeamElements(idx).x2
-                y2 = BoltSegmentSolver.BeamElements(idx).y2
+                X(1) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(1)).x
+                Y(1) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(1)).Y
+                X(2) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(2)).x
+                Y(2) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(2)).Y
+                X(3) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(3)).x
+                Y(3) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(3)).Y
+                x1 = BoltSegmentSolver.Segments(idx).X1
+                y1 = BoltSegmentSolver.Segments(idx).Y1
+                x2 = BoltSegmentSolver.Segments(idx).x2
+                y2 = BoltSegmentSolver.Segments(idx).y2
                 ' r and s are the area coordinates of nodes 1 and 2. The shared denominator is
                 ' minus twice the signed area of the triangle, so a zero-area triangle makes both
                 ' values non-finite. For nodes (0,0),(1,0),(0,1) and the point (0.25,0.25): the
@@ -96,16 +96,16 @@ Partial Module ElementMath
                 ReDim Y(3)
                 ' Only the three vertices locate the point, so the midside nodes are not used to
                 ' find r and s.
-                X(1) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(1)).x
-                Y(1) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(1)).Y
-                X(2) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(2)).x
-                Y(2) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(2)).Y
-                X(3) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(3)).x
-                Y(3) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(3)).Y
-                x1 = BoltSegmentSolver.BeamElements(idx).X1
-                y1 = BoltSegmentSolver.BeamElements(idx).Y1
-                x2 = BoltSegmentSolver.BeamElements(idx).x2
-                y2 = BoltSegmentSolver.BeamElements(idx).y2
+                X(1) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(1)).x
+                Y(1) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(1)).Y
+                X(2) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(2)).x
+                Y(2) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(2)).Y
+                X(3) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(3)).x
+                Y(3) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(3)).Y
+                x1 = BoltSegmentSolver.Segments(idx).X1
+                y1 = BoltSegmentSolver.Segments(idx).Y1
+                x2 = BoltSegmentSolver.Segments(idx).x2
+                y2 = BoltSegmentSolver.Segments(idx).y2
                 r1 = (-Y(2) * x1 + X(3) * Y(2) + Y(3) * x1 + X(2) * y1 - X(2) * Y(3) - X(3) * y1) / (-X(1) * Y(2) + X(1) * Y(3) + X(3) * Y(2) + X(2) * Y(1) - X(2) * Y(3) - X(3) * Y(1))
                 s1 = (Y(1) * x1 - X(3) * Y(1) - Y(3) * x1 - X(1) * y1 + X(1) * Y(3) + X(3) * y1) / (-X(1) * Y(2) + X(1) * Y(3) + X(3) * Y(2) + X(2) * Y(1) - X(2) * Y(3) - X(3) * Y(1))
                 ' Vertex weights come first, then the midside nodes: 4 between nodes 1 and 2, 5
@@ -184,18 +184,18 @@ Partial Module ElementMath
                 ReDim shapeValues(2, 4)
                 ReDim X(4)
                 ReDim Y(4)
-                X(1) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(1)).x
-                Y(1) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(1)).Y
-                X(2) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(2)).x
-                Y(2) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(2)).Y
-                X(3) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(3)).x
-                Y(3) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(3)).Y
-                X(4) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(4)).x
-                Y(4) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(4)).Y
-                x1 = BoltSegmentSolver.BeamElements(idx).X1
-                y1 = BoltSegmentSolver.BeamElements(idx).Y1
-                x2 = BoltSegmentSolver.BeamElements(idx).x2
-                y2 = BoltSegmentSolver.BeamElements(idx).y2
+                X(1) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(1)).x
+                Y(1) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(1)).Y
+                X(2) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(2)).x
+                Y(2) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(2)).Y
+                X(3) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(3)).x
+                Y(3) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(3)).Y
+                X(4) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(4)).x
+                Y(4) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(4)).Y
+                x1 = BoltSegmentSolver.Segments(idx).X1
+                y1 = BoltSegmentSolver.Segments(idx).Y1
+                x2 = BoltSegmentSolver.Segments(idx).x2
+                y2 = BoltSegmentSolver.Segments(idx).y2
                 ' These are the coefficients of the bilinear map 4x = cx0 + cx1*r + cx2*s +
                 ' cx3*r*s, and likewise for y. The corner order is node 1 at (-1,-1), 2 at (1,-1),
                 ' 3 at (1,1) and 4 at (-1,1). For the square with corners (0,0),(2,0),(2,2),(0,2):
@@ -321,18 +321,18 @@ Partial Module ElementMath
                 ReDim shapeValues(2, 8)
                 ReDim X(4)
                 ReDim Y(4)
-                X(1) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(1)).x
-                Y(1) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(1)).Y
-                X(2) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(2)).x
-                Y(2) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(2)).Y
-                X(3) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(3)).x
-                Y(3) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(3)).Y
-                X(4) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(4)).x
-                Y(4) = ModelData.NodeTable(ModelData.ElementIndex(BoltSegmentSolver.BeamElements(idx).PlaneElem).Nodes(4)).Y
-                x1 = BoltSegmentSolver.BeamElements(idx).X1
-                y1 = BoltSegmentSolver.BeamElements(idx).Y1
-                x2 = BoltSegmentSolver.BeamElements(idx).x2
-                y2 = BoltSegmentSolver.BeamElements(idx).y2
+                X(1) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(1)).x
+                Y(1) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(1)).Y
+                X(2) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(2)).x
+                Y(2) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(2)).Y
+                X(3) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(3)).x
+                Y(3) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(3)).Y
+                X(4) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(4)).x
+                Y(4) = ModelData.NodeTypes(ModelData.ElementTypes(BoltSegmentSolver.Segments(idx).PlaneElem).Nodes(4)).Y
+                x1 = BoltSegmentSolver.Segments(idx).X1
+                y1 = BoltSegmentSolver.Segments(idx).Y1
+                x2 = BoltSegmentSolver.Segments(idx).x2
+                y2 = BoltSegmentSolver.Segments(idx).y2
                 ' Only the four corner nodes enter the map, so the positions of the midside nodes
                 ' do not affect r and s.
                 cx0 = X(1) + X(2) + X(3) + X(4)

@@ -51,9 +51,9 @@ Partial Module ElementMath
         ModelData.TableAB = Nothing : ModelData.TableAL = Nothing
         currentStage = ResultBuffers.Iteration
         If SimulationState.Variant = 1 Or SimulationState.Variant = 2 Then
-            BoltSegmentSolver.b()
+            BoltSegmentSolver.Initialize()
         Else
-            ElementGeometry.b()
+            ElementGeometry.Initialize()
         End If
         For i = 1 To UBound(BoltSegmentSolver.Segments, 1) : BoltSegmentSolver.Segments(i).Yielded = False : Next
 
@@ -103,8 +103,8 @@ Partial Module ElementMath
         ReDim residual(dofCount), displacements(dofCount), loads(dofCount), previousDisplacements(dofCount)
         ' Index 0 holds the seed factor and 1 to stepCount hold the applied factors.
         ReDim loadFactors(stepCount + 1)
-        DaltaBex.Solver.FrmAnalysisEventManager.i(maxIterations)
-        DaltaBex.Solver.FrmAnalysisEventManager.h(0)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(maxIterations)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
         FiniteElementKernels.ClearVector(loads, dofCount)
         FiniteElementKernels.ClearVector(previousDisplacements, dofCount)
         ReDim columnPointers(dofCount)
@@ -127,7 +127,7 @@ Partial Module ElementMath
         ' a new right-hand side. Every stiffness change must therefore come before this call, and
         ' nonlinear effects can enter only through the residual.
         MatrixSolvers.FactorCholeskyBand(stiffness, columnPointers, dofCount)
-        DaltaBex.Solver.FrmAnalysisEventManager.g(Integer.MaxValue)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
 
         ' Example: Mass = 4 gives increments of 0.25, so initialFactor 0.5 yields 0.5, 0.75, 1.0.
         ' With Mass = 0 the Double division gives infinity instead of throwing.
@@ -135,7 +135,7 @@ Partial Module ElementMath
         ' Slot 0 seeds step 1, which copies it unchanged. In bracket mode the seed is only used
         ' when Lift exceeds 0.999.
         If Not SimulationState.IsDirty Then loadFactors(0) = initialFactor Else loadFactors(0) = SimulationState.Lift * 10
-        DaltaBex.Solver.FrmAnalysisEventManager.m(stepCount)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar4MaxChanged(stepCount)
         If SimulationState.IsDirty Then
             factorStep = 10 * SimulationState.Lift
             lowerFactor = -factorStep
@@ -174,8 +174,8 @@ Partial Module ElementMath
             Else
                 loadFactors(stepIndex) = loadFactors(stepIndex - 1)
             End If
-            DaltaBex.Solver.FrmAnalysisEventManager.n(stepIndex)
-            DaltaBex.Solver.FrmAnalysisEventManager.o(StringTable.a(22607) & CStr(stepIndex) & StringTable.a(22576) & CStr(Math.Round(loadFactors(stepIndex), 5)))
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar4ValChanged(stepIndex)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel4TextChanged(StringTable.a(22607) & CStr(stepIndex) & StringTable.a(22576) & CStr(Math.Round(loadFactors(stepIndex), 5)))
             iteration = 0 : errorNorm = 0.0#
             FiniteElementKernels.ClearVector(residual, dofCount)
             ZeroTensor(stageStresses, 4, gaussCount, elementCount)
@@ -188,8 +188,8 @@ Partial Module ElementMath
 
             Do
                 iteration += 1
-                DaltaBex.Solver.FrmAnalysisEventManager.j(iteration)
-                DaltaBex.Solver.FrmAnalysisEventManager.k(StringTable.a(22566) & CStr(iteration) & StringTable.a(22546) & CStr(Math.Round(errorNorm, 7)))
+                DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(iteration)
+                DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel3TextChanged(StringTable.a(22566) & CStr(iteration) & StringTable.a(22546) & CStr(Math.Round(errorNorm, 7)))
                 ' Right-hand side is loads plus the residual from the previous iteration. NaN
                 ' entries are skipped.
                 FiniteElementKernels.SumVectorsSkipNaN(loads, residual, displacements, dofCount)
@@ -212,7 +212,11 @@ Partial Module ElementMath
                 UpdateElementStates(currentStage, displacements, elementCount, elementDofs, convergedFlag, iteration, maxIterations, residual, stageStresses, loadFactors(stepIndex), gaussStresses, gaussStrains, elementState, segmentForcesTotal, boltForcesTotal, geoForcesTotal)
             Loop While convergedFlag <> 1 And iteration <> maxIterations
             FindMaxAbsValue(displacements, dofCount, maxDisplacement)
-            ReDim Preserve ModelData.TableAX(stepIndex, ModelData.TableAX.GetLength(1) - 1)
+            ' ReDim Preserve can resize only the last dimension, so the rows are copied into a
+            ' table of stepIndex + 1 rows.
+            Dim grownTable(stepIndex, ModelData.TableAX.GetLength(1) - 1) As Object
+            For i = 0 To Math.Min(stepIndex, ModelData.TableAX.GetUpperBound(0)) : For j = 0 To ModelData.TableAX.GetUpperBound(1) : grownTable(i, j) = ModelData.TableAX(i, j) : Next : Next
+            ModelData.TableAX = grownTable
             ModelData.TableAX(stepIndex, 0) = Math.Round(loadFactors(stepIndex), 4) : ModelData.TableAX(stepIndex, 2) = Math.Round(maxDisplacement * 100, 6) : ModelData.TableAX(stepIndex, 1) = iteration
             ' Fewer than maxIterations means the step converged.
             If iteration < maxIterations Then

@@ -195,9 +195,9 @@ e_u:
         ReDim boltForces(UBound(ModelData.BoltElementTypes, 1), 2)
         ReDim boltForcesPrev(UBound(ModelData.BoltElementTypes, 1), 2)
         boltCount = 0
-        ' Only bolts with an empty ModelType are counted, and they are packed from row 1 in order.
+        ' Only anchored bolts are counted, and they are packed from row 1 in order.
         For i = 1 To UBound(ModelData.BoltElementTypes, 1)
-            If ModelData.BoltElementTypes(i).ModelType = "" Then
+            If ModelData.BoltElementTypes(i).ModelType = StringTable.a(22637) Then
                 boltCount = boltCount + 1
                 For j = 1 To 2
                     boltForces(boltCount, j) = 0.0#
@@ -232,9 +232,9 @@ e_u:
         continueStages = True
 
         If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
-            BoltSegmentSolver.InitializeSegments()
+            BoltSegmentSolver.Initialize()
         Else
-            ElementGeometry.InitializeElements()
+            ElementGeometry.Initialize()
         End If
 
         For i = 1 To UBound(BoltSegmentSolver.Segments, 1)
@@ -297,8 +297,8 @@ e_u:
             ReDim initialLoads(dofCount)
             ReDim increment(dofCount)
             ReDim previousIncrement(dofCount)
-            ElementWorkspace.SetIterationLimit(N_iter_max)
-            ElementWorkspace.SetProgressStart(0)
+            FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(N_iter_max)
+            FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
 
             ' Without Density, pointLoads has a single element. The bound check in
             ' CopyMappedValues keeps reads inside it.
@@ -351,9 +351,9 @@ e_u:
             For stepIndex = 1 To stepCount
                 If stepIndex = 1 Then
                     If N_passi <> 0 Then
-                        ElementWorkspace.SetStepCount(stepCount)
+                        FrmAnalysisEventManager.RaiseProgressBar4MaxChanged(stepCount)
                     Else
-                        ElementWorkspace.SetStepCount(1)
+                        FrmAnalysisEventManager.RaiseProgressBar4MaxChanged(1)
                     End If
                 End If
 
@@ -373,8 +373,8 @@ e_u:
                         stepFactor = 1 / SimulationState.Mass
                     End If
                     loadFactor = loadFactor + stepFactor
-                    ElementWorkspace.SetProgressValue(stepIndex)
-                    ElementWorkspace.ShowStepStatus("" & stageIndex & "" & stepIndex & "" & Math.Round(loadFactor, 4))
+                    FrmAnalysisEventManager.RaiseProgressBar4ValChanged(stepIndex)
+                    FrmAnalysisEventManager.RaiseLabel4TextChanged(StringTable.GetString(23788) & stageIndex & StringTable.GetString(23765) & stepIndex & StringTable.GetString(23737) & Math.Round(loadFactor, 4))
                 End If
 
                 iteration = 0
@@ -384,12 +384,12 @@ e_u:
 
                 Do
                     iteration = iteration + 1
-                    ElementWorkspace.SetProgressValue(iteration)
-                    ElementWorkspace.ShowIterationStatus("" & iteration & "" & Math.Round(convergenceError, 7))
+                    FrmAnalysisEventManager.RaiseProgressBar3ValChanged(iteration)
+                    FrmAnalysisEventManager.RaiseLabel3TextChanged(StringTable.GetString(23697) & iteration & StringTable.GetString(23693) & Math.Round(convergenceError, 7))
                     FiniteElementKernels.ClearVector(increment, dofCount)
                     IndexHelper(increment, initialLoads, dofCount, stepFactor)
                     AccumulateLoads(SimulationState.Temperature, SimulationState.Density, Spost_N, Spost_J, increment, pointLoads, stepFactor, stageIndex)
-                    If ResultBuffers.Count = 2 And ModelData.StagedConstructionSeismic(stageIndex).Action = "" Then
+                    If ResultBuffers.Count = 2 And ModelData.StagedConstructionSeismic(stageIndex).Action = StringTable.a(22603) Then
                         AddStiffnessTerms(ResultBuffers.Index, stageIndex, ResultBuffers.Sequence, Spost_N, Spost_J, increment, stepFactor)
                     End If
                     ApplyElementFluxes(SimulationState.Flux, Spost_N, Spost_J, increment, stageIndex, stepFactor)
@@ -449,9 +449,9 @@ e_u:
                 ' Reaching N_iter_max stops the step loop. Through the test after the stage
                 ' results, it also stops all later stages once this stage is written.
                 If iteration < N_iter_max Then
-                    ModelData.TableAX(stepIndex, 3) = ""
+                    ModelData.TableAX(stepIndex, 3) = StringTable.a(22777)
                 Else
-                    ModelData.TableAX(stepIndex, 3) = ""
+                    ModelData.TableAX(stepIndex, 3) = StringTable.a(22780)
                     continueStages = False
                     If Not continueStages Then Exit For
                 End If

@@ -187,10 +187,10 @@ Module ExcavationStageSolver
         For FixIndex = 1 To FixedCount
             If ModelData.FixedNodes(FixIndex).StageStart <= CurrentStage And ModelData.FixedNodes(FixIndex).StageEnd >= CurrentStage Then
                 NodeName = ModelData.FixedNodes(FixIndex).Name
-                ' An empty DX or DY string marks that direction as fixed; any other value leaves
+                ' The fixed flag in DX or DY marks that direction as fixed; any other value leaves
                 ' it free.
-                If ModelData.FixedNodes(FixIndex).DX = "" Then FreeX(ModelData.NodeNums(NodeName).LocalName) = 0
-                If ModelData.FixedNodes(FixIndex).DY = "" Then FreeY(ModelData.NodeNums(NodeName).LocalName) = 0
+                If ModelData.FixedNodes(FixIndex).DX = StringTable.a(22975) Then FreeX(ModelData.NodeNums(NodeName).LocalName) = 0
+                If ModelData.FixedNodes(FixIndex).DY = StringTable.a(22975) Then FreeY(ModelData.NodeNums(NodeName).LocalName) = 0
             End If
         Next
     End Sub

@@ -77,9 +77,9 @@ Module FiniteElementModule
         End If
 
         If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
-            BoltSegmentSolver.b()
+            BoltSegmentSolver.Initialize()
         Else
-            ElementGeometry.b()
+            ElementGeometry.Initialize()
         End If
 
         For stage = firstStage To lastStage
@@ -87,7 +87,7 @@ Module FiniteElementModule
             ' cleared at the start of each stage.
             FiniteElementKernels.ClearVector(displacements, 2 * SimulationState.CellCount)
             FiniteElementKernels.ClearVector(modalForces, 2 * SimulationState.CellCount)
-            DaltaBex.Solver.AnalysisLog.d(StringTable.a(24514) & CStr(stage))
+            DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseTextChanged(StringTable.a(24514) & CStr(stage))
             ' ReDim without Preserve clears every LocalName, so numbers from the previous stage
             ' cannot carry into this one.
             ReDim ModelData.NodeNums(SimulationState.CellCount)
@@ -185,23 +185,23 @@ Module FiniteElementModule
                 Next
             Next
 
-            DaltaBex.Solver.AnalysisLog.b(3)
-            DaltaBex.Solver.AnalysisLog.d(StringTable.a(24479))
-            DaltaBex.Solver.AnalysisLog.c(1)
+            DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseMaxChanged(3)
+            DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseTextChanged(StringTable.a(24479))
+            DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseValChanged(1)
             halfBand = bandwidth + 1
             MatrixSolvers.ApplyGivensRotations(stiffness, diagonal, modeVector, equationCount, halfBand)
             ' The flag is set to 1 before the call and must be cleared by the solver on success.
             errorFlag = 1
-            DaltaBex.Solver.AnalysisLog.c(2)
+            DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseValChanged(2)
             MatrixSolvers.TridiagonalEigenvalues(diagonal, modeVector, tolerance, errorFlag, equationCount, ResultBuffers.Weight)
             ' This Exit For leaves the stage loop itself, so this stage and every later stage get
             ' no mode shapes, periods or forces.
             If errorFlag = 1 Then Exit For
 
-            DaltaBex.Solver.AnalysisLog.b(modeCount)
+            DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseMaxChanged(modeCount)
             For idx = 1 To modeCount
-                DaltaBex.Solver.AnalysisLog.c(idx)
-                DaltaBex.Solver.AnalysisLog.d(StringTable.a(24455) & CStr(idx))
+                DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseValChanged(idx)
+                DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseTextChanged(StringTable.a(24455) & CStr(idx))
                 ' shifted is rebuilt from skyline for every mode because the factor and solve
                 ' steps change shifted in place. skyline must stay untouched across modes.
                 For jdx = 1 To columnHeights(equationCount)
@@ -604,7 +604,7 @@ Module FiniteElementModule
         Next
 
         For element = 1 To elementCount
-            DaltaBex.Solver.AnalysisLog.c(1)
+            DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseValChanged(1)
             For node = 1 To nodesPerElement
                 coordinates(node, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).Nodes(node)).x
                 coordinates(node, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).Nodes(node)).Y
@@ -655,7 +655,7 @@ Module FiniteElementModule
                 boltIndex += 1
                 Select Case SimulationState.[Variant]
                     Case 1
-                        BoltSegmentSolver.AssembleFrameElement(boltStiffness, element)
+                        ElementGeometry.ComputeProperties(boltStiffness, element)
                         Select Case massType
                             Case 1
                                 AssembleStiffness(stiffness, boltStiffness, boltConnectivity, boltIndex)
@@ -671,7 +671,7 @@ Module FiniteElementModule
                                 AssembleSymmetric(stiffness, boltStiffness, boltConnectivity, boltIndex)
                         End Select
                     Case 3
-                        BoltSegmentSolver.AssembleFrameElement(boltStiffness, element)
+                        ElementGeometry.ComputeProperties(boltStiffness, element)
                         Select Case massType
                             Case 1
                                 AssembleStiffness(stiffness, boltStiffness, boltConnectivity, boltIndex)

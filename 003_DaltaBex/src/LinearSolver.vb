@@ -74,11 +74,11 @@ Module LinearSolver
         Dim C As Double
 
         'Ricerca del vettore y tale che Ly=b.
-        Call ElementWorkspace.i(n)
-        Call ElementWorkspace.h(0)
+        Call FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(n)
+        Call FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
         b(1) = b(1) / A(1)
         For i = 2 To n
-            Call ElementWorkspace.j(i)
+            Call FrmAnalysisEventManager.RaiseProgressBar3ValChanged(i)
             '
             'Calcolo dell'elemento (i,1).
             js = ij(i) - i

@@ -23,12 +23,12 @@ Friend Module MatrixSolvers
         ' is S(k,2)/S(k,1).
         Dim nBand As Integer = m
         Dim nLast As Integer = nEq - 1
-        DaltaBex.Solver.ElementWorkspace.f(nLast)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2MaxChanged(nLast)
         Dim k, row, col, j, src, i As Integer
         Dim factor As Double
 
         For k = 1 To nLast
-            DaltaBex.Solver.ElementWorkspace.g(k)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(k)
             row = k + 1
             For col = 2 To nBand
                 factor = S(k, col) / S(k, 1)
@@ -49,10 +49,10 @@ Friend Module MatrixSolvers
         Next k
 
         'processo di sostituzione all'indietro
-        DaltaBex.Solver.ElementWorkspace.h(0)
-        DaltaBex.Solver.ElementWorkspace.i(nEq)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(nEq)
         For k = 1 To nEq
-            DaltaBex.Solver.ElementWorkspace.j(nEq - 1)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(nEq - 1)
             src = nEq + 1
             ' row runs from nEq down to 1, so each f(row) is final before it is subtracted from
             ' the rows above.
@@ -82,10 +82,10 @@ Friend Module MatrixSolvers
         Dim j, i, k, kj, ki, first, lo As Integer
         Dim c As Double
 
-        DaltaBex.Solver.ElementWorkspace.f(n)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2MaxChanged(n)
         a(1) = Math.Sqrt(a(1))
         For j = 2 To n
-            DaltaBex.Solver.ElementWorkspace.g(j)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(j)
             kj = ja(j) - j
             first = ja(j - 1) - kj + 1
             For i = first To j
@@ -124,13 +124,13 @@ Friend Module MatrixSolvers
         Dim k, kb, kj, lm, i As Integer
         Dim c As Double
 
-        DaltaBex.Solver.ElementWorkspace.h(0)
-        DaltaBex.Solver.ElementWorkspace.i(n)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(n)
 
         'sostituzione in avanti
         b(1) = b(1) / a(1)
         For k = 2 To n
-            DaltaBex.Solver.ElementWorkspace.j(k)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(k)
             kj = ja(k) - k
             lm = ja(k - 1) - kj + 1
             c = b(k)

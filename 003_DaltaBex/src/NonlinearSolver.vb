@@ -132,9 +132,9 @@ Module NonlinearSolver
         ReDim LoadFactors(StepCount + 1)
         CurrentStage = ResultBuffers.Iteration
         If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
-            BoltSegmentSolver.InitializeShapeFunctions()
+            BoltSegmentSolver.Initialize()
         Else
-            ElementGeometry.InitializeShapeFunctions()
+            ElementGeometry.Initialize()
         End If
         For i = 1 To UBound(BoltSegmentSolver.Segments, 1)
             BoltSegmentSolver.Segments(i).Yielded = False
@@ -194,8 +194,8 @@ Module NonlinearSolver
         ReDim InternalForces(NumDofs)
         ReDim DeltaDisp(NumDofs)
         ReDim ExternalForces(NumDofs)
-        DaltaBex.Solver.FrmAnalysisEventManager.SetIterationMaximum(MaxIterations)
-        DaltaBex.Solver.FrmAnalysisEventManager.SetMinimum(0)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(MaxIterations)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
         ' ExtraLoads is allocated only when Density is nonzero.
         If SimulationState.Density <> 0 Then
             ReDim ExtraLoads(NumDofs)
@@ -226,7 +226,7 @@ Module NonlinearSolver
         Else
             LoadFactors(0) = SimulationState.Lift * 10
         End If
-        DaltaBex.Solver.FrmAnalysisEventManager.SetStepMaximum(StepCount)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar4MaxChanged(StepCount)
         ' In bracketing mode the factor advances in jumps of FactorStep until a step fails. It
         ' then bisects between the last converged factor (LowerFactor) and the failed one
         ' (UpperFactor). Starting from LowerFactor = -FactorStep and TrialFactor = 0 makes the
@@ -272,8 +272,8 @@ Module NonlinearSolver
             Else
                 LoadFactors(iStep) = LoadFactors(iStep - 1)
             End If
-            DaltaBex.Solver.FrmAnalysisEventManager.SetStepValue(iStep)
-            DaltaBex.Solver.FrmAnalysisEventManager.SetStepText(StringTable.GetString(24406) & CStr(iStep) & StringTable.GetString(24356) & CStr(Math.Round(LoadFactors(iStep), 5)))
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar4ValChanged(iStep)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel4TextChanged(StringTable.GetString(24406) & CStr(iStep) & StringTable.GetString(24356) & CStr(Math.Round(LoadFactors(iStep), 5)))
             ' Each step restarts from zero displacements and clears every member yield flag.
             FiniteElementKernels.ClearVector(Residual, NumDofs)
             FiniteElementKernels.ClearVector(DeltaDisp, NumDofs)
@@ -310,9 +310,9 @@ Module NonlinearSolver
             ' and the bracketing logic both read that value as failure.
             Do
                 Iter += 1
-                DaltaBex.Solver.FrmAnalysisEventManager.SetIterationValue(Iter)
+                DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(Iter)
                 ' The ErrorNorm shown here comes from the previous iteration.
-                DaltaBex.Solver.FrmAnalysisEventManager.SetIterationText(StringTable.GetString(24334) & CStr(Iter) & StringTable.GetString(24570) & CStr(Math.Round(ErrorNorm, 7)))
+                DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel3TextChanged(StringTable.GetString(24334) & CStr(Iter) & StringTable.GetString(24570) & CStr(Math.Round(ErrorNorm, 7)))
                 ' From iteration 2 on, the right-hand side is the residual alone. Iteration 1
                 ' keeps the full load placed in DeltaDisp above.
                 If Iter <> 1 Then
@@ -872,13 +872,13 @@ Module NonlinearSolver
                     BoltCount += 1
                     Select Case SimulationState.[Variant]
                         Case 1
-                            BoltSegmentSolver.AssembleFrameElement(BoltStiffness, iel)
+                            ElementGeometry.ComputeProperties(BoltStiffness, iel)
                             StiffnessAssembler.ScatterElementVector(StiffnessProfile, BoltStiffness, SimulationState.Matrix, ColumnHeights, 12, BoltCount)
                         Case 2
                             ElementGeometry.ComputeProperties(BoltStiffness, iel)
                             StiffnessAssembler.ScatterElementVector(StiffnessProfile, BoltStiffness, SimulationState.Matrix, ColumnHeights, 24, BoltCount)
                         Case 3
-                            BoltSegmentSolver.AssembleFrameElement(BoltStiffness, iel)
+                            ElementGeometry.ComputeProperties(BoltStiffness, iel)
                             StiffnessAssembler.ScatterElementVector(StiffnessProfile, BoltStiffness, SimulationState.Matrix, ColumnHeights, 16, BoltCount)
                         Case 4
                             ElementGeometry.ComputeProperties(BoltStiffness, iel)

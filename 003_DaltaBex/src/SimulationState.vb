@@ -298,7 +298,7 @@ Module SimulationState
             ' and Segments+1 rows.
             ReDim ModelData.TableAL(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
             ReDim ModelData.TableAB(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
-            DaltaBex.Solver.ElementWorkspace.SetStatusText(StringTable.Lookup(24543) & CStr(CInt(stageIndex)))
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel2TextChanged(StringTable.Lookup(24543) & CStr(CInt(stageIndex)))
             ' Reallocated before numbering each stage. The extra-dof count below reads LocalName
             ' from it.
             ReDim ModelData.NodeNums(CellCount)
@@ -355,8 +355,8 @@ Module SimulationState
                     ExcavationStageSolver.AccumulateStageLoads(Temperature, dofStart, dofEnd, loadVector, stageIndex)
                     StiffnessAssembler.ApplyBoundaryPenalties(Density, stiffness, dofStart, dofEnd, loadVector)
                     MatrixSolvers.ForwardEliminate(ColumnCount, dofCount, stiffness, loadVector)
-                    DaltaBex.Solver.ElementWorkspace.SetProgressMaximum(Integer.MaxValue)
-                    DaltaBex.Solver.ElementWorkspace.SetProgressValue(Integer.MaxValue)
+                    DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
+                    DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(Integer.MaxValue)
                 Case 2
                     ReDim columnHeights(dofCount)
                     StiffnessAssembler.AssembleGlobalSystem(dofPerNode, Rank, elementCount, dofCount, profile, columnHeights, loadVector, connectivity, dofStart, dofEnd, IsLocked, stageIndex, nodeValues)
@@ -373,9 +373,9 @@ Module SimulationState
                     ' All load and point-load terms must already be in profile and loadVector.
                     ' ApplyPointLoads alters both, so it has to precede factoring.
                     MatrixSolvers.FactorCholeskyBand(profile, columnHeights, dofCount)
-                    DaltaBex.Solver.ElementWorkspace.SetProgressMaximum(Integer.MaxValue)
+                    DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
                     MatrixSolvers.SolveCholeskyBand(profile, loadVector, columnHeights, dofCount)
-                    DaltaBex.Solver.ElementWorkspace.SetProgressValue(Integer.MaxValue)
+                    DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(Integer.MaxValue)
             End Select
 
             ' After the solve, loadVector is handed on as the stage result for stress recovery and
@@ -396,7 +396,7 @@ Module SimulationState
             BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes, 1), flowVector, stageIndex, loadVector, geoDisplacements)
         Next
         ' Clears the per-stage status text once all stages finish.
-        DaltaBex.Solver.ElementWorkspace.SetStatusText("")
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel2TextChanged("")
     End Sub
 
 End Module

@@ -63,9 +63,9 @@ Module StiffnessAssembler
             Next
         Next
 
-        Call ElementWorkspace.b(NumElements)
+        Call FrmAnalysisEventManager.RaiseProgressBar1MaxChanged(NumElements)
         For NumCombination = 1 To NumElements
-            Call ElementWorkspace.c(NumCombination)
+            Call FrmAnalysisEventManager.RaiseProgressBar1ValChanged(NumCombination)
 
             'Lettura delle coordinate del 1°elemento e posizionamento della "maschera" di assemblaggio della K (KP,NCOM) all'interno della K (KT,N)
             'la maschera fornisce la diposizione spaziale dei nodi nella singola piastra
@@ -483,9 +483,9 @@ Module StiffnessAssembler
             KT(i) = 0
         Next i
 
-        Call ElementWorkspace.b(NumElements)
+        Call FrmAnalysisEventManager.RaiseProgressBar1MaxChanged(NumElements)
         For j = 1 To NumElements
-            Call ElementWorkspace.c(j)
+            Call FrmAnalysisEventManager.RaiseProgressBar1ValChanged(j)
 
             For i = 1 To nNodes
                 ' Connectivity comes from the local element, and coordinates from the global
@@ -572,17 +572,17 @@ Module StiffnessAssembler
             For j = 1 To UBound(ModelData.BoltElementTypes)
                 If ModelData.BoltElementTypes(j).ModelType = "PL" And ModelData.BoltElementTypes(j).Stage <= CurrentStage Then
                     NumPiastreAttive += 1
-                    ' Variants 1 and 3 build T with AssembleFrameElement, and variants 2 and 4
-                    ' with ElementGeometry.ComputeProperties. T is reused from plate to plate.
+                    ' Every variant builds T with ElementGeometry.ComputeProperties. T is reused from
+                    ' plate to plate.
                     Select Case SimulationState.Variant
                         Case 1
-                            Call BoltSegmentSolver.AssembleFrameElement(T, j)
+                            Call ElementGeometry.ComputeProperties(T, j)
                             Call ScatterElementVector(KT, T, SimulationState.Matrix, MaxA, 12, NumPiastreAttive)
                         Case 2
                             Call ElementGeometry.ComputeProperties(T, j)
                             Call ScatterElementVector(KT, T, SimulationState.Matrix, MaxA, 24, NumPiastreAttive)
                         Case 3
-                            Call BoltSegmentSolver.AssembleFrameElement(T, j)
+                            Call ElementGeometry.ComputeProperties(T, j)
                             Call ScatterElementVector(KT, T, SimulationState.Matrix, MaxA, 16, NumPiastreAttive)
                         Case 4
                             Call ElementGeometry.ComputeProperties(T, j)

@@ -107,7 +107,7 @@ Module StressRecovery
         ReDim KMat(DofPerElement, DofPerElement)
 
         'initialize the old stresses to zero
-        DaltaBex.Solver.ElementWorkspace.InitializeStresses(NumberOfModelElements)
+        DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar1MaxChanged(NumberOfModelElements)
 
         UO = 0
         VO = 0
@@ -222,7 +222,7 @@ Module StressRecovery
             End Select
 
             'start counter
-            DaltaBex.Solver.ElementWorkspace.StartCounter(ElmntNo)
+            DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar1ValChanged(ElmntNo)
 
             'assign the value for U associated with each degree of freedom
             For I = 1 To DofPerElement

@@ -609,11 +609,10 @@ Module StructuralSolver
         For elementIndex = 1 To UBound(ModelData.BoltElementTypes)
             If ModelData.BoltElementTypes(elementIndex).ModelType = StringTable.a(22963) And ModelData.BoltElementTypes(elementIndex).Stage <= stage Then
                 boltIndex += 1
-                ' Variants 1 and 3 build bolt stiffness with AssembleFrameElement; variants 2 and
-                ' 4 use ElementGeometry.ComputeProperties.
+                ' Every variant builds bolt stiffness with ElementGeometry.ComputeProperties.
                 Select Case SimulationState.[Variant]
                     Case 1
-                        BoltSegmentSolver.AssembleFrameElement(boltStiffness, elementIndex)
+                        ElementGeometry.ComputeProperties(boltStiffness, elementIndex)
                         Select Case storageMode
                             Case 1
                                 FiniteElementModule.AssembleStiffness(stiffness, boltStiffness, boltDofs, boltIndex)
@@ -629,7 +628,7 @@ Module StructuralSolver
                                 FiniteElementModule.AssembleSymmetric(stiffness, boltStiffness, boltDofs, boltIndex)
                         End Select
                     Case 3
-                        BoltSegmentSolver.AssembleFrameElement(boltStiffness, elementIndex)
+                        ElementGeometry.ComputeProperties(boltStiffness, elementIndex)
                         Select Case storageMode
                             Case 1
                                 FiniteElementModule.AssembleStiffness(stiffness, boltStiffness, boltDofs, boltIndex)
@@ -1169,9 +1168,9 @@ Module StructuralSolver
             End If
         Next
 
-        ' With Offset 2, every prescribed-acceleration node gets addedMass on its x diagonal,
-        ' whatever its stage range. The matching force is written by ComputePlasticStress.
-        If SimulationState.Offset = 2 Then
+        ' With ground-motion input Cursor 2, every prescribed-acceleration node gets addedMass on
+        ' its x diagonal, whatever its stage range. The matching force is written by ComputePlasticStress.
+        If SimulationState.Cursor = 2 Then
             For index = 1 To UBound(ModelData.PrescribedAccelerations)
                 nodeName = ModelData.PrescribedAccelerations(index).Name
                 mass(diagonalIndex(dofX(ModelData.NodeNums(nodeName).LocalName))) = mass(diagonalIndex(dofX(ModelData.NodeNums(nodeName).LocalName))) + addedMass
@@ -1303,13 +1302,13 @@ Module StructuralSolver
                 If ModelData.PrescribedAccelerations(index).StageStart <= stage And ModelData.PrescribedAccelerations(index).StageEnd >= stage Then
                     nodeName = ModelData.PrescribedAccelerations(index).Name
                     record = StrainHistory(recordIndex)
-                    ' Offset 2 pairs with the added mass placed by ComputeTributaryLoads: the
+                    ' Cursor 2 pairs with the added mass placed by ComputeTributaryLoads: the
                     ' force is factor times the negated record sample. If factor equals that added
                     ' mass, the node's acceleration follows the record. Both branches assign
                     ' rather than add, so any other load already on that x equation is replaced.
-                    If SimulationState.Offset = 2 Then
+                    If SimulationState.Cursor = 2 Then
                         loads(dofX(ModelData.NodeNums(nodeName).LocalName)) = factor * -record(stepIndex)
-                    ElseIf SimulationState.Offset = 1 Then
+                    ElseIf SimulationState.Cursor = 1 Then
                         loads(dofX(ModelData.NodeNums(nodeName).LocalName)) = 0
                         ' The integral is redone from the first sample on every call, so the cost
                         ' of each call grows with stepIndex.

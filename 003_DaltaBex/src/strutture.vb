@@ -8,8 +8,8 @@ Public Module Strutture
 
 #Region "INPUT DATA STRUCTURES"
     Public Structure Node_Type
-        Dim XCoordinate As Double
-        Dim YCoordinate As Double
+        Dim x As Double
+        Dim Y As Double
         Dim Name As Integer
     End Structure
 
@@ -88,8 +88,8 @@ Public Module Strutture
 
 #Region "INERTS"
     Public Structure PrescribedDisplacements_Type
-        Dim XDirection As String
-        Dim YDirection As String
+        Dim x As String
+        Dim Y As String
         Dim Name As Integer
         ''' <summary>
         ''' Under Option Strict On, assigning an Integer stage counter to these Short fields needs
@@ -99,8 +99,8 @@ Public Module Strutture
         Dim StageEnd As Short
     End Structure
     Public Structure PrescribedAccelerations_Type
-        Dim XDirection As String
-        Dim YDirection As String
+        Dim x As String
+        Dim Y As String
         Dim Name As Integer
         Dim StageStart As Short
         Dim StageEnd As Short
@@ -124,16 +124,16 @@ Public Module Strutture
 
 #Region "LOADS"
     Public Structure Loads_Type
-        Dim XCoordinate As Double
-        Dim YCoordinate As Double
+        Dim x As Double
+        Dim Y As Double
         Dim Name As Integer
         Dim StageStart As Short
         Dim StageEnd As Short
     End Structure
 
     Public Structure Distributed_Loads_Type
-        Dim StartLoad As Double
-        Dim EndLoad As Double
+        Dim q1 As Double
+        Dim q2 As Double
         Dim NODE1 As Integer
         Dim NODE2 As Integer
         Dim Name As Integer
@@ -174,8 +174,8 @@ Public Module Strutture
 
 #Region "BOUNDARY"
     Public Structure Springs_Type
-        Dim XCoordinate As Double
-        Dim YCoordinate As Double
+        Dim x As Double
+        Dim Y As Double
         Dim Name As Integer
         Dim StageStart As Short
         Dim StageEnd As Short
@@ -190,8 +190,8 @@ Public Module Strutture
     End Structure
 
     Public Structure GWT_Type
-        Dim XCoordinate As Double
-        Dim YCoordinate As Double
+        Dim x As Double
+        Dim Y As Double
         Dim Name As Integer
         Dim StageStart As Short
         Dim StageEnd As Short
@@ -206,8 +206,8 @@ Public Module Strutture
     End Structure
 
     Public Structure AbsorbentBoundary_Type
-        Dim XDirection As String
-        Dim YDirection As String
+        Dim x As String
+        Dim Y As String
         Dim Name As Integer
         Dim TributaryLength As Double
         Dim StageStart As Short
@@ -252,8 +252,8 @@ Public Module Strutture
     Public Structure NodeLiner_Type
         Dim LocalNode As Integer
         Dim GlobalNode As Integer
-        Dim XCoordinate As Double
-        Dim YCoordinate As Double
+        Dim x As Double
+        Dim Y As Double
     End Structure
     Public Structure Geosynthetic_Element_Type
         ''' <summary>
@@ -276,8 +276,8 @@ Public Module Strutture
         Dim MaterialType As Short
         Dim Name As Integer
         Dim ModelType As String
-        <VBFixedArray(2)> Dim XCoordinates() As Double
-        <VBFixedArray(2)> Dim YCoordinates() As Double
+        <VBFixedArray(2)> Dim x() As Double
+        <VBFixedArray(2)> Dim Y() As Double
         Dim Stage As Short
         Dim Behaviour As String
         Dim Yielded As Boolean
@@ -287,8 +287,8 @@ Public Module Strutture
         ''' </summary>
         Public Sub Initialize()
             ReDim PlaneElement(2)
-            ReDim XCoordinates(2)
-            ReDim YCoordinates(2)
+            ReDim x(2)
+            ReDim Y(2)
         End Sub
     End Structure
 

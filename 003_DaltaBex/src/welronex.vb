@@ -409,6 +409,14 @@ End Module
 
 Module ElementGeometry
     ''' <summary>
+    ''' Bolt segments for quadrilateral hosts: the same cut as BoltSegmentSolver.Initialize, over
+    ''' the four corner nodes.
+    ''' </summary>
+    Public Sub Initialize()
+        BoltSegmentSolver.Initialize(4)
+    End Sub
+
+    ''' <summary>
     ''' Builds the bolt truss stiffness from EA, length and the same Atan angle, then passes it with
     ''' the end coordinates to BuildShapeFunctions, which fills matrix.
     ''' </summary>
