@@ -265,15 +265,9 @@ Partial Friend Class Triangulator
                     Return
                 End If
                 For m = 0 To count - 1
-                    ' Entry m stands at input node `node`; its edge is input edge `edge`, run
-                    ' backwards when the curve is reversed.
-                    If reverse Then
-                        node = (count - m) Mod count
-                        edge = (count - m - 1) Mod count
-                    Else
-                        node = m
-                        edge = m
-                    End If
+                    ' Entry m stands at input node m, or at node count - m when the curve is
+                    ' reversed; its edge is then input edge count - m - 1 run backwards.
+                    node = If(reverse, (count - m) Mod count, m)
                     edges(1, vertexCount + 1 + m) = Math.Abs(curveNodes(first + node))
                     edges(2, vertexCount + 1 + m) = polygon
                     edges(3, vertexCount + 1 + m) = If(m = count - 1, vertexCount + 1, vertexCount + 2 + m)
@@ -502,15 +496,15 @@ Partial Friend Class Triangulator
                     ResultCode = 4
                     Return
                 ElseIf crossed And side = -1 Then
-                    ' The crossing is kept when that does not overwrite the next vertex.
-                    Scale = crossX
-                    TargetY = crossY
-                    If OutputIndex + 1 < nextIndex Then
-                        OutputIndex = OutputIndex + 1
-                        x(OutputIndex + xOff) = crossX
-                        y(OutputIndex + yOff) = crossY
-                        nabor(OutputIndex + naborOff) = -nextIndex
-                    End If
+                    ' The crossing is pushed and may overwrite the next vertex, so that vertex, where
+                    ' the scan goes on, is kept in Scale/TargetY.
+                    Scale = x(nextIndex + xOff)
+                    TargetY = y(nextIndex + yOff)
+                    OutputIndex = OutputIndex + 1
+                    x(OutputIndex + xOff) = crossX
+                    y(OutputIndex + yOff) = crossY
+                    nabor(OutputIndex + naborOff) = -nextIndex
+                    CurrentIndex = nextIndex
                     ResultCode = 4
                     Return
                 End If
@@ -532,14 +526,20 @@ Partial Friend Class Triangulator
     ''' whole stack popped the vertex lies behind vertex 0 and the scan behind the top (3) follows.
     ''' </summary>
     Public Sub VisibleRight(ByRef x As Double(), xOff As Integer, ByRef y As Double(), yOff As Integer, ByRef nabor As Integer(), naborOff As Integer)
-        Dim j, edgeIndex, turn, keep As Integer
+        Dim j, edgeIndex, keep As Integer
         Dim px, py, cx, cy, xA, yA, xB, yB, ux, uy, t, denom As Double
-        Dim crossed, onStack As Boolean
+        Dim crossed, onStack, goLeft, behind As Boolean
         Do
             cx = x(CurrentIndex + xOff)
             cy = y(CurrentIndex + yOff)
             px = x(CurrentIndex - 1 + xOff)
             py = y(CurrentIndex - 1 + yOff)
+            ' A crossing pushed by the left step over the vertex before this one: that vertex is
+            ' in Scale/TargetY.
+            If OutputIndex = CurrentIndex - 1 AndAlso nabor(OutputIndex + naborOff) < 0 Then
+                px = Scale
+                py = TargetY
+            End If
             j = OutputIndex
             Do
                 If j = 0 Then
@@ -599,10 +599,15 @@ Partial Friend Class Triangulator
                 End If
                 Return
             End If
-            ' The vertex is visible. Decide the next step from the edge that leaves it.
-            turn = 1
-            If CurrentIndex < EdgeCount Then
-                turn = NextSweepStep(x(CurrentIndex + 1 + xOff), y(CurrentIndex + 1 + yOff), px, py, cx, cy)
+            ' c is in front. If the boundary turns counterclockwise at c it faces the eye again and
+            ' the left step follows, unless it turns behind the edge p-c, which faces away from
+            ' the eye: then c stays off the stack and the scan of the pocket between c and the
+            ' stack top follows (5), with p in Scale/TargetY. Otherwise this step goes on.
+            goLeft = CurrentIndex = EdgeCount
+            behind = False
+            If Not goLeft Then
+                goLeft = ComputeEdgeFlag(x(CurrentIndex + 1 + xOff), y(CurrentIndex + 1 + yOff), Fraction, PivotY, cx, cy, 0.0) = -1
+                behind = goLeft AndAlso ComputeEdgeFlag(x(CurrentIndex + 1 + xOff), y(CurrentIndex + 1 + yOff), px, py, cx, cy, 0.0) = -1
             End If
             OutputIndex = keep
             If Not onStack Then
@@ -617,19 +622,22 @@ Partial Friend Class Triangulator
                 y(OutputIndex + yOff) = uy
                 nabor(OutputIndex + naborOff) = -Math.Abs(edgeIndex)
             End If
+            If behind Then
+                Scale = px
+                TargetY = py
+                CurrentIndex = CurrentIndex + 1
+                ResultCode = 5
+                Return
+            End If
             OutputIndex = OutputIndex + 1
             x(OutputIndex + xOff) = cx
             y(OutputIndex + yOff) = cy
             nabor(OutputIndex + naborOff) = CurrentIndex
-            If turn = 1 Then
+            If goLeft Then
                 ResultCode = 1
                 Return
             End If
             CurrentIndex = CurrentIndex + 1
-            If turn = 3 Then
-                ResultCode = 3
-                Return
-            End If
         Loop
     End Sub
 

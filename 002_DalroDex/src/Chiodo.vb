@@ -19,9 +19,9 @@ Public Class Chiodo
     Public ReadOnly Property Comportamento As Comportamenti
 
     ''' <summary>
-    ''' The single stage is exposed through IConFaseSingola.FaseInizio.
+    ''' The single stage is exposed through IConFaseSingola.IDStage.
     ''' </summary>
-    Public Property IDStage As Integer Implements IConFaseSingola.FaseInizio
+    Public Property IDStage As Integer Implements IConFaseSingola.IDStage
 
     Public Sub New(iDElementA As Integer, pointA As PointF, iDElementB As Integer, pointB As PointF, idMaterial As Integer, modello As Modelli, comportamento As Comportamenti, stage As Integer)
         _IDElementA = iDElementA

@@ -17,6 +17,12 @@ Public Class ClosableTabControl
     Public Property NewPagesAutoSelection As Boolean
     Public Property Fixed As Integer
 
+    ''' <summary>Values for Fixed: how many leading tabs have no close box.</summary>
+    Public Enum FixTabs
+        None
+        SingleLine
+    End Enum
+
     Public Sub New()
         MyBase.New()
         Me.CloseButtonGap = 2

@@ -27,9 +27,11 @@ Public Class CustomStreamReader
         MyBase.New(path, detectEncodingFromByteOrderMarks)
     End Sub
 
+#If NETCOREAPP Then
     Public Sub New(path As String, options As IO.FileStreamOptions)
         MyBase.New(path, options)
     End Sub
+#End If
 
     Public Sub New(path As String, encoding As Encoding)
         MyBase.New(path, encoding)
@@ -51,9 +53,11 @@ Public Class CustomStreamReader
         MyBase.New(path, encoding, detectEncodingFromByteOrderMarks, bufferSize)
     End Sub
 
+#If NETCOREAPP Then
     Public Sub New(path As String, encoding As Encoding, detectEncodingFromByteOrderMarks As Boolean, options As IO.FileStreamOptions)
         MyBase.New(path, encoding, detectEncodingFromByteOrderMarks, options)
     End Sub
+#End If
 
     ''' <summary>
     ''' A Nothing encoding and a bufferSize of -1 are passed through, so the base reader applies its

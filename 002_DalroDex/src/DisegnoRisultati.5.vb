@@ -37,10 +37,10 @@ Partial Public Class DisegnoRisultati
         ' on. NoReg collects the matching stage's region numbers from index 1, growing by one per
         ' match.
         For JJ = 1 To UBound(G_StageConstruction)
-            If testo = LR.sf(12861) & JJ Then
+            If testo = df.sf(12861) & JJ Then
                 l = 0
                 For i2 = 1 To NoRegions
-                    If G_StageConstruction(JJ).Region(i2) = LR.sf(12845) Then
+                    If G_StageConstruction(JJ).Region(i2) = df.sf(12845) Then
                         l = l + 1
                         ReDim Preserve NoReg(l)
                         NoReg(l) = i2
@@ -143,7 +143,7 @@ Partial Public Class DisegnoRisultati
             ' If testo matches no stage name, Phase stays 0.
             For JJ = 1 To UBound(G_StageConstruction)
                 Select Case testo
-                    Case LR.sf(12861) & JJ
+                    Case df.sf(12861) & JJ
                         Phase = JJ
                         Exit For
                     Case Else
@@ -155,8 +155,8 @@ Partial Public Class DisegnoRisultati
         ' Grid 1 has two columns per stage and grid 2 has seven. For stage 3 in grid 1, Qualecol =
         ' 4, so ux and uy are read from columns 5 and 6. For stage 2 in grid 2, Qualecol = 7, so
         ' they come from columns 12 and 13.
-        If Parameter = LR.sf(13017) Then Qualecol = 2 * Phase - 2
-        If Parameter = LR.sf(13044) Then Qualecol = 7 * Phase - 7
+        If Parameter = df.sf(13017) Then Qualecol = 2 * Phase - 2
+        If Parameter = df.sf(13044) Then Qualecol = 7 * Phase - 7
         Dim ValMax As Double
         MaxDisplacements(ValMax, Phase, Parameter)
         'FINE PROCEDURA DEI PUNTI MASSIMI'-----------------------------------------
@@ -172,14 +172,14 @@ Partial Public Class DisegnoRisultati
             X = G_Nodes(nnn).X       'X
             Y = G_Nodes(nnn).Y      'Y
             Z1 = 0
-            If Parameter = LR.sf(13017) Then 'Displacements at points
+            If Parameter = df.sf(13017) Then 'Displacements at points
                 ' Rows are offset by one, so node n is read from row n + 1. Grid 1 values are
                 ' scaled by 0.01 here and scaled back by 100 before the colour scale is drawn.
                 a = ValR(frm_Displacements_VSFlexGrid1(nnn + 1, 1 + Qualecol)) * 0.01
                 b = ValR(frm_Displacements_VSFlexGrid1(nnn + 1, 2 + Qualecol)) * 0.01
             End If
 
-            If Parameter = LR.sf(13044) Then 'Displacements at points
+            If Parameter = df.sf(13044) Then 'Displacements at points
                 a = ValR(frm_Displacements_VSFlexGrid2(nnn + 1, 5 + Qualecol))
                 b = ValR(frm_Displacements_VSFlexGrid2(nnn + 1, 6 + Qualecol))
             End If
@@ -312,7 +312,7 @@ Partial Public Class DisegnoRisultati
         Next nnn
         'FINE PROCEDURA CALCOLO E PER COLORARE I TRIANGOLI
         '--------------------------------------------------------------------------------
-        If (Parameter = LR.sf(13017)) Then  'Displacements at points
+        If (Parameter = df.sf(13017)) Then  'Displacements at points
             ' This undoes the 0.01 applied to grid 1 values, so the legend shows the grid's own
             ' units.
             Zmax *= 100
@@ -340,10 +340,10 @@ Partial Public Class DisegnoRisultati
         Dim uxrx As Double
         Dim uyry As Double
         Dim Qualecol As Short
-        If Parameter = LR.sf(14063) Then Qualecol = 2 * Stage - 2
-        If Parameter = LR.sf(13966) Then Qualecol = 7 * Stage - 7
+        If Parameter = df.sf(14063) Then Qualecol = 2 * Stage - 2
+        If Parameter = df.sf(13966) Then Qualecol = 7 * Stage - 7
         On Error Resume Next
-        If Parameter = LR.sf(14063) Then 'Displacements at points
+        If Parameter = df.sf(14063) Then 'Displacements at points
 
             For i = 1 To NrNoduri
 
@@ -361,7 +361,7 @@ Partial Public Class DisegnoRisultati
 
         End If
 
-        If Parameter = LR.sf(13966) Then 'Displacements at points
+        If Parameter = df.sf(13966) Then 'Displacements at points
 
 
             For i = 1 To NrNoduri

@@ -174,7 +174,7 @@ Partial Public Class DisegnoRisultati
 
         Dim Msg As String
 
-        If (opzDis.PlotResult_Tipologia = OpzioniDisegno.PlotResult_Tipologie.Isolinee) Then
+        If (opzDis.PlotResult_Tipologia = OpzioniDisegnoLavagna.PlotResult_Tipologie.Isolinee) Then
 
             If Not opzDis.PlotResult_ZeroLevelValue Then
                 ' Moves the lowest and highest levels inward by a tiny fraction of the step, so
@@ -193,7 +193,7 @@ Partial Public Class DisegnoRisultati
 
             End If
 
-        ElseIf (opzDis.PlotResult_Tipologia = OpzioniDisegno.PlotResult_Tipologie.Curve_Riempimento) Then
+        ElseIf (opzDis.PlotResult_Tipologia = OpzioniDisegnoLavagna.PlotResult_Tipologie.Contorno) Then
 
 
             DELLIV_Solid(ZD, ZLin, FactorScalaR, Msg, opzDis.PlotResult_DisegnaTriangoli, opzDis.PlotResult_DisegnaPerimetro, fSTOP:=False)

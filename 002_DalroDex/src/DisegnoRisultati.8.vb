@@ -3,7 +3,6 @@ Imports System.Math
 Imports Dormeto.DirectCad.NET8
 
 Partial Public Class DisegnoRisultati
-    Private Const FactorScalaR As Single = 1000.0
 
 
     Private Structure zLbl_Type
@@ -86,7 +85,7 @@ Partial Public Class DisegnoRisultati
     ''' <summary>
     ''' Draw Polygon
     ''' </summary>
-    Public Function VDDrawPolygon(ByRef Vd As Dormeto.xDirectCad.DormeToCad.DirectCAD, ByRef arr() As Object, ByRef color As Integer, ByRef fill As Short, Optional ByRef LineWeight As Object = Nothing, Optional ByRef DrawEdges As Boolean = True) As Dormeto.xDirectCad.DormeToCad.Objects.GCadPoligon
+    Public Function VDDrawPolygon(ByRef Vd As Geostru.xDirectCad.GeoStruCad.DirectCAD, ByRef arr() As Object, ByRef color As Integer, ByRef fill As Short, Optional ByRef LineWeight As Object = Nothing, Optional ByRef DrawEdges As Boolean = True) As Geostru.xDirectCad.GeoStruCad.Objects.GCadPoligon
         Dim PolX() As Double, PolY() As Double
 
         ReDim PolX(arr.Length - 1)
@@ -97,7 +96,7 @@ Partial Public Class DisegnoRisultati
             PolY(i) = arr(i)(1)
         Next
 
-        Dim Tpoly As Dormeto.xDirectCad.DormeToCad.Objects.GCadPoligon = Vd.dwPolyGon(PolX, PolY, PolX.Length(), System.Drawing.Color.Black, ColorTranslator.FromOle(color), "")
+        Dim Tpoly As Geostru.xDirectCad.GeoStruCad.Objects.GCadPoligon = Vd.dwPolyGon(PolX, PolY, PolX.Length(), System.Drawing.Color.Black, ColorTranslator.FromOle(color), "")
         ' Only fill values -1 and 7 close the shape as a polyline.
         If fill = -1 Then
             Tpoly.IsPolyLine = True
@@ -116,8 +115,8 @@ Partial Public Class DisegnoRisultati
 
     End Function
 
-    Public Function VDDrawLine(ByRef Vd As Dormeto.xDirectCad.DormeToCad.DirectCAD, ByRef X1 As Double, ByRef Y1 As Double, ByRef x2 As Double, ByRef y2 As Double, color As Color) As Dormeto.xDirectCad.DormeToCad.Objects.GCadLine
-        Dim Tline As Dormeto.xDirectCad.DormeToCad.Objects.GCadLine = Vd.dwLine(X1, Y1, x2, y2, color, System.Drawing.Drawing2D.DashStyle.Solid)
+    Public Function VDDrawLine(ByRef Vd As Geostru.xDirectCad.GeoStruCad.DirectCAD, ByRef X1 As Double, ByRef Y1 As Double, ByRef x2 As Double, ByRef y2 As Double, color As Color) As Geostru.xDirectCad.GeoStruCad.Objects.GCadLine
+        Dim Tline As Geostru.xDirectCad.GeoStruCad.Objects.GCadLine = Vd.dwLine(X1, Y1, x2, y2, color, System.Drawing.Drawing2D.DashStyle.Solid)
         Return Tline
     End Function
 
@@ -164,9 +163,9 @@ Partial Public Class DisegnoRisultati
                 icc = 0
                 For IR = 0 To 4
                     For IV = 0 To 255
-                        Icog = Switch(IR = 0, 255 - IV, IR = 1, 0, IR = 2, 0, IR = 3, IV, IR = 4, 255)
-                        Ig = Switch(IR = 0, 0, IR = 1, IV, IR = 2, 255, IR = 3, 255, IR = 4, 255 - IV)
-                        IB = Switch(IR = 0, 255, IR = 1, 255, IR = 2, 255 - IV, IR = 3, 0, IR = 4, 0)
+                        Icog = Interaction.Switch(IR = 0, 255 - IV, IR = 1, 0, IR = 2, 0, IR = 3, IV, IR = 4, 255)
+                        Ig = Interaction.Switch(IR = 0, 0, IR = 1, IV, IR = 2, 255, IR = 3, 255, IR = 4, 255 - IV)
+                        IB = Interaction.Switch(IR = 0, 255, IR = 1, 255, IR = 2, 255 - IV, IR = 3, 0, IR = 4, 0)
                         CTab(icc) = RGB(Icog, Ig, IB)
                         icc += 1
                     Next IV
@@ -178,9 +177,9 @@ Partial Public Class DisegnoRisultati
                 ' blue, cyan, green, yellow, red, black.
                 For IR = 0 To 6
                     For IV = 0 To 255
-                        Icog = Switch(IR = 0, 255, IR = 1, 255 - IV, IR = 2, 0, IR = 3, 0, IR = 4, IV, IR = 5, 255, IR = 6, 255 - IV)
-                        Ig = Switch(IR = 0, 255 - IV, IR = 1, 0, IR = 2, IV, IR = 3, 255, IR = 4, 255, IR = 5, 255 - IV, IR = 6, 0)
-                        IB = Switch(IR = 0, 255, IR = 1, 255, IR = 2, 255, IR = 3, 255 - IV, IR = 4, 0, IR = 5, 0, IR = 6, 0)
+                        Icog = Interaction.Switch(IR = 0, 255, IR = 1, 255 - IV, IR = 2, 0, IR = 3, 0, IR = 4, IV, IR = 5, 255, IR = 6, 255 - IV)
+                        Ig = Interaction.Switch(IR = 0, 255 - IV, IR = 1, 0, IR = 2, IV, IR = 3, 255, IR = 4, 255, IR = 5, 255 - IV, IR = 6, 0)
+                        IB = Interaction.Switch(IR = 0, 255, IR = 1, 255, IR = 2, 255, IR = 3, 255 - IV, IR = 4, 0, IR = 5, 0, IR = 6, 0)
                         CTab(icc) = RGB(Icog, Ig, IB)
                         icc += 1
                     Next IV

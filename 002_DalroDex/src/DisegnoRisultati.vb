@@ -14,7 +14,6 @@ Partial Public Class DisegnoRisultati
     Const RotireZ As Single = 0
     Const AlfaOblic As Single = Math.PI / 2
     Const RazaOblic As Single = 1 / 2
-    Const FactorScalaR As Single = 1000
 #End Region
 
 #Region "Variabili"
@@ -71,7 +70,7 @@ Partial Public Class DisegnoRisultati
 #End Region
 
 #Region "costruttore e metodi pubblici"
-    Private Function opzDis() As OpzioniDisegno
+    Private Function opzDis() As OpzioniDisegnoLavagna
         Return Module_Dati.opzioniDisegno
     End Function
 

@@ -25,7 +25,7 @@ Public Class Form_AnalisiConFalda
 
     Private Sub DataToGUI()
 
-        With settaggi_FormAnalisiConFalda
+        With Module_Dati.settaggi_FormAnalisiConFalda
             RB_AnalisiFlussoStazionario.Checked = (.Tipologia = Settaggi_FormAnalisiConFalda.Tipologie.FlussoStazionario)
             RB_GWT.Checked = (.Tipologia = Settaggi_FormAnalisiConFalda.Tipologie.GWT)
             TB_PesoUniVolume.Text = .PesoUnitVolumeFluido
@@ -41,7 +41,7 @@ Public Class Form_AnalisiConFalda
 
     Private Sub GuiToData()
 
-        With settaggi_FormAnalisiConFalda
+        With Module_Dati.settaggi_FormAnalisiConFalda
             ' Any choice other than steady flow is stored as GWT. Likewise, any choice other than
             ' free surface seepage is stored as SoloFalda.
             If RB_AnalisiFlussoStazionario.Checked Then
@@ -122,7 +122,7 @@ Public Class Form_AnalisiConFalda
             Return
         End If
 
-        If Not MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
+        If MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
             GuiToData()
             Calcola()
         End If

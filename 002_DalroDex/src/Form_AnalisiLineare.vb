@@ -105,7 +105,7 @@ Imports DaltaBex
 
 	Private Sub DataToGUI()
 		Dim sa As Settaggi_FormAnalisiLineare
-		sa = settaggi_FormAnalisiLineare
+		sa = Module_Dati.settaggi_FormAnalisiLineare
 
 		With sa
 			RB_TensionePiana.Checked = (.StatoElemento = Settaggi_FormAnalisiLineare.StatiElemento.TensionePiana)
@@ -147,7 +147,7 @@ Imports DaltaBex
 	Private Sub GuiToData()
 		Dim sa As Settaggi_FormAnalisiLineare
 
-		sa = settaggi_FormAnalisiLineare
+		sa = Module_Dati.settaggi_FormAnalisiLineare
 
 		With sa
 			If RB_TensionePiana.Checked Then
@@ -202,8 +202,8 @@ Imports DaltaBex
 				backup_frm_Displacements_VSFlexGrid2 = risultati.RisultatiCore.Frm_Displacements_VSFlexGrid2
 			End If
 
-			' The analysis starts only when this check returns False.
-			If Not MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
+			' The analysis starts only when this check returns True.
+			If MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
 				GuiToData()
 				Calcola()
 			End If

@@ -27,7 +27,7 @@ Partial Public Class Form_AnalisiNonLineare
         Set(value As StatiAnalisi)
             _statoAnalisi = value
 
-            Dim titolo As String = Tag.Lr & df.sf(51235)
+            Dim titolo As String = Lr(Tag) & df.sf(51235)
             Select Case StatoAnalisi
                 Case StatiAnalisi.NonAvviato
                     Text = titolo & 1214.Lr
@@ -246,7 +246,7 @@ Partial Public Class Form_AnalisiNonLineare
     Private Sub DataToGui()
         Dim Temp As Settaggi_FormAnalisiNonLineare
 
-        Temp = settaggi_FormAnalisiNonLineare
+        Temp = Module_Dati.settaggi_FormAnalisiNonLineare
 
         Radio_FaseCostruzione.Checked = Temp.TipoAnalisi = Settaggi_FormAnalisiNonLineare.TipiAnalisi.FaseDiCostruzione
         Radio_AnalisiCapPortante.Checked = Temp.TipoAnalisi = Settaggi_FormAnalisiNonLineare.TipiAnalisi.AnalisiCapacitàPortante
@@ -301,7 +301,7 @@ Partial Public Class Form_AnalisiNonLineare
     End Sub
 
     Private Sub GuiToData()
-        Dim Temp As Settaggi_FormAnalisiNonLineare = settaggi_FormAnalisiNonLineare
+        Dim Temp As Settaggi_FormAnalisiNonLineare = Module_Dati.settaggi_FormAnalisiNonLineare
 
 
         ' If neither of the first two radios is checked, including when none is checked, the

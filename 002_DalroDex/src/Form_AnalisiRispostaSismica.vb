@@ -112,7 +112,7 @@ Public Class Form_AnalisiRispostaSismica
 
 
     Private Sub DataToGui()
-        With settaggi_FormAnalisiRispostaSismica
+        With Module_Dati.settaggi_FormAnalisiRispostaSismica
 
             ' The stored value must be 0 to 3, the four items added in New. Smorzamento below must
             ' be 0 or 1.
@@ -156,7 +156,7 @@ Public Class Form_AnalisiRispostaSismica
     End Sub
 
     Private Sub GuiToData()
-        With settaggi_FormAnalisiRispostaSismica
+        With Module_Dati.settaggi_FormAnalisiRispostaSismica
 
             .TipoAnalisi = CB_TipoAnalisi.SelectedIndex
 

@@ -38,13 +38,13 @@ Public Class Form_ElementiLineari
     End Sub
 
     Private Sub B_Ok_Click(sender As Object, e As EventArgs) Handles B_Ok.Click
-        ' When this returns True nothing is added and the dialog stays open.
-        If Not MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
+        ' When this returns False nothing is added and the dialog stays open.
+        If MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
 
             ' Pairs consecutive indices, so nodes 3, 7, 9 give elements 3-7 and 7-9; fewer than
             ' two indices add nothing but still return OK.
             For i = 1 To indici.Count - 1
-                elementiLineari.Add(New ElementoLineare(indici(i - 1), indici(i), CB_Materiali.SelectedIndex, CB_FaseA.SelectedIndex, If(CB_Tipologia.SelectedIndex = 0, ElementoLineare.Tipi.Trave, ElementoLineare.Tipi.Molla)))
+                elementiLineari.Add(New ElementoLineare(indici(i - 1), indici(i), CB_Materiali.SelectedIndex, CB_FaseA.SelectedIndex, If(CB_Tipologia.SelectedIndex = 0, ElementoLineare.Tipi.Timoshenko, ElementoLineare.Tipi.Bernoulli)))
             Next
 
             Me.DialogResult = DialogResult.OK

@@ -37,7 +37,7 @@ Public Class Form_Falda
 
     Private Sub B_Ok_Click(sender As Object, e As EventArgs) Handles B_Ok.Click
 
-        If Not MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
+        If MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
 
             ' Every point gets the same phase range; an empty list adds nothing but still returns
             ' OK.

@@ -38,7 +38,7 @@ Public Class Form_FasiDiCostruzione
         Dim DataMap As New Dictionary(Of StatoRegione, String)
         DataMap.Add(StatoRegione.Attiva, Lr(1101, "Attiva"))
         DataMap.Add(StatoRegione.Scavata, Lr(1102, "Scavo"))
-        DataMap.Add(StatoRegione.HoleApply, Lr(1103, "Scavo in presenza di foro"))
+        DataMap.Add(StatoRegione.Inattiva, Lr(1103, "Scavo in presenza di foro"))
 
         ' The cells hold StatoRegione values, and the DataMap only shows them as text.
         fg.Cols(1).DataMap = DataMap

@@ -5,7 +5,7 @@ Imports Dormeto
 Imports Dormeto.Ribbon.Win
 Imports Dormeto.xDirectCad
 Imports Dormeto.xDirectCad.DormeToCad
-Imports Dormeto.xDirectCad.DormeToCad.Objects
+Imports Geostru.xDirectCad.GeoStruCad.Objects
 
 Partial Public Class Form_GenerazioneMesh
     Inherits System.Windows.Forms.Form
@@ -113,7 +113,7 @@ Partial Public Class Form_GenerazioneMesh
     End Sub
 
     Private Sub RibbonExecute(sender As Object, e As EventArgs)
-        Select Case sender.Name
+        Select Case sender.Tag
             Case TAG_Nuovo
                 NuovaMesh()
             Case TAG_Apri
@@ -217,7 +217,7 @@ Partial Public Class Form_GenerazioneMesh
                     If impostazioni.ShowDialog(Me) = vbOK Then
                         TipoMesh = impostazioni.TipoMesh
                         TipoElementi = impostazioni.TipoElementi
-                        FattoreGradazione = FattoreGradazione
+                        FattoreGradazione = impostazioni.FattoreGradazione
                         NumeroElementiApprossimativo = impostazioni.NumeroElementiApprossimativo
                     End If
                 End Using

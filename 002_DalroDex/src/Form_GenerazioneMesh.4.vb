@@ -69,6 +69,7 @@ Partial Public Class Form_GenerazioneMesh
         'adatta le dimensioni delle colonne
         SetFGridColWidth(Fg_Points, True, 2.0F)
         sospendiDisegno = False
+        GrigliaInPunti()
         Redraw(True)
     End Sub
 
@@ -142,7 +143,7 @@ Partial Public Class Form_GenerazioneMesh
     ''' </summary>
     Private Function CercaPuntoDivisione(x As Single, y As Single, tolleranza As Single) As PointF
 
-        Dim idp As Integer = FindPoint(Me.Punti, x, y, tolleranza)
+        Dim idp As Integer = Form_ProgettoAutomatico.FindPoint(Me.Punti, x, y, tolleranza)
         If idp > -1 Then Return Me.Punti(idp)
 
         Dim tmp As New PointF(x, y)
@@ -160,7 +161,7 @@ Partial Public Class Form_GenerazioneMesh
                 Return Proiezione2
             End If
         Next
-        Return New PointF(wrongPoint)
+        Return wrongPoint
     End Function
 
     ''' <summary>
@@ -212,8 +213,8 @@ Partial Public Class Form_GenerazioneMesh
 
         Try
 
-            Dim IndiceP1 As Integer = FindPoint(Me.Punti, p1.X, p1.Y, tolleranza)
-            Dim IndiceP2 As Integer = FindPoint(Me.Punti, p2.X, p2.Y, tolleranza)
+            Dim IndiceP1 As Integer = Form_ProgettoAutomatico.FindPoint(Me.Punti, p1.X, p1.Y, tolleranza)
+            Dim IndiceP2 As Integer = Form_ProgettoAutomatico.FindPoint(Me.Punti, p2.X, p2.Y, tolleranza)
 
             'True se il p1 corrisponde ad un punto inserito (vertice o intermedio)
             Dim TrovatoP1 As Boolean = IndiceP1 > -1
@@ -226,8 +227,8 @@ Partial Public Class Form_GenerazioneMesh
 
                 ' Each region starts from the wrongPoint sentinel. A projection still equal to it
                 ' means that end was not placed on this region.
-                Proiezione1 = New PointF(wrongPoint)
-                Dim Proiezione2 As New PointF(wrongPoint)
+                Proiezione1 = wrongPoint
+                Dim Proiezione2 As PointF = wrongPoint
 
                 ' VP1 to VP4 hold positions in r.IDPoints, not point indices. -1 means that end of
                 ' the cut line touches neither a vertex nor an edge of r, and the region is

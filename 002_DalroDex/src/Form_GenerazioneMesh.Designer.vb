@@ -103,7 +103,7 @@ Partial Class Form_GenerazioneMesh
         RB_Nuovo.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_Nuovo.Icon"), Drawing.Image)))
         RB_Nuovo.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_Nuovo.Icon1"), Drawing.Image)))
         RB_Nuovo.Name = "RB_Nuovo"
-        RB_Nuovo.Tag = "New"
+        RB_Nuovo.Tag = TAG_Nuovo
         RB_Nuovo.Text = "Nuovo"
         ' 
         ' RB_Apri
@@ -111,7 +111,7 @@ Partial Class Form_GenerazioneMesh
         RB_Apri.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_Apri.Icon"), Drawing.Image)))
         RB_Apri.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_Apri.Icon1"), Drawing.Image)))
         RB_Apri.Name = "RB_Apri"
-        RB_Apri.Tag = "Open"
+        RB_Apri.Tag = TAG_Apri
         RB_Apri.Text = "Apri"
         ' 
         ' RB_ApriCartellaPrincipale
@@ -119,7 +119,7 @@ Partial Class Form_GenerazioneMesh
         RB_ApriCartellaPrincipale.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_ApriCartellaPrincipale.Icon"), Drawing.Image)))
         RB_ApriCartellaPrincipale.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_ApriCartellaPrincipale.Icon1"), Drawing.Image)))
         RB_ApriCartellaPrincipale.Name = "RB_ApriCartellaPrincipale"
-        RB_ApriCartellaPrincipale.Tag = "ApriCartellaPrincipale"
+        RB_ApriCartellaPrincipale.Tag = TAG_ApriCartellaPrincipale
         RB_ApriCartellaPrincipale.Text = "Cartella principale"
         ' 
         ' RibbonSeparator5
@@ -131,7 +131,7 @@ Partial Class Form_GenerazioneMesh
         RB_Importa.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_Importa.Icon"), Drawing.Image)))
         RB_Importa.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_Importa.Icon1"), Drawing.Image)))
         RB_Importa.Name = "RB_Importa"
-        RB_Importa.Tag = "Import"
+        RB_Importa.Tag = TAG_Importa
         RB_Importa.Text = "Importa"
         ' 
         ' RibbonSeparator6
@@ -143,7 +143,7 @@ Partial Class Form_GenerazioneMesh
         RB_Salva.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_Salva.Icon"), Drawing.Image)))
         RB_Salva.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_Salva.Icon1"), Drawing.Image)))
         RB_Salva.Name = "RB_Salva"
-        RB_Salva.Tag = "Save"
+        RB_Salva.Tag = TAG_Salva
         RB_Salva.Text = "Salva"
         ' 
         ' RB_SalvaConNome
@@ -151,7 +151,7 @@ Partial Class Form_GenerazioneMesh
         RB_SalvaConNome.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_SalvaConNome.Icon"), Drawing.Image)))
         RB_SalvaConNome.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_SalvaConNome.Icon1"), Drawing.Image)))
         RB_SalvaConNome.Name = "RB_SalvaConNome"
-        RB_SalvaConNome.Tag = "SaveAs"
+        RB_SalvaConNome.Tag = TAG_SalvaConNome
         RB_SalvaConNome.Text = "Salva con nome"
         ' 
         ' RibbonBottomToolBar1
@@ -193,28 +193,28 @@ Partial Class Form_GenerazioneMesh
         ' 
         RB_AggiungiImmagine.IconSet.Add(New C1.Framework.C1BitmapIcon("", New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_AggiungiImmagine.Icon"), Drawing.Image)))
         RB_AggiungiImmagine.Name = "RB_AggiungiImmagine"
-        RB_AggiungiImmagine.Tag = "AddImage"
+        RB_AggiungiImmagine.Tag = TAG_AggiungiImmagine
         RB_AggiungiImmagine.Text = "Aggiungi immagine"
         ' 
         ' RB_RimuoviImmagine
         ' 
         RB_RimuoviImmagine.IconSet.Add(New C1.Framework.C1BitmapIcon("", New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_RimuoviImmagine.Icon"), Drawing.Image)))
         RB_RimuoviImmagine.Name = "RB_RimuoviImmagine"
-        RB_RimuoviImmagine.Tag = "RemoveImage"
+        RB_RimuoviImmagine.Tag = TAG_RimuoviImmagine
         RB_RimuoviImmagine.Text = "Rimuovi immagine"
         ' 
         ' RB_CalibraImmagine
         ' 
         RB_CalibraImmagine.IconSet.Add(New C1.Framework.C1BitmapIcon("", New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_CalibraImmagine.Icon"), Drawing.Image)))
         RB_CalibraImmagine.Name = "RB_CalibraImmagine"
-        RB_CalibraImmagine.Tag = "calibrationimage"
+        RB_CalibraImmagine.Tag = TAG_CalibraImmagine
         RB_CalibraImmagine.Text = "Calibra immagine"
         ' 
         ' RTB_TraslaRispettoAUnPunto
         ' 
         RTB_TraslaRispettoAUnPunto.IconSet.Add(New C1.Framework.C1BitmapIcon("", New Size(32, 32), Color.Transparent, CType(resources.GetObject("RTB_TraslaRispettoAUnPunto.Icon"), Drawing.Image)))
         RTB_TraslaRispettoAUnPunto.Name = "RTB_TraslaRispettoAUnPunto"
-        RTB_TraslaRispettoAUnPunto.Tag = "SposDxf"
+        RTB_TraslaRispettoAUnPunto.Tag = TAG_TraslaRispettoAUnPunto
         RTB_TraslaRispettoAUnPunto.Text = "Trasla rispetto ad un punto"
         ' 
         ' RibbonGroup1
@@ -237,14 +237,14 @@ Partial Class Form_GenerazioneMesh
         RTB_Punto.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RTB_Punto.Icon"), Drawing.Image)))
         RTB_Punto.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RTB_Punto.Icon1"), Drawing.Image)))
         RTB_Punto.Name = "RTB_Punto"
-        RTB_Punto.Tag = "DrawPoint"
+        RTB_Punto.Tag = TAG_Punto
         RTB_Punto.Text = "Punto"
         ' 
         ' RTB_Poligono
         ' 
         RTB_Poligono.IconSet.Add(New C1.Framework.C1BitmapIcon("", New Size(32, 32), Color.Transparent, CType(resources.GetObject("RTB_Poligono.Icon"), Drawing.Image)))
         RTB_Poligono.Name = "RTB_Poligono"
-        RTB_Poligono.Tag = "DrawPolygon"
+        RTB_Poligono.Tag = TAG_Poligono
         RTB_Poligono.Text = "Poligono"
         ' 
         ' RTB_Circonferenza
@@ -252,7 +252,7 @@ Partial Class Form_GenerazioneMesh
         RTB_Circonferenza.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RTB_Circonferenza.Icon"), Drawing.Image)))
         RTB_Circonferenza.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RTB_Circonferenza.Icon1"), Drawing.Image)))
         RTB_Circonferenza.Name = "RTB_Circonferenza"
-        RTB_Circonferenza.Tag = "DrawCircumference"
+        RTB_Circonferenza.Tag = TAG_Circonferenza
         RTB_Circonferenza.Text = "Circonferenza"
         ' 
         ' RibbonSeparator3
@@ -263,14 +263,14 @@ Partial Class Form_GenerazioneMesh
         ' 
         RTB_Distanza.IconSet.Add(New C1.Framework.C1BitmapIcon("", New Size(32, 32), Color.Transparent, CType(resources.GetObject("RTB_Distanza.Icon"), Drawing.Image)))
         RTB_Distanza.Name = "RTB_Distanza"
-        RTB_Distanza.Tag = "DrawDist"
+        RTB_Distanza.Tag = TAG_Distanza
         RTB_Distanza.Text = "Distanza"
         ' 
         ' RTB_CancellaPunti
         ' 
         RTB_CancellaPunti.IconSet.Add(New C1.Framework.C1BitmapIcon("", New Size(32, 32), Color.Transparent, CType(resources.GetObject("RTB_CancellaPunti.Icon"), Drawing.Image)))
         RTB_CancellaPunti.Name = "RTB_CancellaPunti"
-        RTB_CancellaPunti.Tag = "EraseObject"
+        RTB_CancellaPunti.Tag = TAG_CancellaPunti
         RTB_CancellaPunti.Text = "Cancella"
         ' 
         ' RibbonSeparator4
@@ -281,14 +281,14 @@ Partial Class Form_GenerazioneMesh
         ' 
         RTB_Snap.IconSet.Add(New C1.Framework.C1BitmapIcon("", New Size(32, 32), Color.Transparent, CType(resources.GetObject("RTB_Snap.Icon"), Drawing.Image)))
         RTB_Snap.Name = "RTB_Snap"
-        RTB_Snap.Tag = "Snap"
+        RTB_Snap.Tag = TAG_Snap
         RTB_Snap.Text = "Snap"
         ' 
         ' RTB_DividiPoligono
         ' 
         RTB_DividiPoligono.IconSet.Add(New C1.Framework.C1BitmapIcon("", New Size(32, 32), Color.Transparent, CType(resources.GetObject("RTB_DividiPoligono.Icon"), Drawing.Image)))
         RTB_DividiPoligono.Name = "RTB_DividiPoligono"
-        RTB_DividiPoligono.Tag = "DividePolygon"
+        RTB_DividiPoligono.Tag = TAG_DividiPoligono
         RTB_DividiPoligono.Text = "Dividi poligono"
         ' 
         ' RibbonGroup4
@@ -307,7 +307,7 @@ Partial Class Form_GenerazioneMesh
         RB_ZoomIn.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_ZoomIn.Icon"), Drawing.Image)))
         RB_ZoomIn.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_ZoomIn.Icon1"), Drawing.Image)))
         RB_ZoomIn.Name = "RB_ZoomIn"
-        RB_ZoomIn.Tag = "ZoomInOut"
+        RB_ZoomIn.Tag = TAG_ZoomIn
         RB_ZoomIn.Text = "Ingrandisci"
         ' 
         ' RB_ZoomOut
@@ -315,7 +315,7 @@ Partial Class Form_GenerazioneMesh
         RB_ZoomOut.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_ZoomOut.Icon"), Drawing.Image)))
         RB_ZoomOut.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_ZoomOut.Icon1"), Drawing.Image)))
         RB_ZoomOut.Name = "RB_ZoomOut"
-        RB_ZoomOut.Tag = "RibZoomOut"
+        RB_ZoomOut.Tag = TAG_ZoomOut
         RB_ZoomOut.Text = "Rimpicciolisci"
         ' 
         ' RB_ZoomAll
@@ -323,7 +323,7 @@ Partial Class Form_GenerazioneMesh
         RB_ZoomAll.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_ZoomAll.Icon"), Drawing.Image)))
         RB_ZoomAll.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_ZoomAll.Icon1"), Drawing.Image)))
         RB_ZoomAll.Name = "RB_ZoomAll"
-        RB_ZoomAll.Tag = "RibZoomAll"
+        RB_ZoomAll.Tag = TAG_ZoomAll
         RB_ZoomAll.Text = "Modello completo"
         ' 
         ' RibbonSeparator2
@@ -335,7 +335,7 @@ Partial Class Form_GenerazioneMesh
         RTB_NumeroRegioni.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RTB_NumeroRegioni.Icon"), Drawing.Image)))
         RTB_NumeroRegioni.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RTB_NumeroRegioni.Icon1"), Drawing.Image)))
         RTB_NumeroRegioni.Name = "RTB_NumeroRegioni"
-        RTB_NumeroRegioni.Tag = "NumeroRegioni"
+        RTB_NumeroRegioni.Tag = TAG_MostraNumeroRegioni
         RTB_NumeroRegioni.Text = "Numero delle regioni"
         ' 
         ' RibbonGroup2
@@ -351,7 +351,7 @@ Partial Class Form_GenerazioneMesh
         RB_Template.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_Template.Icon"), Drawing.Image)))
         RB_Template.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_Template.Icon1"), Drawing.Image)))
         RB_Template.Name = "RB_Template"
-        RB_Template.Tag = "Template"
+        RB_Template.Tag = TAG_Template
         RB_Template.Text = "Modelli"
         ' 
         ' RB_ImpostazioniMesh
@@ -359,7 +359,7 @@ Partial Class Form_GenerazioneMesh
         RB_ImpostazioniMesh.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(32, 32), Color.Transparent, CType(resources.GetObject("RB_ImpostazioniMesh.Icon"), Drawing.Image)))
         RB_ImpostazioniMesh.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New Size(16, 16), Color.Transparent, CType(resources.GetObject("RB_ImpostazioniMesh.Icon1"), Drawing.Image)))
         RB_ImpostazioniMesh.Name = "RB_ImpostazioniMesh"
-        RB_ImpostazioniMesh.Tag = "SettingsAssChunk"
+        RB_ImpostazioniMesh.Tag = TAG_ImpostazioniMesh
         RB_ImpostazioniMesh.Text = "Impostazioni"
         ' 
         ' RibbonTopToolBar1

@@ -46,7 +46,7 @@ Partial Public Class Form_GenerazioneMesh
     Friend WithEvents FlowLayoutPanel1 As FlowLayoutPanel
     Friend WithEvents B_Annulla As Button
     Friend WithEvents B_Genera As Button
-    Friend WithEvents Canvas1 As Dormeto.xDirectCad.Canvas
+    Friend WithEvents Canvas1 As Geostru.xDirectCad.Canvas
     Friend WithEvents RTB_Punto As RibbonToggleButton
     Friend WithEvents RTB_Poligono As RibbonToggleButton
     Friend WithEvents RTB_Circonferenza As RibbonToggleButton

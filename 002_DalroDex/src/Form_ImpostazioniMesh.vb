@@ -37,12 +37,12 @@ Partial Public Class Form_ImpostazioniMesh
         CB_TipoMesh.Items.Add(Utility.Lr(1113, "Regular triangular mesh"))
         CB_TipoMesh.Items.Add(Utility.Lr(1114, "Irregular triangular mesh"))
         ' Setting the index after the items are added raises SelectedIndexChanged, which sets the
-        ' initial enabled state of the grading box. Any value other than Regolare selects the
-        ' irregular entry.
-        CB_TipoMesh.SelectedIndex = If(tipoMesh = MeshClass.MeshTypes.Regolare, 0, 1)
+        ' initial enabled state of the grading box. The regular entry is the graded mesh, the only
+        ' type the gradation factor applies to; any other value selects the irregular entry.
+        CB_TipoMesh.SelectedIndex = If(tipoMesh = MeshClass.MeshTypes.Graduato, 0, 1)
         CB_TipoElementi.Items.Add(String.Format(Utility.Lr(1115, "linear {0} nodes elements"), 3))
         CB_TipoElementi.Items.Add(String.Format(Utility.Lr(1115, "linear {0} nodes elements"), 6))
-        CB_TipoElementi.SelectedIndex = If(tipoElementi = MeshClass.ElementTypes.Lineare_3, 0, 1)
+        CB_TipoElementi.SelectedIndex = If(tipoElementi = MeshClass.ElementTypes.TriangoloCon3Nodi, 0, 1)
         TB_FattoreGradazione.Text = fattoreGradazione.ToString()
         TB_NAppElementi.Text = numeroElementiApprossimativo.ToString
     End Sub
@@ -51,8 +51,8 @@ Partial Public Class Form_ImpostazioniMesh
                            ByVal e As System.EventArgs) Handles _
         B_Ok.Click
         ' Index 0 and 1 must match the order of the Items.Add calls in the constructor.
-        Me.TipoMesh = DirectCast(If(CB_TipoMesh.SelectedIndex = 0, MeshClass.MeshTypes.Regolare, MeshClass.MeshTypes.Irregolare), MeshClass.MeshTypes)
-        Me.TipoElementi = DirectCast(If(CB_TipoElementi.SelectedIndex = 0, MeshClass.ElementTypes.Lineare_3, MeshClass.ElementTypes.Lineare_6), MeshClass.ElementTypes)
+        Me.TipoMesh = DirectCast(If(CB_TipoMesh.SelectedIndex = 0, MeshClass.MeshTypes.Graduato, MeshClass.MeshTypes.Uniforme), MeshClass.MeshTypes)
+        Me.TipoElementi = DirectCast(If(CB_TipoElementi.SelectedIndex = 0, MeshClass.ElementTypes.TriangoloCon3Nodi, MeshClass.ElementTypes.TriangoloCon6Nodi), MeshClass.ElementTypes)
         Me.FattoreGradazione = CSng(ValR(TB_FattoreGradazione.Text))
         ' CInt throws for empty or non-numeric text. The fields above are already overwritten and
         ' DialogResult stays unset.

@@ -19,7 +19,7 @@ Public Class Form_OpzioniDisegno
         Call DataToGui()
     End Sub
     Private Sub DataToGui()
-        Dim opzD As OpzioniDisegno = Module_Dati.opzioniDisegno
+        Dim opzD As OpzioniDisegnoLavagna = Module_Dati.opzioniDisegno
         With opzD
             CB_Nodi.Checked = .OD_Nodi
             ' The number option is loaded and saved even while its box is disabled, so the stored
@@ -68,7 +68,7 @@ Public Class Form_OpzioniDisegno
     Private Sub B_Ok_Click(sender As Object, e As EventArgs) Handles B_Ok.Click
         ' The open file is marked as modified on every OK, even when no option changed.
         MdiForm1.gestoreFileCorrente.FileModificato = True
-        Dim opzD As OpzioniDisegno = Module_Dati.opzioniDisegno
+        Dim opzD As OpzioniDisegnoLavagna = Module_Dati.opzioniDisegno
         With opzD
             .OD_Nodi = CB_Nodi.Checked
             .OD_TestiNodi = CB_NumeroNodi.Checked

@@ -1,3 +1,4 @@
+Imports DalroDex.DisegnoRisultati
 <System.Runtime.Versioning.SupportedOSPlatform("windows")>
 Public Class Form_OpzioniDisegnoPlot
     Public Sub New()
@@ -8,8 +9,8 @@ Public Class Form_OpzioniDisegnoPlot
             Me.NumericUpDown1.Value = .PlotResult_NumeroLivelli
             ' If the stored type is neither value, both buttons stay clear, and OK then saves
             ' Isolinee.
-            Me.RB_Contorno.Checked = .PlotResult_Tipologia = OpzioniDisegno.PlotResult_Tipologie.Contorno
-            Me.RB_Isolinee.Checked = .PlotResult_Tipologia = OpzioniDisegno.PlotResult_Tipologie.Isolinee
+            Me.RB_Contorno.Checked = .PlotResult_Tipologia = OpzioniDisegnoLavagna.PlotResult_Tipologie.Contorno
+            Me.RB_Isolinee.Checked = .PlotResult_Tipologia = OpzioniDisegnoLavagna.PlotResult_Tipologie.Isolinee
             Me.CB_Perimetro.Checked = .PlotResult_DisegnaPerimetro
             Me.CB_Mesh.Checked = .PlotResult_DisegnaTriangoli
             Me.CB_Livelli.Checked = .PlotResult_DisegnaValori
@@ -77,7 +78,7 @@ Public Class Form_OpzioniDisegnoPlot
         MdiForm1.gestoreFileCorrente.FileModificato = True
         With opzioniDisegno
             .PlotResult_NumeroLivelli = Me.NumericUpDown1.Value
-            .PlotResult_Tipologia = If(Me.RB_Contorno.Checked, OpzioniDisegno.PlotResult_Tipologie.Contorno, OpzioniDisegno.PlotResult_Tipologie.Isolinee)
+            .PlotResult_Tipologia = If(Me.RB_Contorno.Checked, OpzioniDisegnoLavagna.PlotResult_Tipologie.Contorno, OpzioniDisegnoLavagna.PlotResult_Tipologie.Isolinee)
             .PlotResult_DisegnaPerimetro = Me.CB_Perimetro.Checked
             .PlotResult_DisegnaTriangoli = Me.CB_Mesh.Checked
             .PlotResult_DisegnaValori = Me.CB_Livelli.Checked

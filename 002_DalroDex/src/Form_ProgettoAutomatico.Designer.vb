@@ -32,7 +32,7 @@ Partial Class Form_ProgettoAutomatico
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
         Me.B_Zoom1 = New System.Windows.Forms.Button()
         Me.Label3 = New System.Windows.Forms.Label()
-        Me.Canvas1 = New Dormeto.xDirectCad.Canvas()
+        Me.Canvas1 = New Geostru.xDirectCad.Canvas()
         Me.TabPage2 = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.Label1 = New System.Windows.Forms.Label()
@@ -44,7 +44,7 @@ Partial Class Form_ProgettoAutomatico
         Me.TabPage4 = New System.Windows.Forms.TabPage()
         Me.TableLayoutPanel3 = New System.Windows.Forms.TableLayoutPanel()
         Me.Label4 = New System.Windows.Forms.Label()
-        Me.Canvas2 = New Dormeto.xDirectCad.Canvas()
+        Me.Canvas2 = New Geostru.xDirectCad.Canvas()
         Me.FlowLayoutPanel1 = New System.Windows.Forms.FlowLayoutPanel()
         Me.B_Zoom2 = New System.Windows.Forms.Button()
         Me.B_Reset2 = New System.Windows.Forms.Button()
@@ -607,7 +607,7 @@ Partial Class Form_ProgettoAutomatico
     Friend WithEvents StepProgressBar1 As DalroDex.StepProgressBar
     Friend WithEvents TabControl1 As TabControl
     Friend WithEvents TabPage1 As TabPage
-    Friend WithEvents Canvas1 As Dormeto.xDirectCad.Canvas
+    Friend WithEvents Canvas1 As Geostru.xDirectCad.Canvas
     Friend WithEvents TabPage2 As TabPage
     Friend WithEvents Button1 As Button
     Friend WithEvents B_Reset1 As Button
@@ -626,7 +626,7 @@ Partial Class Form_ProgettoAutomatico
     Friend WithEvents TabPage5 As TabPage
     Friend WithEvents TabPage6 As TabPage
     Friend WithEvents Label2 As Label
-    Friend WithEvents Canvas2 As Dormeto.xDirectCad.Canvas
+    Friend WithEvents Canvas2 As Geostru.xDirectCad.Canvas
     Friend WithEvents Label4 As Label
     Friend WithEvents TableLayoutPanel3 As TableLayoutPanel
     Friend WithEvents FlowLayoutPanel1 As FlowLayoutPanel

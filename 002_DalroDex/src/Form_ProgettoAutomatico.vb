@@ -1,6 +1,6 @@
 Imports C1.Win.FlexGrid
-Imports Dormeto.xDirectCad.DormeToCad
-Imports Dormeto.xDirectCad.DormeToCad.Objects
+Imports Geostru.xDirectCad.GeoStruCad
+Imports Geostru.xDirectCad.GeoStruCad.Objects
 
 Public Class Form_ProgettoAutomatico
 
@@ -462,7 +462,7 @@ Public Class Form_ProgettoAutomatico
     ''' <summary>
     ''' Returns the first point within tolerance in list order, not the nearest one, or -1 if none.
     ''' </summary>
-    Private Function FindPoint(ByRef punti As List(Of PointF), ByRef x As Single, ByRef Y As Single, tolleranza As Single) As Integer
+    Friend Shared Function FindPoint(ByRef punti As List(Of PointF), ByRef x As Single, ByRef Y As Single, tolleranza As Single) As Integer
         For i As Short = 0 To punti.Count - 1
             Dim ptNodo As PointF = punti(i)
             If Distanza(x, Y, ptNodo.X, ptNodo.Y) < tolleranza Then

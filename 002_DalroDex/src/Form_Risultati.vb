@@ -146,7 +146,7 @@ Public Class Form_Risultati
           .Add("Child", Lr(1320, "Von Misses")).Tag = DisegnoRisultati.EPLOTRESULT_TYPE.ID_PLOTRESULT_EVONMISSES
         End If
       End With
-      If (Module_Dati.risultati.RisultatiCore.TipoAnalisi = DaltaBex.Solver.TipiAnalisi.STIMA_FS_DINAMICA) Then
+      If (Module_Dati.risultati.RisultatiCore.TipoAnalisi = DaltaBex.Solver.TipiAnalisi.ModalAnalysis) Then
         With .Add("Parent", Lr(1243, "Acc Max")).Nodes
           For i As Integer = 1 To 6
             ' Dynamic result leaves carry 1000 + n or 2000 + n instead of an EPLOTRESULT_TYPE
@@ -493,7 +493,7 @@ Public Class Form_Risultati
 
   End Function
 
-  Public Function PtInPolygon(ByRef Points As Collection, ByRef Target As PointF) As Boolean
+  Public Shared Function PtInPolygon(ByRef Points As Collection, ByRef Target As PointF) As Boolean
     'Find if a Point lies within the boundaries of a polygon
     'Accepts corner points specified from lower left moving clockwise
     Dim iI As Short

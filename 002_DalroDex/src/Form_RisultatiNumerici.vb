@@ -44,6 +44,33 @@ Public Class Form_RisultatiNumerici
         RelazioneAnalisiNonLineare
         Grafico
     End Enum
+    ''' <summary>
+    ''' Shows the results of one analysis: one tree branch per kind of result, one leaf per view.
+    ''' The images (grey, green) mark the selected leaf; Nothing leaves the tree without images.
+    ''' </summary>
+    Public Sub New(risultati As RisultatiAnalisi, immagini As ImageList)
+        InitializeComponent()
+        Me.risultati = risultati
+        uBound_G_StageConstruction = fasi.Count
+        ContextMenuStrip = New System.Windows.Forms.ContextMenuStrip
+        TreeView1.ImageList = immagini
+        TreeView1.SelectedImageIndex = 1
+        For Each ramo As Object() In {New Object() {"Tensioni", Views.TensioniAiPuntiDiGauss, Views.TensioniMedieAiNodi},
+                                      New Object() {"Deformazioni", Views.DeformazioneAiPuntiDiGauss, Views.DeformazioniMedieAiNodi},
+                                      New Object() {"Spostamenti", Views.SpostamentiElementiPiani, Views.SpostamentiElementiLineari, Views.SpostamentiChiodi, Views.SpostamentiGeogriglie, Views.SpostamentiAncoraggi, Views.TimeHistorySpostamenti},
+                                      New Object() {"Sforzi", Views.SforziElementiLineari, Views.SforziChiodi, Views.SforziGeogriglia, Views.SforziAncoraggi},
+                                      New Object() {"Flussi", Views.Flussi},
+                                      New Object() {"Analisi modale", Views.FormeModali, Views.ForzeSismiche},
+                                      New Object() {"Analisi non lineare", Views.RelazioneAnalisiNonLineare, Views.Grafico}}
+            Dim n As TreeNode = TreeView1.Nodes.Add(KEY_PARENT, Lr(ramo(0), ramo(0)))
+            n.Tag = Views.None
+            For Each v As Views In ramo.Skip(1)
+                n.Nodes.Add(KEY_CHILD, Lr(v.ToString, v.ToString)).Tag = v
+            Next
+        Next
+        TreeView1.ExpandAll()
+    End Sub
+
     Private Sub TreeView1_AfterSelect(sender As Object, e As TreeViewEventArgs) _
                                 Handles TreeView1.AfterSelect
         Try

@@ -1,4 +1,4 @@
-Imports Dormeto.Updater
+Imports Geostru.Updater
 
 ''' <summary>
 ''' Form modale che blocca DALRODEX durante il download del bundle BIN.
@@ -134,7 +134,7 @@ Friend Class Form_UpdateProgress
 
     Private Shared Function CurrentLanguage() As String
         Try
-            Return Dormeto.Translation.ClassTranslate.Translate().CurrentLanguage
+            Return Geostru.Translation.ClassTranslate.Translate().CurrentLanguage
         Catch
             ' Falls back to Italian if the language lookup throws.
             Return "it"

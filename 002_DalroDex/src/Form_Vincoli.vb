@@ -112,9 +112,9 @@ Public Class Form_Vincoli
 
 
 
-        ' Constraints change only when this returns False. Otherwise nothing is written and no
+        ' Constraints change only when this returns True. Otherwise nothing is written and no
         ' DialogResult is set, so the dialog stays open.
-        If Not MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
+        If MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
 
             Dim posizione As Integer = -1
             ' Removing before adding keeps at most one constraint of each kind per node. The new
@@ -145,13 +145,13 @@ Public Class Form_Vincoli
                         If posizione >= 0 Then
                             accelerazioniAssegnate.RemoveAt(posizione)
                         End If
-                        accelerazioniAssegnate.Add(New AccelerazioneAssegnata(singoloNodo, If(CB_AccAssX.SelectedIndex = 0, AccelerazioneAssegnata.TipiAccelerazione.Libero, AccelerazioneAssegnata.TipiAccelerazione.Vincolato), If(CB_AccAssY.SelectedIndex = 0, AccelerazioneAssegnata.TipiAccelerazione.Libero, AccelerazioneAssegnata.TipiAccelerazione.Vincolato), CB_FaseA.SelectedIndex, CB_FaseB.SelectedIndex))
+                        accelerazioniAssegnate.Add(New AccelerazioneAssegnata(singoloNodo, If(CB_AccAssX.SelectedIndex = 0, AccelerazioneAssegnata.TipiAccelerazione.Free, AccelerazioneAssegnata.TipiAccelerazione.Load), If(CB_AccAssY.SelectedIndex = 0, AccelerazioneAssegnata.TipiAccelerazione.Free, AccelerazioneAssegnata.TipiAccelerazione.Load), CB_FaseA.SelectedIndex, CB_FaseB.SelectedIndex))
                     Case TipiVincoli.ContorniSmorzanti
                         posizione = CercaContSmorzDaID(singoloNodo)
                         If posizione >= 0 Then
                             contorniSmorzanti.RemoveAt(posizione)
                         End If
-                        contorniSmorzanti.Add(New ContornoSmorzante(singoloNodo, If(CB_ContSmorzX.SelectedIndex = 0, ContornoSmorzante.TipiContorno.Libero, ContornoSmorzante.TipiContorno.Vincolato), If(CB_ContSmorzY.SelectedIndex = 0, ContornoSmorzante.TipiContorno.Libero, ContornoSmorzante.TipiContorno.Vincolato), If(CB_ContSmorzNormale.SelectedIndex = 0, ContornoSmorzante.Normali.Elastica, ContornoSmorzante.Normali.Viscosa), CB_FaseA.SelectedIndex, CB_FaseB.SelectedIndex))
+                        contorniSmorzanti.Add(New ContornoSmorzante(singoloNodo, If(CB_ContSmorzX.SelectedIndex = 0, ContornoSmorzante.TipiContorno.Free, ContornoSmorzante.TipiContorno.Load), If(CB_ContSmorzY.SelectedIndex = 0, ContornoSmorzante.TipiContorno.Free, ContornoSmorzante.TipiContorno.Load), If(CB_ContSmorzNormale.SelectedIndex = 0, ContornoSmorzante.Normali.Verticale, ContornoSmorzante.Normali.Orizzontale), CB_FaseA.SelectedIndex, CB_FaseB.SelectedIndex))
                     Case TipiVincoli.Idraulica
                         posizione = cercaVincoloIdraulicoDaID(singoloNodo)
                         If posizione >= 0 Then

@@ -36,11 +36,8 @@ Partial Public Class GeneratoreCarichiDistribuiti
         Dim x2 As Single = Me.Nodi(puntoB).X
         Dim y2 As Single = Me.Nodi(puntoB).Y
 
-        If Me.MeshType = MeshClass.MeshTypes.Triangolare OrElse Me.MeshType = MeshClass.MeshTypes.Uniforme Then
-            DetermineBoundaryElements_T(x1, y1, x2, y2)
-        Else
-            DetermineBoundaryElements_Q(x1, y1, x2, y2)
-        End If
+        ' Both mesh types (Graduato, Uniforme) are made of triangles.
+        DetermineBoundaryElements_T(x1, y1, x2, y2)
 
         ' A VB Collection is 1-based. Its items are read late-bound as Object.
         For i = 1 To Selectate.Count

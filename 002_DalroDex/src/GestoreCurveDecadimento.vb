@@ -4,7 +4,7 @@ Imports System.IO
 ''' Loads decay curves from the folder in the user's documents at construction; default files are
 ''' written only when no valid curve was loaded.
 ''' </summary>
-Public Class GestoreCurveDecadimento
+Public Class GestoreDatabaseCurve
 
     Const Subfolder As String = "Decay curves"
     Public Curve As New List(Of CurvaDecadimento)
@@ -159,7 +159,7 @@ Public Class GestoreCurveDecadimento
     ''' </summary>
     Private Sub CreaFilesCurveDiDefault()
 
-        Dim folder As String = GestoreCurveDecadimento.GetDecayCurvesFolder()
+        Dim folder As String = GestoreDatabaseCurve.GetDecayCurvesFolder()
         Dim nomeCurva As String
         Dim pathFileCurva As String
         Dim contenutoFile As String

@@ -2,7 +2,7 @@ Imports System.IO
 Imports Dormeto.Updater
 Imports Dormeto.Updater.MsiToasts
 Imports Dormeto.Updater._8._25
-Imports Dormeto.Translation
+Imports Geostru.Translation
 Imports C1.Win.Ribbon
 
 Partial Public Class MdiForm1
@@ -416,7 +416,7 @@ Partial Public Class MdiForm1
         CorreggiDesignRibbon()
 
 
-        InitThread(Me, Me.Form_Disegno)
+        Updater_Mdi.InitThread(Me, Me.Form_Disegno)
 
 
         ' RB_Salva is added to both the quick access toolbar and the application menu.

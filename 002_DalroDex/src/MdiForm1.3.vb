@@ -352,8 +352,8 @@ Partial Public Class MdiForm1
 
             Dim Cad As Canvas = GetCurrentCad()
             If Cad IsNot Nothing Then
-                Dim stampa As New xDirectCad.GCadPrint.GCadPrintSettings(Geostru.Translation.ClassTranslate.Translate().CurrentLanguage.ToUpper(), 0, 100, 100, 0, 1, 1)
-                Using form_stampa As New xDirectCad.GCadPrint(Cad.ActiveDocument, stampa)
+                Dim stampa As New Geostru.xDirectCad.GCadPrint.GCadPrintSettings(Geostru.Translation.ClassTranslate.Translate().CurrentLanguage.ToUpper(), 0, 100, 100, 0, 1, 1)
+                Using form_stampa As New Geostru.xDirectCad.GCadPrint(Cad.ActiveDocument, stampa)
                     form_stampa.ShowDialog(Me)
                 End Using
             End If

@@ -11,7 +11,6 @@ Partial Public Class MdiForm1
 
 #Region "Proprietà e variabili"
 
-    Public Property FaseCorrente() As Integer
 
 #End Region
 
@@ -311,13 +310,13 @@ Partial Public Class MdiForm1
             r = Nothing
         Next
 
-        ' DALRODEX meshes map to Dalrodex and any other type to Gri. 3-node elements map to Triangle3 and
-        ' any other type to Triangle6.
-        Return New FortranTriangulation.Solver(nodes, regions, If(mesh.MeshType = MeshClass.TipiMesh.DALRODEX,
-                                                           FortranTriangulation.Solver.TipiMesh.Dalrodex,
-                                                           FortranTriangulation.Solver.TipiMesh.Gri), mesh.FattoreGradazione, mesh.NElementiApprossimativo, If(mesh.ElementType = MeshClass.ElementTypes.TriangoloCon3Nodi,
-                                                           FortranTriangulation.Solver.ElementTypes.Triangle3,
-                                                           FortranTriangulation.Solver.ElementTypes.Triangle6))
+        ' DALRODEX meshes map to Graduato and any other type to Uniforme. 3-node elements map to Triangolo3Nodi and
+        ' any other type to Triangolo6Nodi.
+        Return New FortranTriangulation.Solver(nodes, regions, If(mesh.MeshType = MeshClass.MeshTypes.Graduato,
+                                                           FortranTriangulation.Solver.TipiMesh.Graduato,
+                                                           FortranTriangulation.Solver.TipiMesh.Uniforme), mesh.FattoreGradazione, mesh.NElementiApprossimativo, If(mesh.ElementType = MeshClass.ElementTypes.TriangoloCon3Nodi,
+                                                           FortranTriangulation.Solver.ElementTypes.Triangolo3Nodi,
+                                                           FortranTriangulation.Solver.ElementTypes.Triangolo6Nodi))
 
 
     End Function
@@ -333,7 +332,7 @@ Partial Public Class MdiForm1
                 Dim eccezione As Exception = Nothing
                 Dim triangolo As New Thread(Sub()
                                                 Try
-                                                    ComputeHighOrderTriangulation()
+                                                    ComputeHighOrderTriangulation(eccezione)
                                                 Catch exThread As Exception
                                                     eccezione = exThread
                                                 End Try
@@ -363,7 +362,7 @@ Partial Public Class MdiForm1
                 Dim eccezione As Exception = Nothing
                 Dim triangolo As New Thread(Sub()
                                                 Try
-                                                    RefineMesh()
+                                                    RefineMesh(eccezione)
                                                 Catch exThread As Exception
                                                     eccezione = exThread
                                                 End Try

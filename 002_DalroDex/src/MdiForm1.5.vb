@@ -57,7 +57,7 @@ Partial Public Class MdiForm1
                 datiGen = Nothing
 
                 sw.WriteLine("CURVE DECADIMENTO")
-                Dim gdc As GestoreCurveDecadimento = DalroDex.gestoreCurveDecadimento
+                Dim gdc As GestoreDatabaseCurve = DalroDex.gestoreCurveDecadimento
                 sw.WriteLine(gdc.Curve.Count)
                 For Each c As CurvaDecadimento In gdc.Curve
                     sw.WriteLine(c.Name)
@@ -471,7 +471,7 @@ Partial Public Class MdiForm1
                 ' Settings sections have no count line. Their length is fixed by the number of
                 ' WriteLine calls, so a new field must be added in the same position on the
                 ' reading side.
-                With settaggi_FormAnalisiLineare
+                With Module_Dati.settaggi_FormAnalisiLineare
                     sw.WriteLine(CInt(.StatoElemento))  'Stato Elemento
                     sw.WriteLine(CInt(.MetodoSoluzione))
                     sw.WriteLine(CInt(.StressRecovery))
@@ -491,7 +491,7 @@ Partial Public Class MdiForm1
 
                 ' The last four fields keep the same order as the last fields of the linear
                 ' settings above.
-                With settaggi_FormAnalisiNonLineare
+                With Module_Dati.settaggi_FormAnalisiNonLineare
                     sw.WriteLine(CInt(.TipoAnalisi))
                     sw.WriteLine(CInt(.TipoAnalisiFattSicurezza))
                     sw.WriteLine(CInt(.ControlloAnalisi))
@@ -527,7 +527,7 @@ Partial Public Class MdiForm1
                 'Settaggi analisi con falda
                 sw.WriteLine("SETTAGGI FORM ANALISI CON FALDA")
 
-                With settaggi_FormAnalisiConFalda
+                With Module_Dati.settaggi_FormAnalisiConFalda
                     sw.WriteLine(CInt(.Tipologia))
                     sw.WriteLine(.PesoUnitVolumeFluido.ToString)
                     sw.WriteLine(.PenalValoreBCElemNonLineare.ToString) 'PenalValoreBCElemNonLineare
@@ -539,7 +539,7 @@ Partial Public Class MdiForm1
 
                 'Settaggi Analisi modale
                 sw.WriteLine("SETTAGGI FORM ANALISI MODALE")
-                With settaggi_FormAnalisiModale
+                With Module_Dati.settaggi_FormAnalisiModale
                     sw.WriteLine(.NumeroFormeModali.ToString)
                     sw.WriteLine(.MassimoNumeroIterazioni.ToString)
                     sw.WriteLine(.TolleranzaIterazioni.ToString)
@@ -560,7 +560,7 @@ Partial Public Class MdiForm1
 
                 'Settaggi Form analisi risposta sismica
                 sw.WriteLine("SETTAGGI FORM ANALISI RISPOSTA SISMICA")
-                With settaggi_FormAnalisiRispostaSismica
+                With Module_Dati.settaggi_FormAnalisiRispostaSismica
                     sw.WriteLine(CInt(.TipoAnalisi))
                     sw.WriteLine(CInt(.Smorzamento))
                     sw.WriteLine(.NumeroSmorzamento.ToString)  'Numero forme smorzamento

@@ -365,7 +365,7 @@ Partial Public Class MdiForm1
 
                 contenutoTemp = reader.ReadLine ' 26) settaggi ANALISI lineare
                 ' Eleven lines in this exact order. Booleans are stored as 1 or 0.
-                settaggi_FormAnalisiLineare = New Settaggi_FormAnalisiLineare With {
+                Module_Dati.settaggi_FormAnalisiLineare = New Settaggi_FormAnalisiLineare With {
                     .StatoElemento = CInt(ValR(reader.ReadLine)),
                     .MetodoSoluzione = CInt(ValR(reader.ReadLine)),
                     .StressRecovery = CInt(ValR(reader.ReadLine)),
@@ -382,7 +382,7 @@ Partial Public Class MdiForm1
                 contenutoTemp = reader.ReadLine ' 27) settaggi ANALISI NON lineare
                 ' Twenty-six lines in this exact order. FaseIniziale is a phase index, read after
                 ' fasi has been loaded.
-                settaggi_FormAnalisiNonLineare = New Settaggi_FormAnalisiNonLineare With {
+                Module_Dati.settaggi_FormAnalisiNonLineare = New Settaggi_FormAnalisiNonLineare With {
                     .TipoAnalisi = CInt(ValR(reader.ReadLine)),
                     .TipoAnalisiFattSicurezza = CInt(ValR(reader.ReadLine)),
                     .ControlloAnalisi = CInt(ValR(reader.ReadLine)),
@@ -412,7 +412,7 @@ Partial Public Class MdiForm1
                 }
 
                 contenutoTemp = reader.ReadLine ' 28) settaggi ANALISI CON FALDA
-                settaggi_FormAnalisiConFalda = New Settaggi_FormAnalisiConFalda With {
+                Module_Dati.settaggi_FormAnalisiConFalda = New Settaggi_FormAnalisiConFalda With {
                     .Tipologia = CInt(ValR(reader.ReadLine)),
                     .PesoUnitVolumeFluido = ValR(reader.ReadLine),
                     .PenalValoreBCElemNonLineare = ValR(reader.ReadLine),
@@ -425,7 +425,7 @@ Partial Public Class MdiForm1
                 contenutoTemp = reader.ReadLine ' 29) settaggi ANALISI MODALE
                 ' Unlike the other settings blocks, this fills the existing object instead of
                 ' creating a new one. Any field not listed here keeps its current value.
-                With settaggi_FormAnalisiModale
+                With Module_Dati.settaggi_FormAnalisiModale
                     .NumeroFormeModali = CInt(ValR(reader.ReadLine))
                     .MassimoNumeroIterazioni = CInt(ValR(reader.ReadLine))
                     .TolleranzaIterazioni = ValR(reader.ReadLine)
@@ -446,7 +446,7 @@ Partial Public Class MdiForm1
 
                 contenutoTemp = reader.ReadLine ' 30) settaggi ANALISI RISPOSTA SISMICA
                 ' Twenty-one lines in this exact order. Single values are narrowed with CSng.
-                settaggi_FormAnalisiRispostaSismica = New Settaggi_FormAnalisiRispostaSismica With {
+                Module_Dati.settaggi_FormAnalisiRispostaSismica = New Settaggi_FormAnalisiRispostaSismica With {
                     .TipoAnalisi = CInt(ValR(reader.ReadLine)),
                     .Smorzamento = CInt(ValR(reader.ReadLine)),
                     .NumeroSmorzamento = CInt(ValR(reader.ReadLine)),
@@ -472,7 +472,7 @@ Partial Public Class MdiForm1
 
                 contenutoTemp = reader.ReadLine ' settaggi opzioni disegno
 
-                opzioniDisegno = New OpzioniDisegno
+                opzioniDisegno = New OpzioniDisegnoLavagna
                 With opzioniDisegno
                     .OD_Nodi = ValR(reader.ReadLine) = 1
                     .OD_TestiNodi = ValR(reader.ReadLine) = 1

@@ -331,7 +331,7 @@ Fine:
     Private Sub EliminaElementiSelezionati(indiciElementiSelezionati As List(Of Integer))
         'ELEMENTI
         If ChiediConfermaCancellazioneDati() Then
-            ' The array passed to the worker starts with 0, followed by each selected index plus
+            ' The list passed to the worker starts with 0, followed by each selected index plus
             ' one. For example, selection {2,5} becomes {0,3,6}.
             Dim elementiDaEliminare As New List(Of Integer)
             elementiDaEliminare.Add(0)
@@ -343,7 +343,7 @@ Fine:
                 Dim emessoErrore As Exception = Nothing
                 ' The lambda writes any failure into emessoErrore. It is rethrown on the UI thread
                 ' after the modal progress dialog closes.
-                Dim th As New Thread(Sub() EliminaElementoThread(elementiDaEliminare.ToArray, emessoErrore))
+                Dim th As New Thread(Sub() EliminaElementoThread(elementiDaEliminare, emessoErrore))
                 Dim th2Avanzamento As New Form_Loading(th)
                 th2Avanzamento.ShowDialog(Me)
                 ' The planar selection is cleared before the rethrow, so it is emptied even when

@@ -3,10 +3,19 @@ Partial Public Class MdiForm1
 
 #Region "Wizard dexf > Triangolatore"
     ''' <summary>
+    ''' Triangulates the mesh geometry and fills the model from the solver output.
+    ''' </summary>
+    Private Sub ComputeTriangulation()
+        Dim solver As FortranTriangulation.Solver = CreaTriangulationSolver(mesh)
+        solver.Calcola()
+        OperazioniPostTriangolazione(solver.GetLSB, solver.GetNodes, solver.GetElements, mesh.ElementType)
+    End Sub
+
+    ''' <summary>
     ''' Converts the mesh to six-node triangles and rebuilds it from the solver output. Any
     ''' exception is returned through Errore, which is not reset on success.
     ''' </summary>
-    Private Sub _MeshGen_NCVerticalSplitters_P2_EventInvokeNC(ByRef Errore As Exception)
+    Private Sub ComputeHighOrderTriangulation(ByRef Errore As Exception)
 
         Try
 
@@ -67,7 +76,7 @@ Partial Public Class MdiForm1
     ''' Refines through the solver and rebuilds the mesh from the result, keeping its element type
     ''' and settings; errors go to Errore.
     ''' </summary>
-    Private Sub DerefineMeshCommand(ByRef Errore As Exception)
+    Private Sub RefineMesh(ByRef Errore As Exception)
 
 
         Try
@@ -118,7 +127,7 @@ Partial Public Class MdiForm1
     ''' Removes the listed elements through the solver and rebuilds the mesh from the remaining ones
     ''' with its current settings; errors go to Errore.
     ''' </summary>
-    Private Sub EliminaElementiMesh(ByVal ElementiDaEliminare As List(Of Integer), ByRef Errore As Exception)
+    Private Sub EliminaElementoThread(ByVal ElementiDaEliminare As List(Of Integer), ByRef Errore As Exception)
 
         Try
 

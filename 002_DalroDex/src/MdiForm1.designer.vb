@@ -206,14 +206,14 @@ Partial Class MdiForm1
         Me.cRCB_Fase.DropDownStyle = C1.Win.Ribbon.RibbonComboBoxStyle.DropDownList
         Me.cRCB_Fase.Label = "Altezza font"
         Me.cRCB_Fase.Name = "cRCB_Fase"
-        Me.cRCB_Fase.Tag = "RCB_Fase"
+        Me.cRCB_Fase.Tag = TAG_FaseCorrente
         '
         'RB_OpzioniDisegno_plotrisultati
         '
         Me.RB_OpzioniDisegno_plotrisultati.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource1"), System.Drawing.Image)))
         Me.RB_OpzioniDisegno_plotrisultati.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource2"), System.Drawing.Image)))
         Me.RB_OpzioniDisegno_plotrisultati.Name = "RB_OpzioniDisegno_plotrisultati"
-        Me.RB_OpzioniDisegno_plotrisultati.Tag = "OpzioniDisegno"
+        Me.RB_OpzioniDisegno_plotrisultati.Tag = TAG_OpzioniDisegno
         Me.RB_OpzioniDisegno_plotrisultati.Text = "Opzioni disegno"
         '
         'RibbonGroup3
@@ -258,7 +258,7 @@ Partial Class MdiForm1
         '
         Me.RTB_MostraSpettro.IconSet.Add(New C1.Framework.C1BitmapIcon("c:\GFASP\Icone\SpettroRS_Large.png", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource6"), String), -1))
         Me.RTB_MostraSpettro.Name = "RTB_MostraSpettro"
-        Me.RTB_MostraSpettro.Tag = "Spettro"
+        Me.RTB_MostraSpettro.Tag = TAG_MostraSpettro
         Me.RTB_MostraSpettro.Text = "Risposta sismica"
         '
         'RibbonButton2
@@ -294,7 +294,7 @@ Partial Class MdiForm1
         Me.RB_Nuovo.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource8"), System.Drawing.Image)))
         Me.RB_Nuovo.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource9"), System.Drawing.Image)))
         Me.RB_Nuovo.Name = "RB_Nuovo"
-        Me.RB_Nuovo.Tag = "Nuovo"
+        Me.RB_Nuovo.Tag = TAG_Nuovo
         Me.RB_Nuovo.Text = "Nuovo"
         '
         'RB_Apri
@@ -302,7 +302,7 @@ Partial Class MdiForm1
         Me.RB_Apri.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource10"), System.Drawing.Image)))
         Me.RB_Apri.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource11"), System.Drawing.Image)))
         Me.RB_Apri.Name = "RB_Apri"
-        Me.RB_Apri.Tag = "ApriRS"
+        Me.RB_Apri.Tag = TAG_Apri
         Me.RB_Apri.Text = "Apri"
         '
         'RB_Salva
@@ -310,7 +310,7 @@ Partial Class MdiForm1
         Me.RB_Salva.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource12"), System.Drawing.Image)))
         Me.RB_Salva.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource13"), System.Drawing.Image)))
         Me.RB_Salva.Name = "RB_Salva"
-        Me.RB_Salva.Tag = "Salva"
+        Me.RB_Salva.Tag = TAG_Salva
         Me.RB_Salva.Text = "Salva"
         '
         'RB_SalvaConNome
@@ -318,7 +318,7 @@ Partial Class MdiForm1
         Me.RB_SalvaConNome.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource14"), System.Drawing.Image)))
         Me.RB_SalvaConNome.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource1"), System.Drawing.Image)))
         Me.RB_SalvaConNome.Name = "RB_SalvaConNome"
-        Me.RB_SalvaConNome.Tag = "SalvaCome"
+        Me.RB_SalvaConNome.Tag = TAG_SalvaConNome
         Me.RB_SalvaConNome.Text = "Salva Come"
         '
         'RibbonGroup1
@@ -339,7 +339,7 @@ Partial Class MdiForm1
         '
         Me.RB_DatiGenerali.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource15"), System.Drawing.Image)))
         Me.RB_DatiGenerali.Name = "RB_DatiGenerali"
-        Me.RB_DatiGenerali.Tag = "DatiGenerali_RibTab"
+        Me.RB_DatiGenerali.Tag = TAG_DatiGenerali
         Me.RB_DatiGenerali.Text = "Dati generali"
         '
         'RibbonSeparator16
@@ -350,7 +350,7 @@ Partial Class MdiForm1
         '
         Me.RB_ArchivioMateriali.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource16"), System.Drawing.Image)))
         Me.RB_ArchivioMateriali.Name = "RB_ArchivioMateriali"
-        Me.RB_ArchivioMateriali.Tag = "ArchivioMateriali"
+        Me.RB_ArchivioMateriali.Tag = TAG_ArchivioMateriali
         Me.RB_ArchivioMateriali.Text = "Materiali"
         '
         'RB_GenerazioneMesh
@@ -358,7 +358,7 @@ Partial Class MdiForm1
         Me.RB_GenerazioneMesh.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource17"), System.Drawing.Image)))
         Me.RB_GenerazioneMesh.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource18"), System.Drawing.Image)))
         Me.RB_GenerazioneMesh.Name = "RB_GenerazioneMesh"
-        Me.RB_GenerazioneMesh.Tag = "DisposizioneMesh"
+        Me.RB_GenerazioneMesh.Tag = TAG_GenerazioneMesh
         Me.RB_GenerazioneMesh.Text = "Generazione Mesh"
         '
         'RibbonSeparator12
@@ -369,14 +369,14 @@ Partial Class MdiForm1
         '
         Me.RB_Infittimento.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource19"), System.Drawing.Image)))
         Me.RB_Infittimento.Name = "RB_Infittimento"
-        Me.RB_Infittimento.Tag = "Infittimento"
+        Me.RB_Infittimento.Tag = TAG_InfittimentoMesh
         Me.RB_Infittimento.Text = "Infittimento passo Mesh"
         '
         'RB_OrdineSuperiore
         '
         Me.RB_OrdineSuperiore.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource20"), System.Drawing.Image)))
         Me.RB_OrdineSuperiore.Name = "RB_OrdineSuperiore"
-        Me.RB_OrdineSuperiore.Tag = "MeshOrdineSuperiore"
+        Me.RB_OrdineSuperiore.Tag = TAG_TrasfElemOrdSUp
         Me.RB_OrdineSuperiore.Text = "Aumento ordine superiore"
         '
         'RibbonLabel4
@@ -393,7 +393,7 @@ Partial Class MdiForm1
         Me.RB_Dati.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource21"), System.Drawing.Image)))
         Me.RB_Dati.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource22"), System.Drawing.Image)))
         Me.RB_Dati.Name = "RB_Dati"
-        Me.RB_Dati.Tag = "Dati"
+        Me.RB_Dati.Tag = TAG_Dati
         Me.RB_Dati.Text = "Calcolo"
         '
         'RibbonTab2
@@ -418,7 +418,7 @@ Partial Class MdiForm1
         '
         Me.RB_FasiDiCostruzione.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource23"), System.Drawing.Image)))
         Me.RB_FasiDiCostruzione.Name = "RB_FasiDiCostruzione"
-        Me.RB_FasiDiCostruzione.Tag = "BUTTON_FASIDISTAGE0"
+        Me.RB_FasiDiCostruzione.Tag = TAG_FasiDiCostruzione
         Me.RB_FasiDiCostruzione.Text = "Fasi"
         '
         'RCB_Fase
@@ -426,7 +426,7 @@ Partial Class MdiForm1
         Me.RCB_Fase.DropDownStyle = C1.Win.Ribbon.RibbonComboBoxStyle.DropDownList
         Me.RCB_Fase.Label = "Altezza font"
         Me.RCB_Fase.Name = "RCB_Fase"
-        Me.RCB_Fase.Tag = "RCB_Fase"
+        Me.RCB_Fase.Tag = TAG_FaseCorrente
         '
         'RG_Selezione
         '
@@ -445,21 +445,21 @@ Partial Class MdiForm1
         '
         Me.RTB_SelezionaPolilinea.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource24"), System.Drawing.Image)))
         Me.RTB_SelezionaPolilinea.Name = "RTB_SelezionaPolilinea"
-        Me.RTB_SelezionaPolilinea.Tag = "SelezionaPolilinea"
+        Me.RTB_SelezionaPolilinea.Tag = TAG_SelezionaPolilinea
         Me.RTB_SelezionaPolilinea.Text = "Selezione area"
         '
         'RTB_SelezionaNodoSingolo
         '
         Me.RTB_SelezionaNodoSingolo.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource25"), System.Drawing.Image)))
         Me.RTB_SelezionaNodoSingolo.Name = "RTB_SelezionaNodoSingolo"
-        Me.RTB_SelezionaNodoSingolo.Tag = "SelezionaNodoSingolo"
+        Me.RTB_SelezionaNodoSingolo.Tag = TAG_SelezionaNodoSingolo
         Me.RTB_SelezionaNodoSingolo.Text = "Singleo"
         '
         'RTB_SelezionaGruppoDiNodi
         '
         Me.RTB_SelezionaGruppoDiNodi.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource26"), System.Drawing.Image)))
         Me.RTB_SelezionaGruppoDiNodi.Name = "RTB_SelezionaGruppoDiNodi"
-        Me.RTB_SelezionaGruppoDiNodi.Tag = "SelezionaGruppoDiNodi"
+        Me.RTB_SelezionaGruppoDiNodi.Tag = TAG_SelezionaGruppoNodi
         Me.RTB_SelezionaGruppoDiNodi.Text = "Gruppo di nodi"
         '
         'RibbonSeparator4
@@ -470,14 +470,14 @@ Partial Class MdiForm1
         '
         Me.RTB_SelezionaElementiDiContorno.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource27"), System.Drawing.Image)))
         Me.RTB_SelezionaElementiDiContorno.Name = "RTB_SelezionaElementiDiContorno"
-        Me.RTB_SelezionaElementiDiContorno.Tag = "SelezionaElementiDiContorno"
+        Me.RTB_SelezionaElementiDiContorno.Tag = TAG_SelezionaElementiDiContorno
         Me.RTB_SelezionaElementiDiContorno.Text = "Elementi di contorno"
         '
         'RTB_SelezionaRegione
         '
         Me.RTB_SelezionaRegione.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource28"), System.Drawing.Image)))
         Me.RTB_SelezionaRegione.Name = "RTB_SelezionaRegione"
-        Me.RTB_SelezionaRegione.Tag = "SelezionaRegione"
+        Me.RTB_SelezionaRegione.Tag = TAG_SelezionaRegione
         Me.RTB_SelezionaRegione.Text = "Selezione elementi"
         '
         'RibbonLabel2
@@ -506,21 +506,21 @@ Partial Class MdiForm1
         '
         Me.RB_AggiungiVincoli.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource29"), System.Drawing.Image)))
         Me.RB_AggiungiVincoli.Name = "RB_AggiungiVincoli"
-        Me.RB_AggiungiVincoli.Tag = "Vincoli"
+        Me.RB_AggiungiVincoli.Tag = TAG_AggiungiVincoli
         Me.RB_AggiungiVincoli.Text = "Vincoli"
         '
         'RB_AggiungiCarichiNodali
         '
         Me.RB_AggiungiCarichiNodali.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource30"), System.Drawing.Image)))
         Me.RB_AggiungiCarichiNodali.Name = "RB_AggiungiCarichiNodali"
-        Me.RB_AggiungiCarichiNodali.Tag = "CarichiConcentrati"
+        Me.RB_AggiungiCarichiNodali.Tag = TAG_AggiungiCarichiNodali
         Me.RB_AggiungiCarichiNodali.Text = "Carichi Concentrati"
         '
         'RTB_AggiungiCarichiDistribuiti
         '
         Me.RTB_AggiungiCarichiDistribuiti.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource31"), System.Drawing.Image)))
         Me.RTB_AggiungiCarichiDistribuiti.Name = "RTB_AggiungiCarichiDistribuiti"
-        Me.RTB_AggiungiCarichiDistribuiti.Tag = "CarichiDistribuiti"
+        Me.RTB_AggiungiCarichiDistribuiti.Tag = TAG_AggiungiCarichiDistribuiti
         Me.RTB_AggiungiCarichiDistribuiti.Text = "Carichi distribuiti"
         '
         'RibbonSeparator7
@@ -531,21 +531,21 @@ Partial Class MdiForm1
         '
         Me.RTB_AggiungiChiodi.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource32"), System.Drawing.Image)))
         Me.RTB_AggiungiChiodi.Name = "RTB_AggiungiChiodi"
-        Me.RTB_AggiungiChiodi.Tag = "Chiodi"
+        Me.RTB_AggiungiChiodi.Tag = TAG_AggiungiChiodi
         Me.RTB_AggiungiChiodi.Text = "Aggiungi chiodi"
         '
         'RTB_AggiungiFalda
         '
         Me.RTB_AggiungiFalda.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource33"), System.Drawing.Image)))
         Me.RTB_AggiungiFalda.Name = "RTB_AggiungiFalda"
-        Me.RTB_AggiungiFalda.Tag = "Falda"
+        Me.RTB_AggiungiFalda.Tag = TAG_AggiungiFalda
         Me.RTB_AggiungiFalda.Text = "Aggiungi Falda"
         '
         'RB_AggiungiNodimonitorizzati
         '
         Me.RB_AggiungiNodimonitorizzati.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource34"), System.Drawing.Image)))
         Me.RB_AggiungiNodimonitorizzati.Name = "RB_AggiungiNodimonitorizzati"
-        Me.RB_AggiungiNodimonitorizzati.Tag = "PuntiMonitorati"
+        Me.RB_AggiungiNodimonitorizzati.Tag = TAG_AggiungiNodimonitorizzati
         Me.RB_AggiungiNodimonitorizzati.Text = "Nodi monitorizzati"
         '
         'RibbonSeparator10
@@ -555,7 +555,7 @@ Partial Class MdiForm1
         'RB_AggiungiCarichiGravitazionali
         '
         Me.RB_AggiungiCarichiGravitazionali.Name = "RB_AggiungiCarichiGravitazionali"
-        Me.RB_AggiungiCarichiGravitazionali.Tag = "CarichiGravitazionali"
+        Me.RB_AggiungiCarichiGravitazionali.Tag = TAG_CarichiGravitazionali
         Me.RB_AggiungiCarichiGravitazionali.Text = "Carichi gravitazionali"
         '
         'RM_ElementiLineari
@@ -572,14 +572,14 @@ Partial Class MdiForm1
         'RTB_AggiungiFrames
         '
         Me.RTB_AggiungiFrames.Name = "RTB_AggiungiFrames"
-        Me.RTB_AggiungiFrames.Tag = "Aggiungi_Frames"
+        Me.RTB_AggiungiFrames.Tag = TAG_AggiungiFrames
         Me.RTB_AggiungiFrames.Text = "Aggiungi elementi lineari MAT"
         '
         'RTB_AggiungiElementiLineari
         '
         Me.RTB_AggiungiElementiLineari.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource35"), System.Drawing.Image)))
         Me.RTB_AggiungiElementiLineari.Name = "RTB_AggiungiElementiLineari"
-        Me.RTB_AggiungiElementiLineari.Tag = "Aggiungi_CurveCubiche"
+        Me.RTB_AggiungiElementiLineari.Tag = TAG_AggiungiElementiLineari
         Me.RTB_AggiungiElementiLineari.Text = "Aggiungi elementi lineari"
         '
         'RibbonSeparator8
@@ -589,13 +589,13 @@ Partial Class MdiForm1
         'RB_LinersSortX
         '
         Me.RB_LinersSortX.Name = "RB_LinersSortX"
-        Me.RB_LinersSortX.Tag = "Sort_Liners_X"
+        Me.RB_LinersSortX.Tag = TAG_LinersSortByX
         Me.RB_LinersSortX.Text = "Sort by X"
         '
         'RB_LinersSortY
         '
         Me.RB_LinersSortY.Name = "RB_LinersSortY"
-        Me.RB_LinersSortY.Tag = "Sort_Liners_Y"
+        Me.RB_LinersSortY.Tag = TAG_LinersSortByY
         Me.RB_LinersSortY.Text = "Sort by Y"
         '
         'RM_Geosintetici
@@ -612,7 +612,7 @@ Partial Class MdiForm1
         '
         Me.RTB_AggiungiGeosintetici.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource36"), System.Drawing.Image)))
         Me.RTB_AggiungiGeosintetici.Name = "RTB_AggiungiGeosintetici"
-        Me.RTB_AggiungiGeosintetici.Tag = "Aggiungi_Geosintetici"
+        Me.RTB_AggiungiGeosintetici.Tag = TAG_AggiungiGeosintetici
         Me.RTB_AggiungiGeosintetici.Text = "Aggiungi geosintetici"
         '
         'RibbonSeparator9
@@ -622,13 +622,13 @@ Partial Class MdiForm1
         'RB_GridsSortByX
         '
         Me.RB_GridsSortByX.Name = "RB_GridsSortByX"
-        Me.RB_GridsSortByX.Tag = "Sort_Grids_X"
+        Me.RB_GridsSortByX.Tag = TAG_GridSortByX
         Me.RB_GridsSortByX.Text = "Sort by X"
         '
         'RB_GridsSortByY
         '
         Me.RB_GridsSortByY.Name = "RB_GridsSortByY"
-        Me.RB_GridsSortByY.Tag = "Sort_Grids_Y"
+        Me.RB_GridsSortByY.Tag = TAG_GridSortByY
         Me.RB_GridsSortByY.Text = "Sort by Y"
         '
         'RG_Elimina
@@ -642,14 +642,14 @@ Partial Class MdiForm1
         '
         Me.RB_EliminaSelezione.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource37"), System.Drawing.Image)))
         Me.RB_EliminaSelezione.Name = "RB_EliminaSelezione"
-        Me.RB_EliminaSelezione.Tag = "Delete"
+        Me.RB_EliminaSelezione.Tag = TAG_EliminaSelezione
         Me.RB_EliminaSelezione.Text = "Elimina selezione"
         '
         'RTB_Distanza
         '
         Me.RTB_Distanza.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource38"), System.Drawing.Image)))
         Me.RTB_Distanza.Name = "RTB_Distanza"
-        Me.RTB_Distanza.Tag = "Distanza"
+        Me.RTB_Distanza.Tag = TAG_Distanza
         Me.RTB_Distanza.Text = "Distanza"
         '
         'RibbonTab5
@@ -678,14 +678,14 @@ Partial Class MdiForm1
         '
         Me.RB_AnalisiLineare.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource39"), System.Drawing.Image)))
         Me.RB_AnalisiLineare.Name = "RB_AnalisiLineare"
-        Me.RB_AnalisiLineare.Tag = "AnalisiLineare"
+        Me.RB_AnalisiLineare.Tag = TAG_AnalisiLineare
         Me.RB_AnalisiLineare.Text = "Lineare"
         '
         'RB_AnalisiNonLineare
         '
         Me.RB_AnalisiNonLineare.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource40"), System.Drawing.Image)))
         Me.RB_AnalisiNonLineare.Name = "RB_AnalisiNonLineare"
-        Me.RB_AnalisiNonLineare.Tag = "AnalisiNonLineare"
+        Me.RB_AnalisiNonLineare.Tag = TAG_AnalisiNonLineare
         Me.RB_AnalisiNonLineare.Text = "Fasi"
         '
         'RibbonSeparator6
@@ -696,7 +696,7 @@ Partial Class MdiForm1
         '
         Me.RB_AnalisiFalda.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource41"), System.Drawing.Image)))
         Me.RB_AnalisiFalda.Name = "RB_AnalisiFalda"
-        Me.RB_AnalisiFalda.Tag = "AnalisiFalda"
+        Me.RB_AnalisiFalda.Tag = TAG_AnalisiConFalda
         Me.RB_AnalisiFalda.Text = "Falda"
         '
         'RibbonSeparator14
@@ -707,21 +707,21 @@ Partial Class MdiForm1
         '
         Me.RB_AnalisiModale.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource42"), System.Drawing.Image)))
         Me.RB_AnalisiModale.Name = "RB_AnalisiModale"
-        Me.RB_AnalisiModale.Tag = "AnalisiModale"
+        Me.RB_AnalisiModale.Tag = TAG_AnalisiModale
         Me.RB_AnalisiModale.Text = "Sismica"
         '
         'RB_Accelerogrammi
         '
         Me.RB_Accelerogrammi.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource43"), System.Drawing.Image)))
         Me.RB_Accelerogrammi.Name = "RB_Accelerogrammi"
-        Me.RB_Accelerogrammi.Tag = "AnalisiTransiente"
+        Me.RB_Accelerogrammi.Tag = TAG_Accelerogrammi
         Me.RB_Accelerogrammi.Text = "Accel."
         '
         'RB_AnalisiRispostaSismica
         '
         Me.RB_AnalisiRispostaSismica.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource44"), System.Drawing.Image)))
         Me.RB_AnalisiRispostaSismica.Name = "RB_AnalisiRispostaSismica"
-        Me.RB_AnalisiRispostaSismica.Tag = "AnalisiSpettro"
+        Me.RB_AnalisiRispostaSismica.Tag = TAG_AnalisiRispostaSismica
         Me.RB_AnalisiRispostaSismica.Text = "Risposta sismica"
         '
         'RibbonGroup11
@@ -737,7 +737,7 @@ Partial Class MdiForm1
         '
         Me.RB_PlotRisultati.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource45"), System.Drawing.Image)))
         Me.RB_PlotRisultati.Name = "RB_PlotRisultati"
-        Me.RB_PlotRisultati.Tag = "Risultati"
+        Me.RB_PlotRisultati.Tag = TAG_PlotRisultati
         Me.RB_PlotRisultati.Text = "Plot Risultati"
         '
         'RibbonSeparator13
@@ -748,7 +748,7 @@ Partial Class MdiForm1
         '
         Me.RB_RisultatiNumerici.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource46"), System.Drawing.Image)))
         Me.RB_RisultatiNumerici.Name = "RB_RisultatiNumerici"
-        Me.RB_RisultatiNumerici.Tag = "StampaTabella"
+        Me.RB_RisultatiNumerici.Tag = TAG_RisultatiNumerici
         Me.RB_RisultatiNumerici.Text = "Risultati numerici"
         '
         'RibbonTab4
@@ -774,7 +774,7 @@ Partial Class MdiForm1
         Me.RB_OpzioniDisegno.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource47"), System.Drawing.Image)))
         Me.RB_OpzioniDisegno.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource48"), System.Drawing.Image)))
         Me.RB_OpzioniDisegno.Name = "RB_OpzioniDisegno"
-        Me.RB_OpzioniDisegno.Tag = "OpzioniDisegno"
+        Me.RB_OpzioniDisegno.Tag = TAG_OpzioniDisegno
         Me.RB_OpzioniDisegno.Text = "Opzioni disegno"
         '
         'RibbonSeparator11
@@ -786,7 +786,7 @@ Partial Class MdiForm1
         Me.RB_ZoomAll.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource49"), System.Drawing.Image)))
         Me.RB_ZoomAll.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource50"), System.Drawing.Image)))
         Me.RB_ZoomAll.Name = "RB_ZoomAll"
-        Me.RB_ZoomAll.Tag = "finestratotale"
+        Me.RB_ZoomAll.Tag = TAG_ZoomAll
         Me.RB_ZoomAll.Text = "Zoom totale"
         '
         'RB_ZoomIn
@@ -794,7 +794,7 @@ Partial Class MdiForm1
         Me.RB_ZoomIn.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource51"), System.Drawing.Image)))
         Me.RB_ZoomIn.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource52"), System.Drawing.Image)))
         Me.RB_ZoomIn.Name = "RB_ZoomIn"
-        Me.RB_ZoomIn.Tag = "ZoomIN"
+        Me.RB_ZoomIn.Tag = TAG_ZoomIn
         Me.RB_ZoomIn.Text = "Zoom In"
         '
         'RB_ZoomOut
@@ -802,7 +802,7 @@ Partial Class MdiForm1
         Me.RB_ZoomOut.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource53"), System.Drawing.Image)))
         Me.RB_ZoomOut.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource54"), System.Drawing.Image)))
         Me.RB_ZoomOut.Name = "RB_ZoomOut"
-        Me.RB_ZoomOut.Tag = "ZoomOut"
+        Me.RB_ZoomOut.Tag = TAG_ZoomOut
         Me.RB_ZoomOut.Text = "Zoom out"
         '
         'RT_Output
@@ -829,7 +829,7 @@ Partial Class MdiForm1
         '
         Me.RB_Stampa.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource55"), System.Drawing.Image)))
         Me.RB_Stampa.Name = "RB_Stampa"
-        Me.RB_Stampa.Tag = "StampaImmagine"
+        Me.RB_Stampa.Tag = TAG_Stampa
         Me.RB_Stampa.Text = "Stampa grafici"
         '
         'RibbonSeparator3
@@ -840,7 +840,7 @@ Partial Class MdiForm1
         '
         Me.RB_CopiaImmagine.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource56"), System.Drawing.Image)))
         Me.RB_CopiaImmagine.Name = "RB_CopiaImmagine"
-        Me.RB_CopiaImmagine.Tag = "CopiaImmagine"
+        Me.RB_CopiaImmagine.Tag = TAG_CopiaImmagine
         Me.RB_CopiaImmagine.Text = "Copia grafici"
         '
         'RibbonSeparator15
@@ -862,7 +862,7 @@ Partial Class MdiForm1
         '
         Me.RB_Relazione.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource58"), System.Drawing.Image)))
         Me.RB_Relazione.Name = "RB_Relazione"
-        Me.RB_Relazione.Tag = "Relazione"
+        Me.RB_Relazione.Tag = TAG_Relazione
         Me.RB_Relazione.Text = "Relazione"
         '
         'RibbonTab3
@@ -891,7 +891,7 @@ Partial Class MdiForm1
         Me.RB_Shortcuts.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource59"), System.Drawing.Image)))
         Me.RB_Shortcuts.IconSet.Add(New C1.Framework.C1BitmapIcon(Nothing, New System.Drawing.Size(16, 16), System.Drawing.Color.Transparent, CType(resources.GetObject("resource60"), System.Drawing.Image)))
         Me.RB_Shortcuts.Name = "RB_Shortcuts"
-        Me.RB_Shortcuts.Tag = "Aiuto_Scorciatoie"
+        Me.RB_Shortcuts.Tag = TAG_Shortcut
         Me.RB_Shortcuts.Text = "Shortcuts"
         '
         'RibbonSeparator5
@@ -902,7 +902,7 @@ Partial Class MdiForm1
         '
         Me.RB_CambiaLingua.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource61"), System.Drawing.Image)))
         Me.RB_CambiaLingua.Name = "RB_CambiaLingua"
-        Me.RB_CambiaLingua.Tag = "ImpostaLingua"
+        Me.RB_CambiaLingua.Tag = TAG_CambiaLingua
         Me.RB_CambiaLingua.Text = "Imposta Lingua"
         '
         'RibbonSeparator18
@@ -913,35 +913,35 @@ Partial Class MdiForm1
         '
         Me.RB_Supporto.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource62"), System.Drawing.Image)))
         Me.RB_Supporto.Name = "RB_Supporto"
-        Me.RB_Supporto.Tag = "Shortcuts_free_support"
+        Me.RB_Supporto.Tag = TAG_Supporto
         Me.RB_Supporto.Text = "Supporto"
         '
         'RB_Help
         '
         Me.RB_Help.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource63"), System.Drawing.Image)))
         Me.RB_Help.Name = "RB_Help"
-        Me.RB_Help.Tag = "Aiuto_Help"
+        Me.RB_Help.Tag = TAG_Help
         Me.RB_Help.Text = "Apri Manuale"
         '
         'RB_Registrazione
         '
         Me.RB_Registrazione.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource64"), System.Drawing.Image)))
         Me.RB_Registrazione.Name = "RB_Registrazione"
-        Me.RB_Registrazione.Tag = "Scarica_File_Registrazione"
+        Me.RB_Registrazione.Tag = TAG_Registrazione
         Me.RB_Registrazione.Text = "Registrazione"
         '
         'RB_InfoSoftware
         '
         Me.RB_InfoSoftware.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource65"), System.Drawing.Image)))
         Me.RB_InfoSoftware.Name = "RB_InfoSoftware"
-        Me.RB_InfoSoftware.Tag = "Info_Version"
+        Me.RB_InfoSoftware.Tag = TAG_InfoSoftware
         Me.RB_InfoSoftware.Text = "Info"
         '
         'RB_ControllaAggiornamenti
         '
         Me.RB_ControllaAggiornamenti.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource66"), System.Drawing.Image)))
         Me.RB_ControllaAggiornamenti.Name = "RB_ControllaAggiornamenti"
-        Me.RB_ControllaAggiornamenti.Tag = "Controlla_Aggiornamenti"
+        Me.RB_ControllaAggiornamenti.Tag = TAG_ControllaAggiornamenti
         Me.RB_ControllaAggiornamenti.Text = "Aggiorna"
         '
         'RG_Nascosto
@@ -955,14 +955,14 @@ Partial Class MdiForm1
         '
         Me.RB_Chiudi.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource67"), System.Drawing.Image)))
         Me.RB_Chiudi.Name = "RB_Chiudi"
-        Me.RB_Chiudi.Tag = "Chiudi"
+        Me.RB_Chiudi.Tag = TAG_Chiudi
         Me.RB_Chiudi.Text = "Chiudi"
         '
         'RB_ApriCartellaPrincipale
         '
         Me.RB_ApriCartellaPrincipale.IconSet.Add(New C1.Framework.C1BitmapIcon("", New System.Drawing.Size(32, 32), System.Drawing.Color.Transparent, CType(resources.GetObject("resource68"), System.Drawing.Image)))
         Me.RB_ApriCartellaPrincipale.Name = "RB_ApriCartellaPrincipale"
-        Me.RB_ApriCartellaPrincipale.Tag = "ApriCartellaPrincipale"
+        Me.RB_ApriCartellaPrincipale.Tag = TAG_ApriCartellaPrincipale
         Me.RB_ApriCartellaPrincipale.Text = "Cartella Principale"
         '
         'RibbonTopToolBar1
@@ -1068,7 +1068,7 @@ Partial Class MdiForm1
         Me.RCB_Sisma.DropDownStyle = C1.Win.Ribbon.RibbonComboBoxStyle.DropDownList
         Me.RCB_Sisma.Label = "Altezza font"
         Me.RCB_Sisma.Name = "RCB_Sisma"
-        Me.RCB_Sisma.Tag = "RCB_Sisma"
+        Me.RCB_Sisma.Tag = TAG_Sisma
         Me.RCB_Sisma.TextAreaWidth = 200
         '
         'MdiForm1

@@ -103,7 +103,7 @@ Friend Module Module_Calcolo
         ' False or Nothing) and are still passed to the Solver.
         Select Case finestraAvvioCalcolo
             Case FinestreAvvioCalcolo.AnalisiLineare
-                solverTipoAnalisi = Solver.TipiAnalisi.AnalisiLineare
+                solverTipoAnalisi = Solver.TipiAnalisi.LinearAnalysis
 
                 ' A linear analysis always starts from the first stage.
                 initialStageStart = 1
@@ -150,13 +150,13 @@ Friend Module Module_Calcolo
 
                     'Dati della Finestra Analisi
                     If .TipoAnalisi = Settaggi_FormAnalisiNonLineare.TipiAnalisi.AnalisiCapacitàPortante Then
-                        solverTipoAnalisi = Solver.TipiAnalisi.AnalisiCapacitàPortante
+                        solverTipoAnalisi = Solver.TipiAnalisi.NonlinearAnalysis_BearingCapacity
                     ElseIf .TipoAnalisi = Settaggi_FormAnalisiNonLineare.TipiAnalisi.AnalisiFattoreSicurezza Then
-                        solverTipoAnalisi = Solver.TipiAnalisi.AnalisiFattoreSicurezza
+                        solverTipoAnalisi = Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability
                         initialSafetyFactor = .FattoreSicurezzaIniziale
                         If_SafetyFactor_SetPhi = True
                     Else
-                        solverTipoAnalisi = Solver.TipiAnalisi.AnalisiCostruzioniInFasi
+                        solverTipoAnalisi = Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction
                     End If
 
                     tipoRisultatiInterfaccia = If(.TensioniMedieInterfaccia = True, 1, 2)
@@ -176,29 +176,29 @@ Friend Module Module_Calcolo
                     End If
                     G_DeactivateLoadMultiplierLimit = .AggiustamentoAutomaticoFattoreCarico
 
-                    If .TipoAnalisiFattSicurezza = Settaggi_FormAnalisiNonLineare.TipiAnalisiFattSicurezza.M1 Then
+                    If .TipoAnalisiFattSicurezza = Settaggi_FormAnalisiNonLineare.TipiAnalisiFattSicurezza.C_Phi Then
                         SafetyFactorType = 1
                     ElseIf .TipoAnalisiFattSicurezza = Settaggi_FormAnalisiNonLineare.TipiAnalisiFattSicurezza.C Then
                         SafetyFactorType = 2
                     Else : SafetyFactorType = 3 : End If
 
-                    If .TipoRigidezzaTangente = Settaggi_FormAnalisiNonLineare.TipoRigidezzaTangente_Types.ConsideraPlasticizzazione Then
+                    If .TipoRigidezzaTangente = Settaggi_FormAnalisiNonLineare.TipiRigidezzaTangente.NewtonRaphson Then
                         TangentStiffness = 1
                     Else : TangentStiffness = 0 : End If
 
-                    If .VonMisses = Settaggi_FormAnalisiNonLineare.VonMisses_Types.Plastic Then
+                    If .VonMisses = Settaggi_FormAnalisiNonLineare.VonMisses_Types.ScartoRadiale Then
                         VonMises = 1
                     Else : VonMises = 2 : End If
 
                     ' There is no else branch here, unlike VonMises above, so a non-plastic
                     ' setting passes 0.
-                    If .MohrCoulomb = Settaggi_FormAnalisiNonLineare.MohrCoulomb_Types.Plastic Then
+                    If .MohrCoulomb = Settaggi_FormAnalisiNonLineare.MohrCoulomb_Types.PianoDiTaglio Then
                         MohrCoulomb = 1
                     End If
 
                     G_Kh = .Kh
                     ' Any choice other than Unit counts as initial groundwater.
-                    initialGWT = .AcquaDelTerreno <> Settaggi_FormAnalisiNonLineare.AcquaDelTerreno_Types.Unit
+                    initialGWT = .AcquaDelTerreno <> Settaggi_FormAnalisiNonLineare.AcquaDelTerreno_Types.None
                     ' This clears a module-level table, so the change outlives this call. The
                     ' Solver then receives Nothing as its last argument.
                     If Not initialGWT Then backup_Frm_GroundWaterTable_VSFlexGrid2 = Nothing
@@ -222,18 +222,18 @@ Friend Module Module_Calcolo
                     penalValoreBC = .PenalValoreBCElemNonLineare
                     SaveNthIteration = .NumeroIterazioni
 
-                    If .TipoCalcolo = Settaggi_FormAnalisiConFalda.TipoCalcolo_Types.Statico Then
+                    If .TipoCalcolo = Settaggi_FormAnalisiConFalda.TipiCalcolo.SoloFalda Then
                         ' A static analysis of the initial groundwater table runs once as a flow
                         ' analysis. Other static choices run as steady-state analyses.
-                        If .Tipologia = Settaggi_FormAnalisiConFalda.Tipologie.InitialGWT Then
+                        If .Tipologia = Settaggi_FormAnalisiConFalda.Tipologie.GWT Then
                             singleTimeAnalysis = True
-                            solverTipoAnalisi = Solver.TipiAnalisi.AnalisiFlusso
+                            solverTipoAnalisi = Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT
                         Else
-                            solverTipoAnalisi = Solver.TipiAnalisi.AnalisiStazionaria
+                            solverTipoAnalisi = Solver.TipiAnalisi.SteadyStateAnalisys_4
                         End If
                     Else
                         singleTimeAnalysis = True
-                        solverTipoAnalisi = Solver.TipiAnalisi.AnalisiNonStazionaria
+                        solverTipoAnalisi = Solver.TipiAnalisi.SteadyStateAnalisys_7
                         ' In the transient case GSafetyFactor carries the TrueAirElements choice:
                         ' 2 when set, 1 otherwise. The static paths leave it at 0.
                         GSafetyFactor = If(.TrueAirElements, 2, 1)
@@ -245,7 +245,7 @@ Friend Module Module_Calcolo
                     supportReaction_Existing = .ReazioneSupporti
                     seismicMass_start = .PenalitMassa
 
-                    If .TipoInputSismico = Settaggi_FormAnalisiRispostaSismica.TiposInputSismico.Spectrum Then
+                    If .TipoInputSismico = Settaggi_FormAnalisiRispostaSismica.TipiInputSismico.ForzeEquivalenti Then
                         GroundMotionType = 1
                     Else : GroundMotionType = 2 : End If
                     seismic_NumberOfRecords = .MaterialeBedrock + 1
@@ -260,7 +260,7 @@ Friend Module Module_Calcolo
 
                     ' These are two independent checks, so any mass type other than Lumped or
                     ' Consistente leaves the code at 0.
-                    If .TipoMatriceMassa = Settaggi_FormAnalisiRispostaSismica.TipiMatriceMassa.Lumped Then
+                    If .TipoMatriceMassa = Settaggi_FormAnalisiRispostaSismica.TipiMatriceMassa.Puntuale Then
                         seismic_MassType = 2
                     End If
                     If .TipoMatriceMassa = Settaggi_FormAnalisiRispostaSismica.TipiMatriceMassa.Consistente Then
@@ -271,18 +271,18 @@ Friend Module Module_Calcolo
                         Case Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.NonLineareEquivalente
                             seismicDispRelCaseType = 2
                             'equivalente
-                            solverTipoAnalisi = Solver.TipiAnalisi.AnalisiSpettroFrequenzaVariabileIter
+                            solverTipoAnalisi = Solver.TipiAnalisi.SeismicAnalysis_VariableDamping
                         Case Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.LineareConSmorzamentoVariabile
                             seismicDispRelCaseType = 1
-                            solverTipoAnalisi = Solver.TipiAnalisi.AnalisiSpettroFrequenzaVariabileIter
+                            solverTipoAnalisi = Solver.TipiAnalisi.SeismicAnalysis_VariableDamping
                         Case Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.LineareConSmorzamentoCostante
 
                             '###Senza Iterazioni###
                             seismicDispRelCaseType = 3
-                            solverTipoAnalisi = Solver.TipiAnalisi.AnalisiSpettroFrequenzaFissa
+                            solverTipoAnalisi = Solver.TipiAnalisi.SeismicAnalysis_ConstantDamping
                         Case Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.Dinamica
                             seismicDispRelCaseType = 2
-                            solverTipoAnalisi = Solver.TipiAnalisi.AnalisiNewmark
+                            solverTipoAnalisi = Solver.TipiAnalisi.DynamicAnalysis
 
                     End Select
 
@@ -291,7 +291,7 @@ Friend Module Module_Calcolo
                     seismicNewmarkTol = .TolleranzaAnalisiSismica
 
                     SubdivisonFactor = .CoefRidDef
-                    If .Smorzamento = Settaggi_FormAnalisiRispostaSismica.TipiSmorzamento.PercentualeCriticoRayleigh Then
+                    If .Smorzamento = Settaggi_FormAnalisiRispostaSismica.Smorzamenti.FrequenzaDoppia Then
                         ' The value is a text label chosen by damping type, not a number.
                         seismicScalingFactor = df.sf(61075)
                     Else : seismicScalingFactor = df.sf(61267) : End If
@@ -312,7 +312,7 @@ Friend Module Module_Calcolo
 
                 With Module_Dati.settaggi_FormAnalisiModale
 
-                    If .StatoElemento = Settaggi_FormAnalisiModale.StatiElemento.StatoPianoDiTensione Then
+                    If .StatoElemento = Settaggi_FormAnalisiModale.StatiElemento.TensionePiana Then
                         structuralAnalysisMode = 1
                     ElseIf .StatoElemento = Settaggi_FormAnalisiModale.StatiElemento.DeformazionePiana Then
                         structuralAnalysisMode = 2
@@ -326,7 +326,7 @@ Friend Module Module_Calcolo
 
                     seismicMassMatrixIter = .MassimoNumeroIterazioni
 
-                    solverTipoAnalisi = Solver.TipiAnalisi.AnalisiModale
+                    solverTipoAnalisi = Solver.TipiAnalisi.ModalAnalysis
 
                     If .TipoMatriceMassa = Settaggi_FormAnalisiModale.TipiMatriceMassa.Consistente Then
                         seismic_MassType = 1
@@ -339,14 +339,14 @@ Friend Module Module_Calcolo
 
                     ' Any spectrum type other than the three listed leaves spectrumtype at its
                     ' default.
-                    If .TipoSpettro = Settaggi_FormAnalisiModale.TipiSpettro.Standard Then
-                        spectrumtype = ESpectrumType.Standard
+                    If .TipoSpettro = Settaggi_FormAnalisiModale.TipiSpettro.EC8 Then
+                        spectrumtype = ESpectrumType.Eurocode8
                     Else
                         If .TipoSpettro = Settaggi_FormAnalisiModale.TipiSpettro.NTC Then
-                            spectrumtype = ESpectrumType.NTC2008
+                            spectrumtype = ESpectrumType.ENTC
                         Else
                             If .TipoSpettro = Settaggi_FormAnalisiModale.TipiSpettro.Custom Then
-                                spectrumtype = ESpectrumType.Custom_File
+                                spectrumtype = ESpectrumType.ECustom
                             End If
                         End If
                     End If
@@ -448,7 +448,7 @@ Friend Module Module_Calcolo
 
             With G_Fixed_Potentials(i)
                 ' The code is 1 for Unknown constraints and 2 for every other type.
-                .Tip = If(vincoliIdraulici(i - 1).Tipologia = VincoloIdraulico.TipiVincolo.Unknown, 1, 2)
+                .Tip = If(vincoliIdraulici(i - 1).Tipologia = VincoloIdraulico.Tipologie.Fisso, 1, 2)
 
                 .Val_Renamed = vincoliIdraulici(i - 1).Valore
                 .Name = vincoliIdraulici(i - 1).NodeID + 1
@@ -649,7 +649,7 @@ Friend Module Module_Calcolo
             AbsorbentBoundarys(j).StageStart = contTemp.FaseInizio + 1
             AbsorbentBoundarys(j).StageEnd = contTemp.FaseFine + 1
             'normale
-            AbsorbentBoundarys(j).Dirrection = If(contTemp.Normale = ContornoSmorzante.TipiNormale.x, df.sf(57402), df.sf(60503))
+            AbsorbentBoundarys(j).Dirrection = If(contTemp.Normale = ContornoSmorzante.Normali.Verticale, df.sf(57402), df.sf(60503))
             contTemp = Nothing
         Next
         ReDim Dynamic_Loads(carichiDinamici.Count)
@@ -729,7 +729,7 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
                 .Y(1) = CDbl(chiodi(j - 1).PointA.Y)
                 .Y(2) = CDbl(chiodi(j - 1).PointB.Y)
                 .Stage = CShort(chiodi(j - 1).IDStage + 1)
-                .Behaviour = If(chiodi(j - 1).Comportamento = Chiodo.TipiComportamento.Randomica, df.sf(38346), df.sf(38181))
+                .Behaviour = If(chiodi(j - 1).Comportamento = Comportamenti.Randomica, df.sf(38346), df.sf(38181))
                 .Yielded = False
             End With
         Next
@@ -748,7 +748,7 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
                 .Nodes(2) = geosintetici(j - 1).IdNodeB + 1
                 .MaterialType = CShort(geosintetici(j - 1).IdMaterial + 1)
                 .Stage = CShort(geosintetici(j - 1).IDStage + 1)
-                .Behaviour = If(geosintetici(j - 1).Comportamento = Geosintetico.TipiComportamento.Randomica, df.sf(32940), df.sf(32951))
+                .Behaviour = If(geosintetici(j - 1).Comportamento = Comportamenti.Randomica, df.sf(32940), df.sf(32951))
                 .Yielded = False
             End With
         Next
@@ -812,7 +812,7 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
                 .Name = i
                 .Stage = elementiLineari.Item(i - 1).IDStage + 1
                 .MaterialType = elementiLineari.Item(i - 1).IdMaterial + 1
-                .ElementType = If(elementiLineari.Item(i - 1).Tipo = ElementoLineare.Tipi.Lining, df.sf(34136), df.sf(33102))
+                .ElementType = If(elementiLineari.Item(i - 1).Tipo = ElementoLineare.Tipi.Timoshenko, df.sf(34136), df.sf(33102))
             End With
         Next
 

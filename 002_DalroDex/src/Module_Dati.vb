@@ -13,7 +13,7 @@ Public Module Module_Dati
     '-----------------------DATI GENERALI PROGETTO-------------------------------------
     Public datiGenerali As New Settaggi_DatiGeneraliProgetto
     '-----------------------GESTORE CURVE DI DECADIMENTO------------------------------
-    Public gestoreCurveDecadimento As New GestoreCurveDecadimento
+    Public gestoreCurveDecadimento As New GestoreDatabaseCurve
     '-----------------------MATERIALI--------------------------------------------------
     Public materiali As New List(Of Materiale)          'tutti i materiali del terreno (Mohr e NonLineare)
     Public materialiBeam As New List(Of MaterialeBeam)  'tutti i materiali di tipo Beam
@@ -67,7 +67,7 @@ Public Module Module_Dati
     Public settaggi_FormAnalisiModale As New Settaggi_FormAnalisiModale
     Public settaggi_FormAnalisiRispostaSismica As New Settaggi_FormAnalisiRispostaSismica
     '------------------------------------------------------------------------------
-    Public opzioniDisegno As New OpzioniDisegno
+    Public opzioniDisegno As New OpzioniDisegnoLavagna
     '-----------------------RISULTATI ---------------------------------
     Public risultati As RisultatiEstesi
     '----------------------------------------------------------------------------------
@@ -126,7 +126,7 @@ Public Module Module_Dati
         settaggi_FormAnalisiConFalda = New Settaggi_FormAnalisiConFalda
         settaggi_FormAnalisiRispostaSismica = New Settaggi_FormAnalisiRispostaSismica
         settaggi_FormAnalisiModale = New Settaggi_FormAnalisiModale
-        opzioniDisegno = New OpzioniDisegno
+        opzioniDisegno = New OpzioniDisegnoLavagna
         risultati = Nothing
         'Backup griglie
         backup_Frm_GroundWaterTable_VSFlexGrid2 = Nothing

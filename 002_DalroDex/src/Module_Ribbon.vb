@@ -26,6 +26,33 @@ Partial Module Module_Ribbon
     End Sub
 
     ''' <summary>
+    ''' Attaches by event per item type, as RemoveItemHandler detaches: Click for buttons, toggles
+    ''' and check boxes, SelectedIndexChanged for combo boxes, TextChanged for text and numeric
+    ''' boxes. Menus are entered, so the items they hold reach the handler too.
+    ''' </summary>
+    Public Sub AddItemHandler(ByRef Items As RibbonItemCollection, ByVal ExecuteRibbon As EventHandler)
+
+        For Each x As RibbonItem In Items
+            If x.GetType Is GetType(RibbonToggleButton) Then
+                AddHandler DirectCast(x, RibbonToggleButton).Click, ExecuteRibbon
+            ElseIf x.GetType Is GetType(RibbonComboBox) Then
+                AddHandler DirectCast(x, RibbonComboBox).SelectedIndexChanged, ExecuteRibbon
+            ElseIf x.GetType Is GetType(RibbonButton) Then
+                AddHandler DirectCast(x, RibbonButton).Click, ExecuteRibbon
+            ElseIf x.GetType Is GetType(RibbonTextBox) Then
+                AddHandler DirectCast(x, RibbonTextBox).TextChanged, ExecuteRibbon
+            ElseIf x.GetType Is GetType(RibbonCheckBox) Then
+                AddHandler DirectCast(x, RibbonCheckBox).Click, ExecuteRibbon
+            ElseIf x.GetType Is GetType(RibbonNumericBox) Then
+                AddHandler DirectCast(x, RibbonNumericBox).TextChanged, ExecuteRibbon
+            ElseIf x.GetType Is GetType(RibbonMenu) Then
+                AddItemHandler(DirectCast(x, RibbonMenu).Items, ExecuteRibbon)
+            End If
+        Next
+
+    End Sub
+
+    ''' <summary>
     ''' Detaches by event per item type: Click for buttons, toggles and check boxes,
     ''' SelectedIndexChanged for combo boxes, TextChanged for text and numeric boxes.
     ''' </summary>

@@ -6,7 +6,7 @@ Imports System.Drawing
 ''' <summary>
 ''' Opzioni di disegno lavagna.
 ''' </summary>
-Public Class OpzioniDisegno
+Public Class OpzioniDisegnoLavagna
     ''' <summary>
     ''' Backing fields for the settings properties below. XmlSerializer writes each one under the
     ''' property name, not the field name. Renaming a property changes the saved element, and files
@@ -187,8 +187,8 @@ Public Class OpzioniDisegno
     ''' carried into the copy. A setting added to the class but left out here falls back to the
     ''' constructor default in the copy.
     ''' </summary>
-    Public Function Clone() As OpzioniDisegno
-        Return New OpzioniDisegno With {
+    Public Function Clone() As OpzioniDisegnoLavagna
+        Return New OpzioniDisegnoLavagna With {
             .OD_Nodi = Me.OD_Nodi,
             .OD_TestiNodi = Me.OD_TestiNodi,
             .OD_ElementiPiani = Me.OD_ElementiPiani,

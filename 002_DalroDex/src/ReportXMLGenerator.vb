@@ -1,7 +1,7 @@
 Imports System.Windows.Forms.DataVisualization.Charting
 Imports C1.Win.FlexGrid
 Imports Dormeto.DirectCad
-Imports Dormeto.Translation
+Imports Geostru.Translation
 Imports DaltaBex
 Imports ReportXML
 Imports JustificationValues = DocumentFormat.OpenXml.Wordprocessing.JustificationValues
@@ -201,7 +201,7 @@ Public Class ReportXMLGenerator
             ' goes on without this section.
             Try
                 Dim Path As String
-                If Module_Main.SoftwareMode = GeoMechanicsCore.GeoMechMode Then
+                If Module_Main.SoftwareMode = SoftwareModes.DALRODEX Then
                     Path = sf(18624)
                 Else
                     Path = sf(18657)
@@ -344,7 +344,7 @@ Public Class ReportXMLGenerator
             wg.AggiungiSottoSottoCapitolo(Lr(1020, "Altro"), False, False)
             wg.AggiungiTesto(sf(16597), False)
 
-            If .Tipologia = Settaggi_FormAnalisiConFalda.TipiAnalisi.Dinamica Then
+            If .Tipologia = Settaggi_FormAnalisiConFalda.Tipologie.GWT Then
                 wg.AggiungiTesto(Lr(1397, "Dinamica"), True)
             Else
                 wg.AggiungiTesto(Lr(1398, "Statica"), True)
@@ -362,13 +362,13 @@ Public Class ReportXMLGenerator
             wg.AggiungiSottoSottoCapitolo(Lr(1020, "Altro"), False, False)
             wg.AggiungiTesto(sf(16597), False)
 
-            If .TipoCalcolo = Settaggi_FormAnalisiConFalda.TipiCalcolo.Nessuno Then
+            If .TipoCalcolo = Settaggi_FormAnalisiConFalda.TipiCalcolo.SoloFalda Then
                 wg.AggiungiTesto(Lr(1402, "Nessuno"), True)
             Else
                 wg.AggiungiTesto(Lr(1401, "Iterativa"), True)
                 wg.AggiungiSottoSottoCapitolo(Lr(1406, "Tipo articolo"), False, False)
                 wg.AggiungiTesto(sf(16597), False)
-                If .TipoCalcolo = Settaggi_FormAnalisiConFalda.TipiCalcolo.Nessuno Then
+                If .TipoCalcolo = Settaggi_FormAnalisiConFalda.TipiCalcolo.SoloFalda Then
                     wg.AggiungiTesto(Lr(1402, "Nessuno"), True)
                 Else
                     wg.AggiungiTesto(Lr(1401, "Iterativa"), True)
@@ -391,14 +391,14 @@ Public Class ReportXMLGenerator
 
             wg.AggiungiSottoSottoCapitolo(Lr(1244, "Tipo analisi"), False, False)
             wg.AggiungiTesto(sf(29519), False)
-            If .TipoAnalisi = Settaggi_FormAnalisiNonLineare.TipiAnalisi.IncrementoCarico Then
+            If .TipoAnalisi = Settaggi_FormAnalisiNonLineare.TipiAnalisi.FaseDiCostruzione Then
                 wg.AggiungiTesto(Lr(1245, "Incremento di carico"), True)
             ElseIf .TipoAnalisi = Settaggi_FormAnalisiNonLineare.TipiAnalisi.AnalisiCapacitàPortante Then
                 wg.AggiungiTesto(Lr(1246, "Analisi di capacità portante"), True)
             Else 'If .TipoAnalisi = Settaggi_FormAnalisiNonLineare.TipiAnalisi.AnalisiSicurezza Then
                 wg.AggiungiTesto(Lr(1247, "Analisi di sicurezza"), False)
 
-                If .TipoAnalisiFattSicurezza = Settaggi_FormAnalisiNonLineare.TipiAnalisiFattSicurezza.HH Then
+                If .TipoAnalisiFattSicurezza = Settaggi_FormAnalisiNonLineare.TipiAnalisiFattSicurezza.C_Phi Then
                     wg.AggiungiTesto(sf(27580) & Lr(1388, "HH"), True)
                 ElseIf .TipoAnalisiFattSicurezza = Settaggi_FormAnalisiNonLineare.TipiAnalisiFattSicurezza.C Then
                     wg.AggiungiTesto(sf(27580) & Lr(1389, "C"), True)
@@ -414,7 +414,7 @@ Public Class ReportXMLGenerator
 
             wg.AggiungiSottoSottoCapitolo(Lr(1020, "Altro"), False, False)
             wg.AggiungiTesto(sf(29519), False)
-            If .StressRecovery = Settaggi_FormAnalisiNonLineare.StressRecovery_Types.FULL Then
+            If .StressRecovery = Settaggi_FormAnalisiNonLineare.StressRecovery_Types.EstrapolazioneTensioniGauss Then
                 wg.AggiungiTesto(Lr(1226, "Valori totali in tutti i punti"), True)
             Else
                 wg.AggiungiTesto(Lr(1227, "Valori accumulati all'ultima iterazione nel baricentro"), True)
@@ -458,11 +458,11 @@ Public Class ReportXMLGenerator
             wg.AggiungiSottoCapitolo(Lr(1253, "Controllo della rigidezza"), True, True)
             wg.AggiungiSottoSottoCapitolo(Lr(1271, "Aggiornamento matrice di rigidezza"), False, False)
             wg.AggiungiTesto(sf(29519), False)
-            If .AggiornamentoMatriceRigidezza = Settaggi_FormAnalisiNonLineare.AggiornamentoMatriceRigidezza_Types.Nessuno Then
+            If .AggiornamentoMatriceRigidezza = Settaggi_FormAnalisiNonLineare.AggiornamentiMatriceRigidezza.MatodoDeformazioneViscoplastica Then
                 wg.AggiungiTesto(Lr(1272, "Nessuno"), True)
             Else
                 wg.AggiungiTesto(Lr(1273, "ad ogni"), False)
-                If .TipoRigidezzaTangente = Settaggi_FormAnalisiNonLineare.TipoRigidezzaTangente_Types.Ridotta Then
+                If .TipoRigidezzaTangente = Settaggi_FormAnalisiNonLineare.TipiRigidezzaTangente.NewtonRaphson Then
                     wg.AggiungiTesto(sf(27580) & Lr(1381, "Iterazione"), True)
                 Else
                     wg.AggiungiTesto(sf(27580) & Lr(1382, "Passo"), True)
@@ -471,15 +471,15 @@ Public Class ReportXMLGenerator
 
             wg.AggiungiSottoSottoCapitolo(Lr(1274, "Condizione di rottura Mohr-Coulomb"), False, False)
             wg.AggiungiTesto(sf(29519), False)
-            If .MohrCoulomb = Settaggi_FormAnalisiNonLineare.MohrCoulomb_Types.Modificato Then
+            If .MohrCoulomb = Settaggi_FormAnalisiNonLineare.MohrCoulomb_Types.PianoDiTaglio Then
                 wg.AggiungiTesto(Lr(1383, "Modificata"), True)
             End If
 
             wg.AggiungiSottoSottoCapitolo(Lr(1275, "Tipo di punto"), False, False)
             wg.AggiungiTesto(sf(29519), False)
-            If .MohrCoulomb = Settaggi_FormAnalisiNonLineare.MohrCoulomb_Types.Modificato Then
+            If .VonMisses = Settaggi_FormAnalisiNonLineare.VonMisses_Types.ScartoRadiale Then
                 wg.AggiungiTesto(Lr(1384, "Esterno"), True)
-            ElseIf .MohrCoulomb = Settaggi_FormAnalisiNonLineare.MohrCoulomb_Types.Interno_Apice Then
+            ElseIf .VonMisses = Settaggi_FormAnalisiNonLineare.VonMisses_Types.ScartoConsistente Then
                 wg.AggiungiTesto(Lr(1385, "Interno all'apice"), True)
             End If
 
@@ -496,7 +496,7 @@ Public Class ReportXMLGenerator
             wg.AggiungiSottoCapitolo(Lr(1229, "Gestione dell'acqua"), True, True)
             wg.AggiungiSottoSottoCapitolo(Lr(1230, "Modo di trattare l'acqua"), False, False)
             wg.AggiungiTesto(sf(29519), False)
-            If .AcquaDelTerreno = Settaggi_FormAnalisiNonLineare.AcquaDelTerreno_Types.GW Then
+            If .AcquaDelTerreno = Settaggi_FormAnalisiNonLineare.AcquaDelTerreno_Types.None Then
                 wg.AggiungiTesto(Lr(1236, "Superfici libere"), True)
             ElseIf .AcquaDelTerreno = Settaggi_FormAnalisiNonLineare.AcquaDelTerreno_Types.GWT Then
                 wg.AggiungiTesto(Lr(1237, "Tubi piezometrici"), True)
@@ -506,7 +506,7 @@ Public Class ReportXMLGenerator
 
             wg.AggiungiSottoSottoCapitolo(Lr(1231, "Stato tensionale iniziale"), False, False)
             wg.AggiungiTesto(sf(29519), False)
-            If .TensioneGeostaticaIniziale = Settaggi_FormAnalisiNonLineare.TensioneGeostaticaIniziale_Types.Geostatica Then
+            If .TensioneGeostaticaIniziale = Settaggi_FormAnalisiNonLineare.TensioneGeostaticaIniziale_Types.None Then
                 wg.AggiungiTesto(Lr(1236, "Superfici libere"), True)
             ElseIf .TensioneGeostaticaIniziale = Settaggi_FormAnalisiNonLineare.TensioneGeostaticaIniziale_Types.FEM Then
                 wg.AggiungiTesto(Lr(1239, "FEM"), True)
@@ -528,7 +528,7 @@ Public Class ReportXMLGenerator
 
             wg.AggiungiSottoSottoCapitolo(Lr(1234, "Valutazione forze sismiche"), False, False)
             wg.AggiungiTesto(sf(29519), False)
-            If .ValutazioneForzeSismiche = Settaggi_FormAnalisiNonLineare.ValutazioneForzeSismiche_Types.A2 Then
+            If .ValutazioneForzeSismiche = Settaggi_FormAnalisiNonLineare.ValutazioneForzeSismiche_Types.PseudoCarichi Then
                 wg.AggiungiTesto(Lr(1241, "Coefficiente sismico (forma analitica)"), True)
                 wg.AggiungiSottoSottoCapitolo(Lr(1235, "Coefficiente sismico") & sf(16227), False, False)
                 wg.AggiungiTesto(sf(29519), False)
@@ -709,7 +709,7 @@ Public Class ReportXMLGenerator
 
         ' The clone is the copy put back at the end. The live options are edited in place below,
         ' first to keep internal forces out of the normal plots.
-        Dim opzioniDisegnoAccantonate As OpzioniDisegno = Module_Dati.opzioniDisegno.Clone
+        Dim opzioniDisegnoAccantonate As OpzioniDisegnoLavagna = Module_Dati.opzioniDisegno.Clone
         Module_Dati.opzioniDisegno.PlotResult_DisegnaForzeInterne = False
 
         ' A cancellation thrown inside this block ends only the graphics section. The token stays
@@ -992,25 +992,25 @@ Public Class ReportXMLGenerator
 
         Select Case Module_Dati.risultati.RisultatiCore.TipoAnalisi
 
-            Case Solver.TipiAnalisi.Lineare
+            Case Solver.TipiAnalisi.LinearAnalysis
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiLineare
-            Case Solver.TipiAnalisi.AnalisiIncrementale
+            Case Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiNonLineare
-            Case Solver.TipiAnalisi.ProgettazioneGeosinteticiArmati
+            Case Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiNonLineare
-            Case Solver.TipiAnalisi.GeostaticoCapacitàPortante
+            Case Solver.TipiAnalisi.NonlinearAnalysis_BearingCapacity
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiNonLineare
-            Case Solver.TipiAnalisi.AnalisiSismicaLineareEquivalente
+            Case Solver.TipiAnalisi.SeismicAnalysis_VariableDamping
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiRispostaSismica
-            Case Solver.TipiAnalisi.RispostaSismicaLocale
+            Case Solver.TipiAnalisi.SeismicAnalysis_ConstantDamping
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiRispostaSismica
-            Case Solver.TipiAnalisi.ModellazioneNonLinearePointWise
+            Case Solver.TipiAnalisi.DynamicAnalysis
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiRispostaSismica
-            Case Solver.TipiAnalisi.AnalisiIncrementaleGWT
+            Case Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiConFalda
-            Case Solver.TipiAnalisi.AnalisiIncrementaleGWTDinamica
+            Case Solver.TipiAnalisi.SteadyStateAnalisys_7
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiConFalda
-            Case Solver.TipiAnalisi.AnalisiIncrementaleGWTIterativa
+            Case Solver.TipiAnalisi.SteadyStateAnalisys_4
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiConFalda
             Case Else
                 GetFormAnalisi = Module_Calcolo.FinestreAvvioCalcolo.AnalisiLineare
@@ -1023,7 +1023,7 @@ Public Class ReportXMLGenerator
 
             wg.AggiungiSottoSottoCapitolo(Lr(1244, "Tipo analisi"), False, False)
             wg.AggiungiTesto(sf(64494), False)
-            If .TipoAnalisi = Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.ModificheNonLineariPunteggio Then
+            If .TipoAnalisi = Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.NonLineareEquivalente Then
                 wg.AggiungiTesto(Lr(1474, "Analisi lineare equivalente (smorzamento costante)"), True)
             ElseIf .TipoAnalisi = Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.LineareConSmorzamentoVariabile Then
                 wg.AggiungiTesto(Lr(1475, "Analisi lineare equivalente (smorzamento variabile)"), True)
@@ -1043,7 +1043,7 @@ Public Class ReportXMLGenerator
 
                 wg.AggiungiSottoSottoCapitolo(Lr(1433, "Impostazioni"), False, False)
                 wg.AggiungiTesto(sf(64494), False)
-                If .Smorzamento = Settaggi_FormAnalisiRispostaSismica.TipoSmorzamento.iterativo Then
+                If .Smorzamento = Settaggi_FormAnalisiRispostaSismica.Smorzamenti.FrequenzaSingola Then
                     wg.AggiungiTesto(Lr(1478, "Smorzamento iterativo"), True)
                 Else
                     wg.AggiungiTesto(Lr(1479, "Smorzamento secondo Rampello"), True)
@@ -1075,7 +1075,7 @@ Public Class ReportXMLGenerator
             wg.AggiungiSottoCapitolo(Lr(1439, "Rigidezza e smorzamento per analisi transiente"), False, True)
             wg.AggiungiSottoSottoCapitolo(Lr(1020, "Altro"), False, False)
             wg.AggiungiTesto(sf(64494), False)
-            If .TipoMatriceMassa = Settaggi_FormAnalisiRispostaSismica.TipiMatriceMassa.concentrata Then
+            If .TipoMatriceMassa = Settaggi_FormAnalisiRispostaSismica.TipiMatriceMassa.Puntuale Then
                 wg.AggiungiTesto(Lr(1440, "Concentrata"), True)
             Else
                 wg.AggiungiTesto(Lr(1441, "Coerente"), True)
@@ -1130,7 +1130,7 @@ Public Class ReportXMLGenerator
                 wg.AggiungiSottoCapitolo(Lr(1451, "Definizione riposta sismica locale"), False, True)
                 wg.AggiungiSottoSottoCapitolo(Lr(1020, "Altro"), False, False)
                 wg.AggiungiTesto(sf(64494), False)
-                If .TipoInputSismico = Settaggi_FormAnalisiRispostaSismica.TipiInputSismico.SismaRigido Then
+                If .TipoInputSismico = Settaggi_FormAnalisiRispostaSismica.TipiInputSismico.ForzeEquivalenti Then
                     wg.AggiungiTesto(Lr(1452, "Sisma rigido"), True)
 
                     wg.AggiungiSottoSottoCapitolo(Lr(1453, "Strato di ancoraggio"), False, False)
@@ -1181,7 +1181,7 @@ Public Class ReportXMLGenerator
 
             wg.AggiungiSottoSottoCapitolo(Lr(1222, "Metodo di risoluzione"), False, False)
             wg.AggiungiTesto(sf(38420), False)
-            If .MetodoSoluzione = Settaggi_FormAnalisiLineare.MetodiSoluzione.Banda Then
+            If .MetodoSoluzione = Settaggi_FormAnalisiLineare.MetodiSoluzione.GaussBandwidth Then
                 wg.AggiungiTesto(Lr(1223, "Banda"), True)
             ElseIf .MetodoSoluzione = Settaggi_FormAnalisiLineare.MetodiSoluzione.CholeskySkyline Then
                 wg.AggiungiTesto(Lr(1224, "Cholesky skyline"), True)
@@ -1192,7 +1192,7 @@ Public Class ReportXMLGenerator
             wg.AggiungiSottoCapitolo(Lr(1225, "Modalità di calcolo delle tensioni accumulate"), False, True)
             wg.AggiungiSottoSottoCapitolo(Lr(1020, "Altro"), False, False)
             wg.AggiungiTesto(sf(38420), False)
-            If .StressRecovery = Settaggi_FormAnalisiLineare.StressRecovery_Types.Valori_totali_in_tutti_i_punti Then
+            If .StressRecovery = Settaggi_FormAnalisiLineare.StressRecovery_Types.EstrapolazioneTensioniGauss Then
                 wg.AggiungiTesto(Lr(1226, "Valori totali in tutti i punti"), True)
             ElseIf .StressRecovery = Settaggi_FormAnalisiLineare.StressRecovery_Types.SCP Then
                 wg.AggiungiTesto(Lr(1227, "Valori accumulati all'ultima iterazione nel baricentro"), True)
@@ -1207,7 +1207,7 @@ Public Class ReportXMLGenerator
             wg.AggiungiSottoCapitolo(Lr(1229, "Gestione dell'acqua"), False, True)
             wg.AggiungiSottoSottoCapitolo(Lr(1230, "Modo di trattare l'acqua"), False, False)
             wg.AggiungiTesto(sf(38420), False)
-            If .AcquaDelTerreno = Settaggi_FormAnalisiLineare.AcquaDelTerreno_Types.GW Then
+            If .AcquaDelTerreno = Settaggi_FormAnalisiLineare.AcquaDelTerreno_Types.None Then
                 wg.AggiungiTesto(Lr(1236, "Superfici libere"), True)
             ElseIf .AcquaDelTerreno = Settaggi_FormAnalisiLineare.AcquaDelTerreno_Types.GWT Then
                 wg.AggiungiTesto(Lr(1237, "Tubi piezometrici"), True)
@@ -1217,7 +1217,7 @@ Public Class ReportXMLGenerator
 
             wg.AggiungiSottoSottoCapitolo(Lr(1231, "Stato tensionale iniziale"), False, False)
             wg.AggiungiTesto(sf(38420), False)
-            If .TensioneGeostaticaIniziale = Settaggi_FormAnalisiLineare.TensioneGeostaticaIniziale_Types.Geostatica Then
+            If .TensioneGeostaticaIniziale = Settaggi_FormAnalisiLineare.TensioneGeostaticaIniziale_Types.None Then
                 wg.AggiungiTesto(Lr(1236, "Superfici libere"), True)
             ElseIf .TensioneGeostaticaIniziale = Settaggi_FormAnalisiLineare.TensioneGeostaticaIniziale_Types.FEM Then
                 wg.AggiungiTesto(Lr(1239, "FEM"), True)
@@ -1234,7 +1234,7 @@ Public Class ReportXMLGenerator
             wg.AggiungiSottoCapitolo(Lr(1233, "Azioni sismiche"), False, True)
             wg.AggiungiSottoSottoCapitolo(Lr(1234, "Valutazione forze sismiche"), False, False)
             wg.AggiungiTesto(sf(38420), False)
-            If .ValutazioneForzeSismiche = Settaggi_FormAnalisiLineare.ValutazioneForzeSismiche_Types.A2 Then
+            If .ValutazioneForzeSismiche = Settaggi_FormAnalisiLineare.ValutazioneForzeSismiche_Types.PseudoCarichi Then
                 wg.AggiungiTesto(Lr(1241, "Coefficiente sismico (forma analitica)"), True)
                 wg.AggiungiSottoSottoCapitolo(Lr(1235, "Coefficiente sismico") & sf(84349), False, False) ' θ)
                 wg.AggiungiTesto(sf(38420), False)
@@ -1260,7 +1260,7 @@ Public Class ReportXMLGenerator
     Private Sub GeneraDati()
 
         Dim fas As Integer = mdi.FaseCorrente
-        Dim opzid As OpzioniDisegno = Module_Dati.opzioniDisegno
+        Dim opzid As OpzioniDisegnoLavagna = Module_Dati.opzioniDisegno
 
         wg.AggiungiCapitolo(Lr(1094, "Dati"), True, True)
         wg.AggiungiTesto(Lr(1623, "Di seguito sono riportati i dati utilizzati per l'analisi."), True)
@@ -1362,7 +1362,7 @@ Public Class ReportXMLGenerator
 
         wg.AggiungiSottoCapitolo(Lr(1536, "Griglie"), True, True)
         wg.AggiungiTesto("", True)
-        Dim opzidisegno As OpzioniDisegno = Module_Dati.opzioniDisegno.Clone ' salvo lo stato opzioni originali
+        Dim opzidisegno As OpzioniDisegnoLavagna = Module_Dati.opzioniDisegno.Clone ' salvo lo stato opzioni originali
         opzidisegno.OD_Nodi = False
         opzidisegno.OD_TestiNodi = False
         opzidisegno.OD_ElementiPiani = True
@@ -1416,7 +1416,7 @@ Public Class ReportXMLGenerator
         wg.AggiungiTesto("", True) ' riga vuota
 
         wg.AggiungiSottoSottoCapitolo(Lr(1523, "Triangolazione"), False, True)
-        Dim opzid As OpzioniDisegno = Module_Dati.opzioniDisegno.Clone ' salvo lo stato opzioni originali
+        Dim opzid As OpzioniDisegnoLavagna = Module_Dati.opzioniDisegno.Clone ' salvo lo stato opzioni originali
 
         'GESTIONE OPZIONI STAMPA/DISEGNO VALORE TRASPARENZA SFONDO = CHIARO
         opzid.OD_Nodi = False

@@ -160,7 +160,7 @@ Private ciclo As Integer
                 ' Analyses need a mesh and only the drawing tab open. AndAlso skips the UI-thread
                 ' query for the tab count when there is no mesh.
                 Dim ar_ok As Boolean = abilita_mesh AndAlso
-                            mdi.Invoke(Of Boolean)(Function() mdi.ClosableTabControl1.TabPages.Count = 1)
+                            CBool(mdi.Invoke(New Func(Of Boolean)(Function() mdi.ClosableTabControl1.TabPages.Count = 1)))
 
                 If mdi.RB_AnalisiLineare.Enabled <> ar_ok Then
                     mdi.Invoke(Sub()
@@ -219,7 +219,7 @@ Private ciclo As Integer
 
                 ' A results tab is open whenever more than one tab exists, and only then is the
                 ' contextual results tab shown.
-                Dim contextRis As Boolean = mdi.Invoke(Of Boolean)(Function() mdi.ClosableTabControl1.TabCount > 1)
+                Dim contextRis As Boolean = CBool(mdi.Invoke(New Func(Of Boolean)(Function() mdi.ClosableTabControl1.TabCount > 1)))
                 If mdi.ContextualTabRisultati.Visible <> contextRis Then
                     mdi.Invoke(Sub()
                                    mdi.ContextualTabRisultati.Visible = contextRis
@@ -228,7 +228,7 @@ Private ciclo As Integer
 
                 ' With the first tab selected the model tabs and the analysis group are enabled.
                 ' RibbonTab6 takes the opposite state.
-                Dim condition As Boolean = mdi.Invoke(Of Boolean)(Function() mdi.ClosableTabControl1.SelectedIndex = 0)
+                Dim condition As Boolean = CBool(mdi.Invoke(New Func(Of Boolean)(Function() mdi.ClosableTabControl1.SelectedIndex = 0)))
 
                 If mdi.RibbonTab1.Enabled <> condition Then
                     mdi.Invoke(Sub()

@@ -430,11 +430,11 @@ e_u:
                 End If
                 FindMaxAbsValue(nodalTotals, dofCount, maxValue)
 
-                ' TableAX is resized to stepIndex+1 rows while keeping existing cells, so each
-                ' stage refills from row 1 and drops rows beyond its current step. TableAX must
+                ' TableAX grows to at least stepIndex+1 rows while keeping existing cells, and each
+                ' stage takes its own four columns, as in AnalysisRunner. TableAX must
                 ' already be allocated before entry.
                 Dim oldTable(,) As Object = ModelData.TableAX
-                Dim newTable(stepIndex, ModelData.TableAX.GetLength(1) - 1) As Object
+                Dim newTable(Math.Max(stepIndex, oldTable.GetLength(0) - 1), ModelData.TableAX.GetLength(1) - 1) As Object
                 For row As Integer = 0 To Math.Min(newTable.GetLength(0), oldTable.GetLength(0)) - 1
                     For col As Integer = 0 To Math.Min(newTable.GetLength(1), oldTable.GetLength(1)) - 1
                         newTable(row, col) = oldTable(row, col)
@@ -443,15 +443,16 @@ e_u:
                 ModelData.TableAX = newTable
                 oldTable = Nothing
 
-                ModelData.TableAX(stepIndex, 0) = Math.Round(loadFactor, 4)
-                ModelData.TableAX(stepIndex, 2) = Math.Round(maxValue, 6)
-                ModelData.TableAX(stepIndex, 1) = iteration
+                Dim column As Integer = 4 * (stageIndex - 1)
+                ModelData.TableAX(stepIndex, 0 + column) = Math.Round(loadFactor, 4)
+                ModelData.TableAX(stepIndex, 2 + column) = Math.Round(maxValue, 6)
+                ModelData.TableAX(stepIndex, 1 + column) = iteration
                 ' Reaching N_iter_max stops the step loop. Through the test after the stage
                 ' results, it also stops all later stages once this stage is written.
                 If iteration < N_iter_max Then
-                    ModelData.TableAX(stepIndex, 3) = StringTable.a(22777)
+                    ModelData.TableAX(stepIndex, 3 + column) = StringTable.a(22777)
                 Else
-                    ModelData.TableAX(stepIndex, 3) = StringTable.a(22780)
+                    ModelData.TableAX(stepIndex, 3 + column) = StringTable.a(22780)
                     continueStages = False
                     If Not continueStages Then Exit For
                 End If

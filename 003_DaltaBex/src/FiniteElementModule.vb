@@ -612,8 +612,9 @@ Module FiniteElementModule
             FiniteElementKernels.ProcessElementMaterial(SimulationState.[Variant], gaussPoints, ModelData.LocalElements(element).GlobalName, SimulationState.Rank, coordinates, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), elementStiffness)
             BoltSegmentSolver.AssembleGlobal(ModelData.LocalElements(element).GlobalName, extraStiffness, stage)
             StiffnessAssembler.AddMatrixBlock(dofCount, elementStiffness, extraStiffness)
-            ' Row 4 of the material grid enters as the density multiplier of the element mass.
-            FormElementStiffness(SimulationState.[Variant], gaussPoints, element, coordinates, SimulationState.Grid(4, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), elementMass, massType)
+            ' Row 4 of the material grid (unit weight) divided by 10 is the density of the element mass, as in
+            ' StructuralSolver.BuildConnectivityMatrices.
+            FormElementStiffness(SimulationState.[Variant], gaussPoints, element, coordinates, SimulationState.Grid(4, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType) / 10, elementMass, massType)
             Select Case massType
                 Case 1
                     AssembleStiffness(mass, elementMass, connectivity, element)

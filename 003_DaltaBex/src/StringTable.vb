@@ -16,8 +16,8 @@ Public NotInheritable Class StringTable
         {22759, 61331}, ' AbsorbentBoundary x/Y dashpot: Module_Calcolo.vb:646 / StructuralSolver.vb:1223
         {22771, 57402}, ' AbsorbentBoundary normal x: Module_Calcolo.vb:652 / StructuralSolver.vb:1222
         {22764, 60503}, ' AbsorbentBoundary other normal: Module_Calcolo.vb:652 / StructuralSolver.vb:1238
-        {22652, 61075}, ' damping, one frequency: Module_Calcolo.vb:296 / StructuralSolver.vb:804
-        {22618, 61267}, ' damping, two frequencies: Module_Calcolo.vb:297 / StructuralSolver.vb:812
+        {22652, 61267}, ' damping, one frequency (FrequenzaSingola): Module_Calcolo.vb:297 / StructuralSolver.vb:804
+        {22618, 61075}, ' damping, two frequencies (FrequenzaDoppia): Module_Calcolo.vb:296 / StructuralSolver.vb:812
         {22603, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / ElementMath.8.vb:117
         {23592, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / AnalysisRunner.vb:316
         {24121, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / FiniteElementKernels.vb:709

@@ -1,12 +1,13 @@
 Partial Module StructuralSolver
 
     ''' <summary>
-    ''' Time-domain response of the last construction stage to each record (XScale 8) or to the
-    ''' dynamic loads (XScale 10), by Newmark's method. Damping is Rayleigh damping at the model's
-    ''' first natural frequency (SimulationState.Tag picks the one- or two-frequency form). With
-    ''' Quota 2 (equivalent linear) each record is run again with the moduli and damping ratios read
-    ''' from the decay curves at Scale times the largest shear strain of each element, until their
-    ''' relative change is below Weight or Tier passes are made.
+    ''' Time-domain response of each construction stage to each record (XScale 8) or to the
+    ''' dynamic loads (XScale 10), by Newmark's method; the tables keep the last stage's records.
+    ''' Damping is Rayleigh damping at the model's first natural frequency (SimulationState.Tag
+    ''' picks the one- or two-frequency form). With Quota 2 (equivalent linear) each record is run
+    ''' again with the moduli and damping ratios read from the decay curves at Scale times the
+    ''' largest shear strain of each element, until their relative change is below Weight or Tier
+    ''' passes are made.
     ''' </summary>
     Public Sub RunTimeDomainAnalysis(ByRef nMassType As Short)
         RunRecords(nMassType, 2)
@@ -21,8 +22,7 @@ Partial Module StructuralSolver
     End Sub
 
     Private Sub RunRecords(massType As Short, dampingMode As Short)
-        Dim stage As Integer = UBound(ModelData.StagedTypes)
-        Dim nodeCount, elementCount, n, i, record, pass, passes, stepIndex, steps, gaussCount, dofCount As Integer
+        Dim stage, block, nodeCount, elementCount, n, i, record, pass, passes, stepIndex, steps, gaussCount, dofCount As Integer
         Dim dofX(), dofY(), heights(), location(,) As Integer
         Dim k(), m(), c(), keff(), work() As Double
         Dim u(), v(), acc(), rhs(), tmp(), f(), du() As Double
@@ -39,159 +39,166 @@ Partial Module StructuralSolver
         gaussCount = Choose(SimulationState.[Variant], 1, 3, 4, 4)
         dofCount = Choose(SimulationState.[Variant], 6, 12, 8, 16)
         ' Seven or eight result columns for every stage and every record after the first, as in
-        ' SimulationState.RunStep; record r of the last stage fills block stage + r - 1.
+        ' SimulationState.RunStep. Record r of a stage fills block stage + r - 1, so the last stage's records
+        ' follow the earlier stages, as ElementAssembler reads them for XScale 8 and 10; with XScale 9 it
+        ' reads block stage, which every record then fills. Dynamic loads follow record 1 whatever the record
+        ' (ApplyNodalForces), so XScale 10 runs record 1 alone.
+        Dim records As Integer = If(SimulationState.XScale = 10, 1, SimulationState.Pivot)
         ReDim ModelData.TableZ(CInt(Choose(SimulationState.[Variant], 1, 4, 5, 5)) * SimulationState.Dimension + 1, ModelData.CountAs)
         ReDim ModelData.TableAF(CInt(Choose(SimulationState.[Variant], 1, 4, 5, 5)) * SimulationState.Dimension + 1, ModelData.CountAt)
         ReDim ModelData.TableAA(CInt(Choose(SimulationState.[Variant], 3, 6, 4, 8)) * SimulationState.Dimension + 1, ModelData.CountAu)
         ReDim ModelData.TableAG(CInt(Choose(SimulationState.[Variant], 3, 6, 4, 8)) * SimulationState.Dimension + 1, ModelData.CountAv)
 
         rsl.RaiseProStageMinChanged(0)
-        rsl.RaiseProStageMaxChanged(stage)
-        rsl.RaiseProStageValChanged(stage)
-        rsl.RaiseLblStageNumberTextChanged(CStr(stage))
-        ReDim ModelData.NodeNums(SimulationState.CellCount)
-        ExcavationStageSolver.BuildLocalNumbering(stage, nodeCount, elementCount)
-        ReDim dofX(nodeCount)
-        ReDim dofY(nodeCount)
-        n = 2 * nodeCount
-        ExcavationStageSolver.ClearFixedDisplacements(nodeCount, SimulationState.MinGrade, dofX, dofY, stage)
-        ExcavationStageSolver.AssignDofIndices(nodeCount, n, dofX, dofY)
-        SimulationState.Epoch = n
-        ExcavationStageSolver.BuildGlobalDofMap(SimulationState.Epoch, dofX, dofY)
-        ' Liner nodes add 3 equations when their node has no local number, otherwise 1, as in
-        ' FiniteElementModule.ModelState.
-        For i = 1 To UBound(ModelData.NodeLinerTypes)
-            For Each liner In ModelData.LinerElementTypes.Skip(1)
-                If liner.Stage <= stage And (ModelData.NodeLinerTypes(i).LocalNode = liner.LNodes(1) Or ModelData.NodeLinerTypes(i).LocalNode = liner.LNodes(2)) Then
-                    n += If(ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes), 3, 1)
-                    Exit For
-                End If
-            Next
-        Next
-        ReDim heights(n), location(SimulationState.Dimension, dofCount)
-        ReDim rhs(n), tmp(n), f(n), du(n)
-        Dim inputs = ModelData.PrescribedAccelerations.Skip(1).Where(Function(p) p.StageStart <= stage And p.StageEnd >= stage).Select(Function(p) CInt(p.Name)).ToList()
-
-        rsl.RaiseProEarthquakeMinChanged(0)
-        rsl.RaiseProEarthquakeMaxChanged(SimulationState.Pivot)
-        For record = 1 To SimulationState.Pivot
-            rsl.RaiseProEarthquakeValChanged(record)
-            rsl.RaiseLblEarthquakeValueTextChanged(CStr(record))
-            ' Start values: Young's modulus and damping ratio from the material (constant damping),
-            ' or modulus and damping at the start of the decay curves.
-            ReDim maxShear(elementCount)
-            For i = 1 To elementCount
-                young(i) = SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(i).GlobalName).MaterialType)
-                shear(i) = young(i) / (2 * (1 + SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(i).GlobalName).MaterialType)))
-                damping(i) = SimulationState.Grid(13, ModelData.ElementTypes(ModelData.LocalElements(i).GlobalName).MaterialType) / 100
-            Next
-            If dampingMode = 2 Then ComputeFailureStrains(elementCount, maxShear, 0, shear, damping, young, changes)
-            passes = If(dampingMode = 2 And SimulationState.Quota = 2, Math.Max(1, CInt(SimulationState.Tier)), 1)
-            dt = NodalDisplacements(record)
-            ' StoreElementResults sizes the history for ElementsPerStage - 1 steps.
-            steps = ElementsPerStage(record) - 1
-            a0 = 1 / (beta * dt * dt) : a1 = gamma / (beta * dt) : a2 = 1 / (beta * dt)
-            a3 = 1 / (2 * beta) - 1 : a4 = gamma / beta - 1 : a5 = dt / 2 * (gamma / beta - 2)
-            rsl.RaiseProIterationMinChanged(0)
-            rsl.RaiseProIterationMaxChanged(passes)
-            For pass = 1 To passes
-                rsl.RaiseProIterationValChanged(pass)
-                rsl.RaiseLblIterValueTextChanged(CStr(pass))
-                AssembleMaterialStiffness(dampingMode, gaussCount, elementCount, n, k, m, c, work, heights, location, dofX, dofY, stage, massType, damping, frequency, young)
-                If dampingMode = 2 And (pass = 1 Or SimulationState.IsHidden) Then
-                    frequency = FundamentalFrequency(k, m, heights, n, dofX, stage)
-                    rsl.RaiseLblOKEigenTextChanged(CStr(Math.Round(frequency / (2 * Math.PI), 4)))
-                    AssembleMaterialStiffness(dampingMode, gaussCount, elementCount, n, k, m, c, work, heights, location, dofX, dofY, stage, massType, damping, frequency, young)
-                End If
-                ComputeTributaryLoads(SimulationState.Pressure, heights, k, m, c, dofX, dofY, stage, SimulationState.Offset)
-                ApplySupportPenalties(UBound(ModelData.PrescribedDisplacements), heights, k, dofX, dofY, stage)
-                ReDim keff(UBound(k))
-                For i = 1 To UBound(k)
-                    keff(i) = k(i) + a0 * m(i) + a1 * c(i)
-                Next
-                LinearSolver.DecomposeCholesky(keff, n, heights)
-
-                For i = 1 To SimulationState.CellCount
-                    ModelData.MatrixAI(i + 1, 2 * record - 1) = 0
-                    ModelData.MatrixAI(i + 1, 2 * record) = 0
-                Next
-                ReDim u(n), v(n), acc(n), stresses(4, SimulationState.Dimension, gaussCount), strains(4, SimulationState.Dimension, gaussCount), maxShear(elementCount)
-                maxShearStress = Nothing
-                stopRequested = False
-                written = False
-                rsl.RaiseProTimeHistoryMinChanged(0)
-                rsl.RaiseProTimeHistoryMaxChanged(steps)
-                For stepIndex = 1 To steps
-                    time = (stepIndex - 1) * dt
-                    rsl.RaiseProTimeHistoryValChanged(stepIndex)
-                    rsl.RaiseLblTimeValueTextChanged(CStr(Math.Round(time, 4)))
-                    rsl.RaiseLblCyclesTextChanged(stepIndex & "/" & steps)
-                    ReDim f(n)
-                    If SimulationState.XScale = 10 Then
-                        ApplyNodalForces(UBound(ModelData.LoadsSecondary), dofX, dofY, f, stage, stepIndex, stopRequested, time, record)
-                    Else
-                        ComputePlasticStress(stage, dofX, dofY, f, stepIndex, SimulationState.Offset, record, dt, SimulationState.Anchor, stopRequested, time)
+        rsl.RaiseProStageMaxChanged(UBound(ModelData.StagedTypes))
+        For stage = 1 To UBound(ModelData.StagedTypes)
+            rsl.RaiseProStageValChanged(stage)
+            rsl.RaiseLblStageNumberTextChanged(CStr(stage))
+            ReDim ModelData.NodeNums(SimulationState.CellCount)
+            ExcavationStageSolver.BuildLocalNumbering(stage, nodeCount, elementCount)
+            ReDim dofX(nodeCount)
+            ReDim dofY(nodeCount)
+            n = 2 * nodeCount
+            ExcavationStageSolver.ClearFixedDisplacements(nodeCount, SimulationState.MinGrade, dofX, dofY, stage)
+            ExcavationStageSolver.AssignDofIndices(nodeCount, n, dofX, dofY)
+            SimulationState.Epoch = n
+            ExcavationStageSolver.BuildGlobalDofMap(SimulationState.Epoch, dofX, dofY)
+            ' Liner nodes add 3 equations when their node has no local number, otherwise 1, as in
+            ' FiniteElementModule.ModelState.
+            For i = 1 To UBound(ModelData.NodeLinerTypes)
+                For Each liner In ModelData.LinerElementTypes.Skip(1)
+                    If liner.Stage <= stage And (ModelData.NodeLinerTypes(i).LocalNode = liner.LNodes(1) Or ModelData.NodeLinerTypes(i).LocalNode = liner.LNodes(2)) Then
+                        n += If(ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes), 3, 1)
+                        Exit For
                     End If
-                    ' Newmark: Keff u(t+dt) = f + M (a0 u + a2 v + a3 a) + C (a1 u + a4 v + a5 a).
-                    For i = 1 To n
-                        tmp(i) = a0 * u(i) + a2 * v(i) + a3 * acc(i)
-                    Next
-                    ProfileProduct(m, heights, tmp, rhs, n)
-                    For i = 1 To n
-                        f(i) += rhs(i)
-                        tmp(i) = a1 * u(i) + a4 * v(i) + a5 * acc(i)
-                    Next
-                    ProfileProduct(c, heights, tmp, rhs, n)
-                    For i = 1 To n
-                        rhs(i) += f(i)
-                    Next
-                    LinearSolver.SubstituteTriangular(keff, rhs, n, heights)
-                    For i = 1 To n
-                        du(i) = rhs(i) - u(i)
-                        tmp(i) = a0 * du(i) - a2 * v(i) - a3 * acc(i)
-                        v(i) += dt * ((1 - gamma) * acc(i) + gamma * tmp(i))
-                        acc(i) = tmp(i)
-                        u(i) = rhs(i)
-                    Next
-                    ' Stresses and strains are written once, at the step that reaches the record's
-                    ' peak-acceleration time; the largest shear strains are tracked at every step.
-                    AccumulateStressResults(record, SimulationState.Rank, du, dofX, dofY, elementCount, location, strains, stresses, stage, maxShear, maxShearStress, stopRequested And Not written)
-                    written = written Or stopRequested
-                    ' Histories in cm, cm/s and cm/s², and the largest displacements of the record.
-                    For i = 1 To n
-                        rhs(i) = u(i) * 100 : tmp(i) = v(i) * 100 : f(i) = acc(i) * 100
-                    Next
-                    MapDisplacementsToElements(nodeU, nodeV, nodeA, lU, lV, lA, lR, lRV, lRA, rhs, tmp, f, SimulationState.CellCount, dofX, dofY, stage)
-                    ' Without the rigid motion of the input nodes (IsRunning), or relative to them
-                    ' (IsSealed, velocities too).
-                    If (SimulationState.IsRunning Or SimulationState.IsSealed) And inputs.Count > 0 Then
-                        Dim baseU = inputs.Average(Function(p) nodeU(2 * p - 1)), baseV = inputs.Average(Function(p) nodeV(2 * p - 1))
-                        For i = 1 To SimulationState.CellCount
-                            If dofX(ModelData.NodeNums(i).LocalName) <> 0 Then
-                                nodeU(2 * i - 1) -= baseU
-                                If SimulationState.IsSealed Then nodeV(2 * i - 1) -= baseV
-                            End If
-                        Next
-                    End If
-                    StoreElementResults(SimulationState.CellCount, dofX, dofY, nodeU, nodeV, nodeA, lU, lV, lA, lR, lRV, lRA, time, stepIndex, stage, record)
-                    For i = 1 To SimulationState.CellCount
-                        ModelData.MatrixAI(i + 1, 0) = i
-                        If Math.Abs(nodeU(2 * i - 1)) > Math.Abs(ModelData.MatrixAI(i + 1, 2 * record - 1)) Then ModelData.MatrixAI(i + 1, 2 * record - 1) = nodeU(2 * i - 1)
-                        If Math.Abs(nodeU(2 * i)) > Math.Abs(ModelData.MatrixAI(i + 1, 2 * record)) Then ModelData.MatrixAI(i + 1, 2 * record) = nodeU(2 * i)
-                    Next
                 Next
-                If Not written Then AccumulateStressResults(record, SimulationState.Rank, New Double(n) {}, dofX, dofY, elementCount, location, strains, stresses, stage, maxShear, maxShearStress, True)
-                If passes = 1 Then Exit For
-                ' Equivalent-linear update from the largest shear strains of this pass.
-                ComputeFailureStrains(elementCount, maxShear, SimulationState.Scale, shear, damping, young, changes)
+            Next
+            ReDim heights(n), location(SimulationState.Dimension, dofCount)
+            ReDim rhs(n), tmp(n), f(n), du(n)
+            Dim inputs = ModelData.PrescribedAccelerations.Skip(1).Where(Function(p) p.StageStart <= stage And p.StageEnd >= stage).Select(Function(p) CInt(p.Name)).ToList()
+
+            rsl.RaiseProEarthquakeMinChanged(0)
+            rsl.RaiseProEarthquakeMaxChanged(records)
+            For record = 1 To records
+                block = If(SimulationState.XScale = 9, 1, record)
+                rsl.RaiseProEarthquakeValChanged(record)
+                rsl.RaiseLblEarthquakeValueTextChanged(CStr(record))
+                ' Start values: Young's modulus and damping ratio from the material (constant damping),
+                ' or modulus and damping at the start of the decay curves.
+                ReDim maxShear(elementCount)
                 For i = 1 To elementCount
-                    changes(i) = If(shear(i) = 0, 0, changes(i) / shear(i))
+                    young(i) = SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(i).GlobalName).MaterialType)
+                    shear(i) = young(i) / (2 * (1 + SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(i).GlobalName).MaterialType)))
+                    damping(i) = SimulationState.Grid(13, ModelData.ElementTypes(ModelData.LocalElements(i).GlobalName).MaterialType) / 100
                 Next
-                Dim converged = IsConverged(changes, shear, SimulationState.Weight, norm)
-                rsl.RaiseLblErrorValueTextChanged(CStr(Math.Round(norm, 6)))
-                If converged Then Exit For
+                If dampingMode = 2 Then ComputeFailureStrains(elementCount, maxShear, 0, shear, damping, young, changes)
+                passes = If(dampingMode = 2 And SimulationState.Quota = 2, Math.Max(1, CInt(SimulationState.Tier)), 1)
+                dt = NodalDisplacements(record)
+                ' StoreElementResults sizes the history for ElementsPerStage - 1 steps.
+                steps = ElementsPerStage(record) - 1
+                a0 = 1 / (beta * dt * dt) : a1 = gamma / (beta * dt) : a2 = 1 / (beta * dt)
+                a3 = 1 / (2 * beta) - 1 : a4 = gamma / beta - 1 : a5 = dt / 2 * (gamma / beta - 2)
+                rsl.RaiseProIterationMinChanged(0)
+                rsl.RaiseProIterationMaxChanged(passes)
+                For pass = 1 To passes
+                    rsl.RaiseProIterationValChanged(pass)
+                    rsl.RaiseLblIterValueTextChanged(CStr(pass))
+                    AssembleMaterialStiffness(dampingMode, gaussCount, elementCount, n, k, m, c, work, heights, location, dofX, dofY, stage, massType, damping, frequency, young)
+                    If dampingMode = 2 And (pass = 1 Or SimulationState.IsHidden) Then
+                        frequency = FundamentalFrequency(k, m, heights, n, dofX, stage)
+                        rsl.RaiseLblOKEigenTextChanged(CStr(Math.Round(frequency / (2 * Math.PI), 4)))
+                        AssembleMaterialStiffness(dampingMode, gaussCount, elementCount, n, k, m, c, work, heights, location, dofX, dofY, stage, massType, damping, frequency, young)
+                    End If
+                    ComputeTributaryLoads(SimulationState.Pressure, heights, k, m, c, dofX, dofY, stage, SimulationState.Offset)
+                    ApplySupportPenalties(UBound(ModelData.PrescribedDisplacements), heights, k, dofX, dofY, stage)
+                    ReDim keff(UBound(k))
+                    For i = 1 To UBound(k)
+                        keff(i) = k(i) + a0 * m(i) + a1 * c(i)
+                    Next
+                    LinearSolver.DecomposeCholesky(keff, n, heights)
+
+                    For i = 1 To SimulationState.CellCount
+                        ModelData.MatrixAI(i + 1, 2 * record - 1) = 0
+                        ModelData.MatrixAI(i + 1, 2 * record) = 0
+                    Next
+                    ReDim u(n), v(n), acc(n), stresses(4, SimulationState.Dimension, gaussCount), strains(4, SimulationState.Dimension, gaussCount), maxShear(elementCount)
+                    maxShearStress = Nothing
+                    stopRequested = False
+                    written = False
+                    rsl.RaiseProTimeHistoryMinChanged(0)
+                    rsl.RaiseProTimeHistoryMaxChanged(steps)
+                    For stepIndex = 1 To steps
+                        time = (stepIndex - 1) * dt
+                        rsl.RaiseProTimeHistoryValChanged(stepIndex)
+                        rsl.RaiseLblTimeValueTextChanged(CStr(Math.Round(time, 4)))
+                        rsl.RaiseLblCyclesTextChanged(stepIndex & "/" & steps)
+                        ReDim f(n)
+                        If SimulationState.XScale = 10 Then
+                            ApplyNodalForces(UBound(ModelData.LoadsSecondary), dofX, dofY, f, stage, stepIndex, stopRequested, time, record)
+                        Else
+                            ComputePlasticStress(stage, dofX, dofY, f, stepIndex, SimulationState.Offset, record, dt, SimulationState.Anchor, stopRequested, time)
+                        End If
+                        ' Newmark: Keff u(t+dt) = f + M (a0 u + a2 v + a3 a) + C (a1 u + a4 v + a5 a).
+                        For i = 1 To n
+                            tmp(i) = a0 * u(i) + a2 * v(i) + a3 * acc(i)
+                        Next
+                        ProfileProduct(m, heights, tmp, rhs, n)
+                        For i = 1 To n
+                            f(i) += rhs(i)
+                            tmp(i) = a1 * u(i) + a4 * v(i) + a5 * acc(i)
+                        Next
+                        ProfileProduct(c, heights, tmp, rhs, n)
+                        For i = 1 To n
+                            rhs(i) += f(i)
+                        Next
+                        LinearSolver.SubstituteTriangular(keff, rhs, n, heights)
+                        For i = 1 To n
+                            du(i) = rhs(i) - u(i)
+                            tmp(i) = a0 * du(i) - a2 * v(i) - a3 * acc(i)
+                            v(i) += dt * ((1 - gamma) * acc(i) + gamma * tmp(i))
+                            acc(i) = tmp(i)
+                            u(i) = rhs(i)
+                        Next
+                        ' Stresses and strains are written once, at the step that reaches the record's
+                        ' peak-acceleration time; the largest shear strains are tracked at every step.
+                        AccumulateStressResults(block, SimulationState.Rank, du, dofX, dofY, elementCount, location, strains, stresses, stage, maxShear, maxShearStress, stopRequested And Not written)
+                        written = written Or stopRequested
+                        ' Histories in cm, cm/s and cm/s², and the largest displacements of the record.
+                        For i = 1 To n
+                            rhs(i) = u(i) * 100 : tmp(i) = v(i) * 100 : f(i) = acc(i) * 100
+                        Next
+                        MapDisplacementsToElements(nodeU, nodeV, nodeA, lU, lV, lA, lR, lRV, lRA, rhs, tmp, f, SimulationState.CellCount, dofX, dofY, stage)
+                        ' Without the rigid motion of the input nodes (IsRunning), or relative to them
+                        ' (IsSealed, velocities too).
+                        If (SimulationState.IsRunning Or SimulationState.IsSealed) And inputs.Count > 0 Then
+                            Dim baseU = inputs.Average(Function(p) nodeU(2 * p - 1)), baseV = inputs.Average(Function(p) nodeV(2 * p - 1))
+                            For i = 1 To SimulationState.CellCount
+                                If dofX(ModelData.NodeNums(i).LocalName) <> 0 Then
+                                    nodeU(2 * i - 1) -= baseU
+                                    If SimulationState.IsSealed Then nodeV(2 * i - 1) -= baseV
+                                End If
+                            Next
+                        End If
+                        StoreElementResults(SimulationState.CellCount, dofX, dofY, nodeU, nodeV, nodeA, lU, lV, lA, lR, lRV, lRA, time, stepIndex, stage, record)
+                        For i = 1 To SimulationState.CellCount
+                            ModelData.MatrixAI(i + 1, 0) = i
+                            If Math.Abs(nodeU(2 * i - 1)) > Math.Abs(ModelData.MatrixAI(i + 1, 2 * record - 1)) Then ModelData.MatrixAI(i + 1, 2 * record - 1) = nodeU(2 * i - 1)
+                            If Math.Abs(nodeU(2 * i)) > Math.Abs(ModelData.MatrixAI(i + 1, 2 * record)) Then ModelData.MatrixAI(i + 1, 2 * record) = nodeU(2 * i)
+                        Next
+                    Next
+                    If Not written Then AccumulateStressResults(block, SimulationState.Rank, New Double(n) {}, dofX, dofY, elementCount, location, strains, stresses, stage, maxShear, maxShearStress, True)
+                    If passes = 1 Then Exit For
+                    ' Equivalent-linear update from the largest shear strains of this pass.
+                    ComputeFailureStrains(elementCount, maxShear, SimulationState.Scale, shear, damping, young, changes)
+                    For i = 1 To elementCount
+                        changes(i) = If(shear(i) = 0, 0, changes(i) / shear(i))
+                    Next
+                    Dim converged = IsConverged(changes, shear, SimulationState.Weight, norm)
+                    rsl.RaiseLblErrorValueTextChanged(CStr(Math.Round(norm, 6)))
+                    If converged Then Exit For
+                Next
+                ElementAssembler.AssembleElements(SimulationState.Rank, SimulationState.Dimension, stage, block)
             Next
-            ElementAssembler.AssembleElements(SimulationState.Rank, SimulationState.Dimension, stage, record)
         Next
     End Sub
 

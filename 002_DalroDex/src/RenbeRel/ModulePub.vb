@@ -44,7 +44,7 @@ Module ModulePub
     Public Function LoadResourcesFromFile(ByRef llanguage As String) As Boolean
         On Error Resume Next
 
-        Dim RES_Path As String = My.Application.Info.DirectoryPath & df.sf(80040)
+        Dim RES_Path As String = Global.DalroDex.My.Application.Info.DirectoryPath & df.sf(80040)
 
 
         Dim sr As String

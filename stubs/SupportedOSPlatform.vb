@@ -1,0 +1,15 @@
+' Stands in for System.Runtime.Versioning.SupportedOSPlatformAttribute of .NET 5 and later, which net48 lacks.
+Namespace System.Runtime.Versioning
+
+    <AttributeUsage(AttributeTargets.All, AllowMultiple:=True, Inherited:=False)>
+    Public NotInheritable Class SupportedOSPlatformAttribute
+        Inherits Attribute
+
+        Public ReadOnly Property PlatformName As String
+
+        Public Sub New(platformName As String)
+            Me.PlatformName = platformName
+        End Sub
+    End Class
+
+End Namespace
