@@ -1,6 +1,13 @@
 Imports System.Threading
 Imports DaltaBex
+Imports DaltaBex.Strutture
 
+''' <summary>
+''' The static analyses of Solver.Calcola other than the linear one, each on a small SolverModello built as
+''' Module_Calcolo.CreaSolver builds it and checked against a hand value. The nonlinear ones run with both stiffness
+''' updates the analysis window offers (selfWeight 1: tangent, AnalysisRunner/NonlinearSolver; 2: ElementMath), the
+''' two solver paths.
+''' </summary>
 Public Class SolverStaticTests
     Private Shared Function Esegui(m As SolverModello, tipo As Solver.TipiAnalisi) As Solver.RisultatiAnalisi
         Dim s = m.Crea(tipo)
@@ -8,111 +15,174 @@ Public Class SolverStaticTests
         Return s.GeneraRisultati()
     End Function
 
-    Private Shared Sub Stampa(t As Object(,))
-        If t Is Nothing Then Console.WriteLine("Nothing") : Return
-        For r = 0 To t.GetLength(0) - 1
-            Dim l = ""
-            For c = 0 To t.GetLength(1) - 1
-                l &= If(t(r, c) Is Nothing, ".", t(r, c).ToString) & " | "
-            Next
-            Console.WriteLine(l)
+    ''' <summary>Last load factor of the nonlinear report (column 0) reached in fewer than maxIter iterations (column 1).</summary>
+    Private Shared Function UltimoConvergente(t As Object(,), maxIter As Integer) As Double
+        Dim ultimo = 0.0
+        For r = 1 To t.GetLength(0) - 1
+            If t(r, 0) Is Nothing OrElse CInt(t(r, 1)) >= maxIter Then Exit For
+            ultimo = CDbl(t(r, 0))
         Next
-    End Sub
+        Return ultimo
+    End Function
 
+    ''' <summary>
+    ''' Half of a strip footing (half-width 1) on weightless undrained clay, loaded up to twice Prandtl's collapse
+    ''' pressure q = (2 + pi) cu. Settlement grows linearly up to the first yield, at pi cu (0.61 q), then faster;
+    ''' the last converged load lies within 30% above q.
+    ''' </summary>
     <Fact>
-    Public Sub CapacitaPortante()
+    Public Sub CapacitaPortanteFondazioneNastriforme()
         Const Cu As Double = 10
-        For Each sw In {1S, 2S}
-        Dim m As New SolverModello(4, 4, 4, 4, 1, True) With {.MaxNumberOfLoadSteps = 20, .selfWeight = sw}
-        m.Materiale(10000, 0.3, 0, StringTable.a(24237), c:=Cu)
         Dim q = (2 + Math.PI) * Cu
-        m.Carico(m.Nodo(0, 4), 0, -q / 6)
-        m.Carico(m.Nodo(0, 4) + 1, 0, -q * 2 / 3)
-        m.Carico(m.Nodo(1, 4), 0, -q / 6)
-        Dim r = Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_BearingCapacity)
-        Stampa(r.Frm_NonlinearRepot_VSFlexGrid1)
+        For Each rigidezza In {1S, 2S}
+            Dim m As New SolverModello(4, 4, 4, 4, 1, True) With {.MaxNumberOfLoadSteps = 20, .selfWeight = rigidezza}
+            m.Materiale(10000, 0.3, 0, StringTable.a(24237), c:=Cu)
+            ' Consistent nodal forces of the 6-node edge under the footing: 1/6, 2/3, 1/6.
+            m.Carico(m.Nodo(0, 4), 0, -q / 6)
+            m.Carico(m.Nodo(0, 4) + 1, 0, -q * 2 / 3)
+            m.Carico(m.Nodo(1, 4), 0, -q / 6)
+            Dim t = Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_BearingCapacity).Frm_NonlinearRepot_VSFlexGrid1
+            Dim u1 = CDbl(t(1, 2))
+            Assert.Equal(0.1, CDbl(t(1, 0)), 6)
+            Assert.Equal(5, CDbl(t(5, 2)) / u1, 1)
+            Assert.True(CDbl(t(10, 2)) > 1.5 * 10 * u1)
+            Dim collasso = UltimoConvergente(t, m.MaxNumberOfIterationsStep)
+            Assert.InRange(collasso, 0.9, 1.3)
         Next
     End Sub
 
+    ''' <summary>
+    ''' A vertical cut 3 m high in clay (c 24 kPa, phi 0, gamma 20): Taylor's stability number 3.83 gives
+    ''' FS = 3.83 c / (gamma H) = 1.53. The strength reduction, from 1 in steps of 0.1, must stop within 25% of it.
+    ''' </summary>
     <Fact>
-    Public Sub Pendio()
+    Public Sub FattoreDiSicurezzaScavoVerticale()
         Const C As Double = 24, Gamma As Double = 20, Hc As Double = 3
-        For Each n In {1, 2, 4}
-        Dim m As New SolverModello(2 * n, n, 6, Hc, 1, True) With {.If_SafetyFactor_SetPhi = True, .initialSafetyFactor = 1, .MaxNumberOfLoadSteps = 30, .selfWeight = 2}
-        m.Materiale(10000, 0.3, Gamma, StringTable.a(24237), c:=C)
-        For i = 1 To UBound(m.Nodi)
-            If m.Nodi(i).x = m.B And m.Nodi(i).Y > 0 Then m.Vincoli(i).DX = ""
-        Next
-        Dim r = Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability)
-        Stampa(r.Frm_NonlinearRepot_VSFlexGrid1)
-        Console.WriteLine("Taylor FS " & 3.83 * C / (Gamma * Hc))
-        Next
-    End Sub
-
-    <Fact>
-    Public Sub Fasi()
-        For Each sw In {1S, 2S}
-        Dim m As New SolverModello(4, 2, 4, 2, 2) With {.selfWeight = sw}
-        m.Materiale(10000, 0.3, 20, StringTable.a(24237), c:=50, phi:=30)
-        m.Regioni = 2
-        For e = 9 To 16
-            If e > 12 Then m.Elementi(e).RegionType = 2
-        Next
-        m.Fasi(2).Region(2) = "virtuale"
-        For r = 1 To 2 : m.Gravita(2).Region(r) = StringTable.a(61401) : Next
-        m.Carico(m.Nodo(0, 2), 0, -50, 2)
-        m.MaterialiBeam = {Nothing, New Strutture.BeamMaterial_Type With {.Number = 1, .YoungModulus = 200000000.0, .area = 0.001, .InertialMoment = 0.000001, .ShearModulus = 80000000.0, .ShearArea = 0.001, .YieldStrength = 1000000.0}}
-        Dim chiodo As New Strutture.Bolt_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 2, .ModelType = StringTable.a(37983), .Behaviour = StringTable.a(38181)}
-        chiodo.Initialize()
-        chiodo.x(1) = 0.25 : chiodo.Y(1) = 0.5 : chiodo.x(2) = 3.75 : chiodo.Y(2) = 0.5
-        m.Chiodi = {Nothing, chiodo}
-        Dim geo As New Strutture.Geosynthetic_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 2, .Behaviour = StringTable.a(32951)}
-        geo.Initialize() : geo.Nodes(1) = m.Nodo(0, 1) : geo.Nodes(2) = m.Nodo(1, 1)
-        m.Geosintetici = {Nothing, geo}
-        m.NodiLiner = {Nothing, New Strutture.NodeLiner_Type With {.LocalNode = 1, .GlobalNode = m.Nodo(2, 1), .x = 2, .Y = 1}, New Strutture.NodeLiner_Type With {.LocalNode = 2, .GlobalNode = m.Nodo(2, 2), .x = 2, .Y = 2}}
-        Dim liner As New Strutture.Liner_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 2, .ElementType = StringTable.a(34136)}
-        liner.Initialize() : liner.Nodes(1) = m.Nodo(2, 1) : liner.Nodes(2) = m.Nodo(2, 2) : liner.LNodes(1) = 1 : liner.LNodes(2) = 2
-        m.ElementiLiner = {Nothing, liner}
-        Dim res = Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction)
-        Stampa(res.Frm_NonlinearRepot_VSFlexGrid1)
-        Stampa(res.Frm_GaussSTresses_VSFlexGrid1)
-        For Each t In {res.Frm_GaussSTresses_VSFlexGrid3, res.Frm_GaussSTresses_VSFlexGrid4, res.Frm_GaussSTresses_VSFlexGrid5, res.Frm_GaussSTresses_VSFlexGrid6, res.Frm_Displacements_VSFlexGrid3, res.Frm_Displacements_VSFlexGrid4, res.Frm_Displacements_VSFlexGrid5, res.Frm_Displacements_VSFlexGrid6}
-            Console.WriteLine("----") : Stampa(t)
-        Next
-        Dim u = res.Frm_Displacements_VSFlexGrid1
-        For Each nn In {7, 8}
-            Console.WriteLine("U " & nn & ": " & u(nn, 0) & " " & u(nn, 1) & " " & u(nn, 2) & " " & u(nn, 3) & " " & u(nn, 4) & " " & u(nn + 1, 1))
-        Next
-        For Each sg In res.G_BoltSegments
-            Console.WriteLine(sg.PlaneElem & " " & sg.X1 & "," & sg.Y1 & " - " & sg.x2 & "," & sg.y2 & " L=" & sg.lung & " st=" & sg.Stage)
-        Next
-        Next
-    End Sub
-
-    <Fact>
-    Public Sub Falda()
-        Dim m As New SolverModello(4, 2, 8, 4) With {.singleTimeAnalysis = True, .GWT = True, .peso_unit_Acqua = 10, .penalValoreBC = 1.0E+20, .SaveNthIteration = 30}
-        m.Materiale(10000, 0.3, 20, "Elastic", k:=0.001)
-        ReDim m.Falda(2)
-        m.Falda(1) = New Strutture.GWT_Type With {.Name = 1, .x = 0, .Y = 3, .StageStart = 1, .StageEnd = 1}
-        m.Falda(2) = New Strutture.GWT_Type With {.Name = 2, .x = 8, .Y = 3, .StageStart = 1, .StageEnd = 1}
-        Dim res = Esegui(m, Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT)
-        Stampa(res.Frm_GroundWaterTable_VSFlexGrid2)
-    End Sub
-
-    <Fact>
-    Public Sub Filtrazione()
-        For Each n In {2, 4}
-            Dim m As New SolverModello(2 * n, n, 8, 4) With {.peso_unit_Acqua = 10, .penalValoreBC = 1.0E+20, .SaveNthIteration = 30, .GSafetyFactor = 1, .singleTimeAnalysis = True}
-            m.Materiale(10000, 0.3, 20, "Elastic", k:=0.001)
-            For j = 0 To n
-                m.Potenziale(m.Nodo(0, j), 4)
-                Dim y = m.Nodi(m.Nodo(2 * n, j)).Y
-                m.Potenziale(m.Nodo(2 * n, j), Math.Max(y, 2), If(y > 2, 2S, 1S))
+        For Each rigidezza In {1S, 2S}
+            Dim m As New SolverModello(8, 4, 6, Hc, 1, True) With {.If_SafetyFactor_SetPhi = True, .initialSafetyFactor = 1, .MaxNumberOfLoadSteps = 20, .selfWeight = rigidezza}
+            m.Materiale(10000, 0.3, Gamma, StringTable.a(24237), c:=C)
+            For i = 1 To UBound(m.Nodi)
+                If m.Nodi(i).x = m.B And m.Nodi(i).Y > 0 Then m.Vincoli(i).DX = ""
             Next
-            Dim res = Esegui(m, Solver.TipiAnalisi.SteadyStateAnalisys_7)
-            Stampa(res.Frm_Displacements_VSFlexGrid2)
-            Console.WriteLine("Dupuit " & 0.001 * (16 - 4) / 16)
+            Dim t = Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability).Frm_NonlinearRepot_VSFlexGrid1
+            Assert.InRange(UltimoConvergente(t, m.MaxNumberOfIterationsStep) / (3.83 * C / (Gamma * Hc)), 0.75, 1.25)
         Next
+    End Sub
+    ''' <summary>
+    ''' A 4 x 2 m block in two layers; in stage 2 the upper right quarter (region 2) is taken out, a load goes on the
+    ''' top left corner and a nail, a geosynthetic and a liner enter, each stage in one load step. Stage 1 is
+    ''' geostatic (sigma_y = -gamma depth, as a layer mean); the excavated elements carry no stress in stage 2; the nail
+    ''' is cut into one segment per host triangle, together as long as the nail; the geosynthetic, absent in stage 1,
+    ''' carries N = EA (u2 - u1) / L from its end nodes' horizontal displacements in stage 2 (cm in the tables).
+    ''' </summary>
+    <Fact>
+    Public Sub FasiCostruttiveConScavoChiodoGeosinteticoRivestimento()
+        Const Gamma As Double = 20, EA As Double = 200000
+        For Each rigidezza In {1S, 2S}
+            Dim m As New SolverModello(4, 2, 4, 2, 2) With {.selfWeight = rigidezza, .StrainIncrement = 1}
+            m.Materiale(10000, 0.3, Gamma, StringTable.a(24237), c:=50, phi:=30)
+            m.Regioni = 2
+            For e = 13 To 16
+                m.Elementi(e).RegionType = 2
+            Next
+            ' The inactive region's code is the literal the solver tests (ExcavationStageSolver.BuildLocalNumbering).
+            m.Fasi(2).Region(2) = "virtuale"
+            m.Gravita(2).Region(1) = StringTable.a(61401)
+            m.Gravita(2).Region(2) = StringTable.a(61401)
+            m.Carico(m.Nodo(0, 2), 0, -50, 2)
+            m.MaterialiBeam = {Nothing, New BeamMaterial_Type With {.Number = 1, .YoungModulus = EA * 1000, .area = 0.001, .InertialMoment = 0.000001, .ShearModulus = 80000000.0, .ShearArea = 0.001, .YieldStrength = 1000000.0}}
+            Dim chiodo As New Bolt_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 2, .ModelType = StringTable.a(37983), .Behaviour = StringTable.a(38181)}
+            chiodo.Initialize()
+            chiodo.x(1) = 0.25 : chiodo.Y(1) = 0.5 : chiodo.x(2) = 3.75 : chiodo.Y(2) = 0.5
+            m.Chiodi = {Nothing, chiodo}
+            Dim geo As New Geosynthetic_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 2, .Behaviour = StringTable.a(32951)}
+            geo.Initialize() : geo.Nodes(1) = m.Nodo(0, 1) : geo.Nodes(2) = m.Nodo(1, 1)
+            m.Geosintetici = {Nothing, geo}
+            m.NodiLiner = {Nothing, New NodeLiner_Type With {.LocalNode = 1, .GlobalNode = m.Nodo(2, 1), .x = 2, .Y = 1}, New NodeLiner_Type With {.LocalNode = 2, .GlobalNode = m.Nodo(2, 2), .x = 2, .Y = 2}}
+            Dim liner As New Liner_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 2, .ElementType = StringTable.a(34136)}
+            liner.Initialize() : liner.Nodes(1) = m.Nodo(2, 1) : liner.Nodes(2) = m.Nodo(2, 2) : liner.LNodes(1) = 1 : liner.LNodes(2) = 2
+            m.ElementiLiner = {Nothing, liner}
+            Dim r = Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction)
+
+            ' Stress rows are element + 1, eight columns a stage: sigma_x, sigma_y, ...
+            Dim sg = r.Frm_GaussSTresses_VSFlexGrid1
+            For strato = 0 To 1
+                Dim media = Enumerable.Range(8 * strato + 1, 8).Average(Function(e) CDbl(sg(e + 1, 2)))
+                Assert.Equal(-Gamma * (1.5 - strato), media, 0)
+            Next
+            For e = 1 To 16
+                Assert.Equal(e > 12, sg(e + 1, 10) Is Nothing)
+            Next
+            Dim segmenti = r.G_BoltSegments.Skip(1).ToArray()
+            Assert.Equal(8, segmenti.Length)
+            Assert.Equal(3.5, segmenti.Sum(Function(s) s.lung), 9)
+            For Each s In segmenti
+                Dim nodi = m.Elementi(s.PlaneElem).Nodes.Skip(1).Take(3).Select(Function(n) m.Nodi(n)).ToArray()
+                Assert.Equal(0.5, s.Y1, 9)
+                Assert.InRange((s.X1 + s.x2) / 2, nodi.Min(Function(n) n.x), nodi.Max(Function(n) n.x))
+                Assert.Equal(2, s.Stage)
+            Next
+            Assert.Null(r.Frm_GaussSTresses_VSFlexGrid3(2, 1))
+            Assert.NotNull(r.Frm_GaussSTresses_VSFlexGrid3(3, 7))
+            Assert.Null(r.Frm_GaussSTresses_VSFlexGrid4(2, 1))
+            Assert.NotNull(r.Frm_GaussSTresses_VSFlexGrid4(2, 7))
+            Assert.Null(r.Frm_GaussSTresses_VSFlexGrid5(2, 1))
+            ' Displacement rows are node + 1, two columns a stage.
+            Dim u = r.Frm_Displacements_VSFlexGrid1
+            Dim du = Function(n As Integer) (u(n + 1, 3) - u(n + 1, 1)) / 100
+            Assert.Equal(EA * (du(geo.Nodes(2)) - du(geo.Nodes(1))), CDbl(r.Frm_GaussSTresses_VSFlexGrid5(2, 3)), 6)
+        Next
+    End Sub
+
+    ''' <summary>Water table flat at y = 3 over a 4 m deep block: u = -gamma_w (3 - y) below it, nothing above.</summary>
+    <Fact>
+    Public Sub FaldaPiana()
+        Dim m As New SolverModello(4, 4, 8, 4) With {.singleTimeAnalysis = True, .GWT = True, .peso_unit_Acqua = 10, .penalValoreBC = 1.0E+20, .SaveNthIteration = 30}
+        m.Materiale(10000, 0.3, 20, "Elastic", k:=0.001)
+        m.Falda = {Nothing, New GWT_Type With {.Name = 1, .x = 0, .Y = 3, .StageStart = 1, .StageEnd = 1}, New GWT_Type With {.Name = 2, .x = 8, .Y = 3, .StageStart = 1, .StageEnd = 1}}
+        Dim p = Esegui(m, Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT).Frm_GroundWaterTable_VSFlexGrid2
+        For i = 1 To UBound(m.Nodi)
+            Assert.Equal(i, CInt(p(i + 1, 0)))
+            Assert.Equal(-10 * Math.Max(0, 3 - m.Nodi(i).Y), CDbl(p(i + 1, 1)), 9)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Confined flow through an 8 m long, 4 m high block (k = 0.001 m/s), head 4 m upstream and 2 m downstream:
+    ''' Darcy gives q = k i A = 0.001 x 2/8 x 4 = 0.001 m3/s per metre, heads linear in x.
+    ''' </summary>
+    <Fact>
+    Public Sub FiltrazioneConfinata()
+        ' The seepage window passes the steady flag only for its other choices (Module_Calcolo.CreaSolver); the
+        ' flow assembly needs it (one head per node).
+        Dim m As New SolverModello(4, 2, 8, 4) With {.singleTimeAnalysis = True, .peso_unit_Acqua = 10, .penalValoreBC = 1.0E+20, .SaveNthIteration = 30}
+        m.Materiale(10000, 0.3, 20, "Elastic", k:=0.001)
+        For j = 0 To 2
+            m.Potenziale(m.Nodo(0, j), 4)
+            m.Potenziale(m.Nodo(4, j), 2)
+        Next
+        Dim t = Esegui(m, Solver.TipiAnalisi.SteadyStateAnalisys_4).Frm_Displacements_VSFlexGrid2
+        For i = 1 To UBound(m.Nodi)
+            Assert.Equal(4 - m.Nodi(i).x / 4, CDbl(t(i + 1, 1)), 9)
+        Next
+        Assert.Equal(0.001, CDbl(t(UBound(m.Nodi) + 2, 2)), 9)
+        Assert.Equal(-0.001, CDbl(t(UBound(m.Nodi) + 3, 2)), 9)
+    End Sub
+
+    ''' <summary>
+    ''' The same block with a free surface: water 4 m upstream, 2 m downstream, seepage face above. Dupuit's
+    ''' q = k (h1^2 - h2^2) / (2 L) = 0.00075 m3/s per metre; the coarse mesh must come within 20%.
+    ''' </summary>
+    <Fact>
+    Public Sub FiltrazioneASuperficieLibera()
+        Dim m As New SolverModello(8, 4, 8, 4) With {.singleTimeAnalysis = True, .GSafetyFactor = 1, .peso_unit_Acqua = 10, .penalValoreBC = 1.0E+20, .SaveNthIteration = 30}
+        m.Materiale(10000, 0.3, 20, "Elastic", k:=0.001)
+        For j = 0 To 4
+            m.Potenziale(m.Nodo(0, j), 4)
+            Dim y = m.Nodi(m.Nodo(8, j)).Y
+            m.Potenziale(m.Nodo(8, j), Math.Max(y, 2), If(y > 2, 2S, 1S))
+        Next
+        Dim t = Esegui(m, Solver.TipiAnalisi.SteadyStateAnalisys_7).Frm_Displacements_VSFlexGrid2
+        Assert.InRange(CDbl(t(UBound(m.Nodi) + 2, 2)) / (0.001 * (16 - 4) / 16), 0.8, 1.2)
     End Sub
 End Class

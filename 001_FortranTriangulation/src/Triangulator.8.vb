@@ -397,6 +397,7 @@ Partial Friend Class Triangulator
         Fraction = xEye
         PivotY = yEye
         EdgeCount = vertexCount
+        ' Set when the eye is a vertex of the polygon, the first and last vertex then differing.
         IsConverged = x(xOff) <> x(vertexCount + xOff) Or y(yOff) <> y(vertexCount + yOff)
         visible(visibleOff) = 0
         OutputIndex = 0
@@ -409,8 +410,8 @@ Partial Friend Class Triangulator
             ResultCode = 3
         End If
         Do While ResultCode <> 7
-            ' Every step moves CurrentIndex on or ends the sweep, so more steps than this mean a
-            ' polygon that is not simple.
+            ' The steps move CurrentIndex on, so more of them than this mean a polygon that is
+            ' not simple.
             steps = steps + 1
             If steps > 4 * vertexCount + 10 Then
                 ErrorCode = 206
@@ -462,9 +463,9 @@ Partial Friend Class Triangulator
     ''' <summary>
     ''' Sweep step while the boundary turns left around the eye: the top of the stack is vertex
     ''' CurrentIndex and the entry below it lies on the edge that reaches it. Vertices are pushed
-    ''' while the angle grows. A turn back goes to the right step (2) when the boundary turns right,
-    ''' else to the scan behind the top (3). Crossing the ray from the eye through the last vertex
-    ''' goes to the scan outside the eye's corner (4) with the crossing in Scale/TargetY.
+    ''' while the angle grows. A turn back goes to the right step (2) when it comes in front of the
+    ''' last edge, else to the scan behind the top (3). Crossing the ray from the eye through the
+    ''' last vertex pushes the crossing and goes to the scan outside the eye's corner (4).
     ''' </summary>
     Public Sub VisibleLeft(ByRef x As Double(), xOff As Integer, ByRef y As Double(), yOff As Integer, ByRef nabor As Integer(), naborOff As Integer)
         Dim nextIndex, side As Integer
@@ -522,8 +523,9 @@ Partial Friend Class Triangulator
     ''' the stack. Entries hidden by it are popped down to the stack segment that the ray from the
     ''' eye through the vertex meets; the point hit there and the vertex are pushed. If the edge
     ''' passes through a stack segment into the pocket behind it, the stack keeps the segment's near
-    ''' end, the crossing goes to Scale/TargetY and the scan for the way out (6) follows. With the
-    ''' whole stack popped the vertex lies behind vertex 0 and the scan behind the top (3) follows.
+    ''' end, the crossing goes to Scale/TargetY and the scan for the way out (6) follows; a vertex
+    ''' behind a stack vertex, or behind vertex 0 once the whole stack is popped, leads to the scan
+    ''' behind the top (3).
     ''' </summary>
     Public Sub VisibleRight(ByRef x As Double(), xOff As Integer, ByRef y As Double(), yOff As Integer, ByRef nabor As Integer(), naborOff As Integer)
         Dim j, edgeIndex, keep As Integer

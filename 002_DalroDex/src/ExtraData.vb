@@ -67,7 +67,7 @@ Namespace Global.ExtraData
         Private Shared ReadOnly Moved As Integer(,) = {{22687, 1}, {22874, 2}, {37576, 3}, {50141, 4}, {50161, 5}, {50351, 6}, {52039, 7}, {61155, 9}, {78170, 11}, {79054, 12}, {97683, 13}, {118295, 15}}
         Private Const Slots As Integer = 6277
         ' Ids whose uses need a form: My.Resources image names, ColorTranslator.FromHtml colours, font family names,
-        ' number formats, String.Format formats with two arguments, a file dialog filter, the resources' base name.
+        ' number and date formats, String.Format formats with two arguments, a file dialog filter, the resources' base name.
         Private Shared ReadOnly Images As Integer() = {5008, 5095, 6287, 6337, 6399, 6413, 6450, 6497, 7744, 7754, 7771, 7773, 7776, 7801, 7817, 7824, 7833,
             7907, 16444, 16576, 16584, 16599, 17160, 17365, 17400, 19800, 22255, 25022, 25033, 25122, 25129, 25211,
             25217, 25232, 25243, 25253, 25256, 25268, 25283, 25418, 25427, 26208, 26222, 27693, 27787, 27822, 27869,
@@ -75,7 +75,7 @@ Namespace Global.ExtraData
             32054, 32070, 32102, 32110, 32125, 32165}
         Private Shared ReadOnly Colours As Integer() = {23615, 33173, 33192, 33208, 33231, 33266, 34307, 34323, 34331, 34381, 34399, 34428}
         Private Shared ReadOnly Fonts As Integer() = {23363, 23569, 38638, 53797, 54237, 62851, 62946, 71701, 91814, 92503, 92537, 93738}
-        Private Shared ReadOnly NumberFormats As Integer() = {60016, 127218}
+        Private Shared ReadOnly NumberFormats As Integer() = {60016, 127218, 127763} ' 127763: the project file's date, MdiForm1.5.vb / MdiForm1.6.vb
         Private Shared ReadOnly TwoValueFormats As Integer() = {16161, 84249, 127181}
         Private Const FileFilter As Integer = 23332
         Private Const ResourceBaseName As Integer = 23096

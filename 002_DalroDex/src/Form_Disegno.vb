@@ -390,13 +390,13 @@ Partial Public Class Form_Disegno
   End Sub
 
   ''' <summary>
-  ''' Outline and number of each mesh region in the region colours.
+  ''' Thick outline and number of each mesh region (the elements take the region colours).
   ''' </summary>
   Private Sub DisegnaRegioni(opz As OpzioniDisegnoLavagna)
     If mesh Is Nothing Then Exit Sub
     For i As Integer = 0 To mesh.Regioni.Count - 1
       If mesh.Regioni(i).IsHole Then Continue For
-      Dim p As GCadPoligon = Poligono(mesh.Regioni(i).IDPoints.Select(Function(k) mesh.Punti(k)).ToArray, opz.coloriRegioni(i Mod opz.coloriRegioni.Length), Color.Transparent)
+      Dim p As GCadPoligon = Poligono(mesh.Regioni(i).IDPoints.Select(Function(k) mesh.Punti(k)).ToArray, opz.ColoreBordoElementiPiani, Color.Transparent)
       p.BorderWidth = 3
       Dim c As PointF = CalcolaCentroInterno(p.PerimeterPoits)
       Canvas1.ActiveDocument.dwPrint("R" & (i + 1).ToString, c.X, c.Y, 12, 0, Color.Black).IsPixelFixed = True

@@ -513,21 +513,21 @@ Partial Public Class Form_GenerazioneMesh
 
     ''' <summary>One line: x and y joined by the project file's field separator.</summary>
     Public Shared Sub SalvaPuntoSuFile(sw As StreamWriter, p As PointF)
-        sw.WriteLine(p.X.ToString & "!" & p.Y.ToString)
+        sw.WriteLine(p.X.ToString & sf(127748) & p.Y.ToString)
     End Sub
 
     ''' <summary>One line: material, hole flag, then the point indices.</summary>
     Public Shared Sub SalvaRegioneSuFile(sw As StreamWriter, r As Regione)
-        sw.WriteLine(r.IDMaterial.ToString & "!" & r.IsHole.ToString & "!" & String.Join("!", r.IDPoints))
+        sw.WriteLine(r.IDMaterial.ToString & sf(127748) & r.IsHole.ToString & sf(127748) & String.Join(sf(127748), r.IDPoints))
     End Sub
 
     Public Shared Function LeggiPuntoDaFile(reader As CustomStreamReader) As PointF
-        Dim arr() As String = reader.ReadLine.Split("!"c)
+        Dim arr() As String = reader.ReadLine.Split(sf(127748))
         Return New PointF(CSng(ValR(arr(0))), CSng(ValR(arr(1))))
     End Function
 
     Public Shared Function LeggiRegioneDaFile(reader As CustomStreamReader) As Regione
-        Dim arr() As String = reader.ReadLine.Split("!"c)
+        Dim arr() As String = reader.ReadLine.Split(sf(127748))
         Return New Regione(arr.Skip(2).Select(Function(s) CInt(ValR(s))).ToArray, CInt(ValR(arr(0))), CBool(arr(1)))
     End Function
 

@@ -38,6 +38,7 @@ Partial Public Class MdiForm1
                 ' writer. The results block therefore follows the same version, and any layout
                 ' change needs the number and the reader kept in step.
                 Dim ver As Integer = 6
+                Dim sep As String = sf(127748) ' the field separator ApriProgetto splits on
 
                 ' The file is line based. Each section starts with a fixed title line, and most
                 ' are followed by a count line and then that many records. Moving, adding or
@@ -49,9 +50,9 @@ Partial Public Class MdiForm1
                 sw.WriteLine(datiGen.Progettista)
                 sw.WriteLine(datiGen.Descrizione)
                 sw.WriteLine(datiGen.Luogo)
-                ' The date uses a fixed month/day/year pattern, so the order of its parts does not
+                ' The date uses the reader's fixed pattern and the invariant culture, so it does not
                 ' depend on the user's settings.
-                sw.WriteLine(datiGen.Data.ToString("MM/dd/yyyy"))
+                sw.WriteLine(datiGen.Data.ToString(sf(127763), Globalization.CultureInfo.InvariantCulture))
                 ' This only clears the local reference. The global settings object is left as it
                 ' is.
                 datiGen = Nothing
@@ -67,7 +68,7 @@ Partial Public Class MdiForm1
                         ' The three curve lists are read at the same index up to the strain list's
                         ' count. G_su_Gmax and Dynamic_DampingRatio need at least that many
                         ' entries, or the save fails with an exception.
-                        sw.WriteLine(c.Dynamic_EffectiveShearStrain(i).ToString & "!" & c.G_su_Gmax(i).ToString & "!" & c.Dynamic_DampingRatio(i).ToString)
+                        sw.WriteLine(c.Dynamic_EffectiveShearStrain(i).ToString & sep & c.G_su_Gmax(i).ToString & sep & c.Dynamic_DampingRatio(i).ToString)
                     Next
                 Next
                 gdc = Nothing
@@ -90,9 +91,9 @@ Partial Public Class MdiForm1
 
                 'Mesh
                 sw.WriteLine("MESH")
-                ' Presence flag for the mesh. When it is "False", no mesh data follows and the
-                ' next line is the "ARCO SISMICO" title.
-                sw.WriteLine(If(mesh IsNot Nothing, "True", "False"))
+                ' Presence flag for the mesh, the marker ApriProgetto tests. When it is "False", no
+                ' mesh data follows and the next line is the "ARCO SISMICO" title.
+                sw.WriteLine(If(mesh IsNot Nothing, sf(127959), "False"))
                 If Not (mesh Is Nothing) Then
                     sw.WriteLine(mesh.Punti.Count)
                     For Each p As PointF In mesh.Punti
@@ -116,7 +117,7 @@ Partial Public Class MdiForm1
                     If Not (mesh.ImmagineDiRiferimento Is Nothing) Then 'E' presente l'immagine di rif
                         sw.WriteLine("True")
                         With mesh.ImmagineDiRiferimento
-                            sw.WriteLine(.Posizione.X.ToString & "!" & .Posizione.Y.ToString)
+                            sw.WriteLine(.Posizione.X.ToString & sep & .Posizione.Y.ToString)
                             sw.WriteLine(.FattoreScala.ToString)
 
                             'Converto l'array di byte in una stringa in formato base64
@@ -149,15 +150,15 @@ Partial Public Class MdiForm1
                 For Each ep As ElementoPiano In elementiPiani
                     ' The node count comes first because elements may have different numbers of
                     ' nodes. For example, nodes 4, 7 and 9 with material 2 and region 1 give
-                    ' "3!4!7!9!2!1".
+                    ' 3, 4, 7, 9, 2 and 1 joined by sep.
                     sw.Write(ep.IdNodes.Count.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     For Each id As Integer In ep.IdNodes
                         sw.Write(id.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                     Next
                     sw.Write(ep.IdMaterial.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(ep.IdRegione.ToString)
                 Next
 
@@ -165,14 +166,13 @@ Partial Public Class MdiForm1
                 sw.WriteLine("FASI")
                 sw.WriteLine(fasi.Count)
                 For Each f As Fase In fasi
-                    ' One line per phase, with region states as integers joined by "!". For
-                    ' example, states 1, 0 and 2 give "1!0!2". A phase with no region states
+                    ' One line per phase, with region states as integers joined by sep. A phase with no region states
                     ' writes no line at all, so the line count can then differ from the phase
                     ' count.
                     For i As Integer = 0 To f.StatiRegioni.Count - 1
-                        ' "!" separates fields throughout. Numbers use ToString with the current
+                        ' sep separates fields throughout. Numbers use ToString with the current
                         ' culture, so a decimal comma never collides with the separator.
-                        If i < f.StatiRegioni.Count - 1 Then sw.Write(CInt(f.StatiRegioni(i)).ToString & "!")
+                        If i < f.StatiRegioni.Count - 1 Then sw.Write(CInt(f.StatiRegioni(i)).ToString & sep)
                         If i = f.StatiRegioni.Count - 1 Then sw.WriteLine(CInt(f.StatiRegioni(i)).ToString)
                     Next
                 Next
@@ -181,13 +181,13 @@ Partial Public Class MdiForm1
                 sw.WriteLine(geosintetici.Count)
                 For Each g As Geosintetico In geosintetici
                     sw.Write(g.IdNodeA.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(g.IdNodeB.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(g.IdMaterial.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(g.IDStage.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(CInt(g.Comportamento).ToString)
                 Next
 
@@ -197,25 +197,25 @@ Partial Public Class MdiForm1
                 For Each c As Chiodo In chiodi
 
                     sw.Write(c.IDElementA.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(c.PointA.X.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(c.PointA.Y.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
 
                     sw.Write(c.IDElementB.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(c.PointB.X.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(c.PointB.Y.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
 
                     sw.Write(c.IdMaterial.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(CInt(c.Modello).ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(CInt(c.Comportamento).ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(c.IDStage.ToString)
                 Next
 
@@ -223,13 +223,13 @@ Partial Public Class MdiForm1
                 sw.WriteLine(elementiLineari.Count)
                 For Each el As ElementoLineare In elementiLineari
                     sw.Write(el.IdNodeA.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(el.IdNodeB.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(el.IdMaterial.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(el.IDStage.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(CInt(el.Tipo).ToString)
                 Next
 
@@ -239,14 +239,14 @@ Partial Public Class MdiForm1
                 sw.WriteLine(nodiFissi.Count)
                 For Each nf As NodoFisso In nodiFissi
                     sw.Write(nf.NodeId.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     ' Booleans are always written as the literal text "True" or "False".
                     sw.Write(If(nf.DirezioneX = True, "True", "False"))
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(If(nf.direzioneY = True, "True", "False"))
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(nf.FaseInizio.ToString) 'Inizio vincolo
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(nf.FaseFine.ToString) 'Fine vincolo
                 Next
 
@@ -255,13 +255,13 @@ Partial Public Class MdiForm1
                 sw.WriteLine(vincoliIdraulici.Count)
                 For Each vi As VincoloIdraulico In vincoliIdraulici
                     sw.Write(vi.NodeID.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(CInt(vi.Tipologia).ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(vi.Valore.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(vi.FaseInizio.ToString) 'Inizio vincolo
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(vi.FaseFine.ToString) 'Fine vincolo
                 Next
 
@@ -270,17 +270,17 @@ Partial Public Class MdiForm1
                 sw.WriteLine(spostamentiAssegnati.Count)
                 For Each sa As SpostamentoAssegnato In spostamentiAssegnati
                     sw.Write(sa.NodeId.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(If(sa.XFree = True, "True", "False"))
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(sa.X.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(If(sa.YFree = True, "True", "False"))
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(sa.Y.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(sa.FaseInizio.ToString) 'Inizio vincolo
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(sa.FaseFine.ToString) 'Fine vincolo
                 Next
 
@@ -291,13 +291,13 @@ Partial Public Class MdiForm1
                 ' Me is a keyword, so the loop variable needs brackets.
                 For Each [me] As MollaElastica In molleElastiche
                     sw.Write([me].NodeId.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write([me].RigidezzaX.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write([me].RigidezzaY.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write([me].FaseInizio.ToString) 'Inizio vincolo
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine([me].FaseFine.ToString) 'Fine vincolo
                 Next
 
@@ -313,13 +313,13 @@ Partial Public Class MdiForm1
                 sw.WriteLine(carichiNodali.Count)
                 For Each cn As CaricoNodale In carichiNodali
                     sw.Write(cn.NodeId.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(cn.X.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(cn.Y.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(cn.FaseInizio.ToString) 'Inizio carico
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(cn.FaseFine.ToString) 'Fine carico
                 Next
 
@@ -328,17 +328,17 @@ Partial Public Class MdiForm1
                 sw.WriteLine(carichiDistribuiti.Count)
                 For Each cd As CaricoDistribuito In carichiDistribuiti
                     sw.Write(cd.Elemento.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(cd.NodeA.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(cd.qA.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(cd.NodeB.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(cd.qB.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(cd.FaseInizio.ToString) 'Inizio carico
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(cd.FaseFine.ToString) 'Fine carico
                 Next
 
@@ -359,11 +359,11 @@ Partial Public Class MdiForm1
                 sw.WriteLine(carichiIdraulici.Count)
                 For Each ca As CaricoIdraulico In carichiIdraulici
                     sw.Write(ca.NodeID.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(ca.RiduzioneCaricoCostante.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(ca.FaseInizio.ToString) 'Inizio carico
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(ca.FaseFine.ToString) 'Fine carico
                 Next
 
@@ -372,11 +372,11 @@ Partial Public Class MdiForm1
                 sw.WriteLine(falda.Count)
                 For Each ca As NodoFalda In falda
                     sw.Write(ca.X.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(ca.Y.ToString)
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.Write(ca.FaseInizio.ToString) 'Inizio carico
-                    sw.Write("!")
+                    sw.Write(sep)
                     sw.WriteLine(ca.FaseFine.ToString) 'Fine carico
                 Next
 
@@ -396,7 +396,7 @@ Partial Public Class MdiForm1
                         ' NumeroRecords controls how many time/acceleration lines are written.
                         ' AccelerogramTime and GroundAcceleration need at least that many entries.
                         For g As Integer = 0 To .NumeroRecords - 1
-                            sw.WriteLine(.AccelerogramTime(g).ToString & "!" & .GroundAcceleration(g).ToString)
+                            sw.WriteLine(.AccelerogramTime(g).ToString & sep & .GroundAcceleration(g).ToString)
                         Next
                     End With
                 Next
@@ -414,15 +414,15 @@ Partial Public Class MdiForm1
                 For a As Integer = 0 To accelerazioniAssegnate.Count - 1
                     With accelerazioniAssegnate(a)
                         sw.Write(.NodeId.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(CInt(.DirezioneX).ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(CInt(.DirezioneY).ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(.FaseInizio.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(.FaseFine.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.WriteLine(.TributaryLength.ToString)
                     End With
                 Next
@@ -433,17 +433,17 @@ Partial Public Class MdiForm1
                 For a As Integer = 0 To contorniSmorzanti.Count - 1
                     With contorniSmorzanti(a)
                         sw.Write(.NodeId.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(CInt(.DirezioneX).ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(CInt(.DirezioneY).ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(CInt(.Normale).ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(.FaseInizio.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(.FaseFine.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.WriteLine(.TributaryLength.ToString)
                     End With
                 Next
@@ -454,13 +454,13 @@ Partial Public Class MdiForm1
                 For a As Integer = 0 To carichiDinamici.Count - 1
                     With carichiDinamici(a)
                         sw.Write(.NodeId.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(.AmplitudeX.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(.AmplitudeY.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.Write(.FaseInizio.ToString)
-                        sw.Write("!")
+                        sw.Write(sep)
                         sw.WriteLine(.FaseFine.ToString)
                     End With
                 Next

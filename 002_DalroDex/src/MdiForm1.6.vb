@@ -276,8 +276,8 @@ Partial Public Class MdiForm1
                     Dim temp(numFasi - 1) As Boolean
 
                     For k As Integer = 0 To numFasi - 1
-                        ' Only the value 1 reads as True. Any other number, 0 included, is False.
-                        ' The same rule applies to every "= 1" flag in this method.
+                        ' Only "True" (which ValR reads as 1) or the value 1 reads as True. Anything
+                        ' else is False. The same rule applies to every "= 1" flag in this method.
                         temp(k) = ValR(reader.ReadLine) = 1
                     Next
 
@@ -364,7 +364,7 @@ Partial Public Class MdiForm1
                 Next
 
                 contenutoTemp = reader.ReadLine ' 26) settaggi ANALISI lineare
-                ' Eleven lines in this exact order. Booleans are stored as 1 or 0.
+                ' Eleven lines in this exact order. Booleans are stored as True or False.
                 Module_Dati.settaggi_FormAnalisiLineare = New Settaggi_FormAnalisiLineare With {
                     .StatoElemento = CInt(ValR(reader.ReadLine)),
                     .MetodoSoluzione = CInt(ValR(reader.ReadLine)),

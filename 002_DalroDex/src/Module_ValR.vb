@@ -3,6 +3,8 @@ Friend Module Module_ValR
     Public Function ValR(ByVal Number As String) As Double
         ' Val reads only "." as a decimal point, whatever the culture, so commas are turned into
         ' points first: "1,5" gives 1.5. Val stops at the second point, so "1.234,5" gives 1.234.
+        ' A flag written as "True" (the project file) reads as 1.
+        If Number = "True" Then Return 1
         Return Val(Replace(Number, ",", "."))
     End Function
     Public Function ValR(ByVal Number As Double) As Double

@@ -85,8 +85,8 @@ Public Class RisultatiEstesi
 
             file.WriteLine(sf(19062))
 
-            ' The loader reads the count and the grids only when this flag line parses to 1
-            ' through ValR, and they are written only in that case.
+            ' The loader reads the count and the grids only when this flag line is sf(18972),
+            ' and they are written only in that case.
             file.WriteLine(If(.frm_TimeHistoryNodes_Grids_ind0 IsNot Nothing, sf(18972), sf(18962)))
 
             If .frm_TimeHistoryNodes_Grids_ind0 IsNot Nothing Then
@@ -216,7 +216,7 @@ Public Class RisultatiEstesi
     End Sub
 
     Private Sub SalvaMatriceGenerica(versione As Integer, ByVal file As StreamWriter, ByVal m(,) As Object)
-        ' An absent matrix is a single flag line, which the loader reads as 0. Otherwise the file
+        ' An absent matrix is a single flag line, the null marker the loader tests. Otherwise the file
         ' holds rows, then columns, then the cells row by row, one line each.
         file.WriteLine(If(m IsNot Nothing, sf(31891), sf(31992)))       'e' null.
         If m IsNot Nothing Then
@@ -248,7 +248,7 @@ Public Class RisultatiEstesi
                 For col As Integer = 0 To m.GetLength(1) - 1
                     ' Every cell carries the same prefix, and the reader throws when a cell's
                     ' prefix differs.
-                    file.Write(sf(31922))
+                    file.Write(sf(26722) & sf(26720))
                     file.WriteLine(m(row, col))
                 Next
             Next
@@ -376,9 +376,9 @@ Public Class RisultatiEstesi
 
         fileReader.ReadLine()
         Dim Frm_TimeHistoryNodes_Grids_ind0 As List(Of Double(,)) = Nothing
-        ' A flag that does not parse to 1 leaves the list Nothing, which matches a save with no
+        ' A flag other than sf(18972) leaves the list Nothing, which matches a save with no
         ' time-history grids.
-        If ValR(fileReader.ReadLine()) = 1 Then
+        If fileReader.ReadLine() = sf(18972) Then
             Frm_TimeHistoryNodes_Grids_ind0 = New List(Of Double(,))
             For i As Integer = 0 To CInt(ValR(fileReader.ReadLine())) - 1
                 fileReader.ReadLine()
@@ -398,7 +398,7 @@ Public Class RisultatiEstesi
 
         fileReader.ReadLine()
         Dim G_BoltSegments() As DaltaBex.Strutture.BoltSegments = Nothing
-        If ValR(fileReader.ReadLine()) = 1 Then
+        If fileReader.ReadLine() = sf(18972) Then
             Dim n As Integer = CInt(ValR(fileReader.ReadLine()))      'Count
             ' A saved count of 0 gives an empty array, not Nothing.
             ReDim G_BoltSegments(n - 1)
@@ -418,12 +418,12 @@ Public Class RisultatiEstesi
                     .y2 = ValR(fileReader.ReadLine())
                     .Stage = CInt(ValR(fileReader.ReadLine()))
                     .MaterialType = CInt(ValR(fileReader.ReadLine()))
-                    ' Behaviour is read only when its flag is 1. Otherwise it keeps the segment's
+                    ' Behaviour is read only when its flag is set. Otherwise it keeps the segment's
                     ' default.
-                    If ValR(fileReader.ReadLine()) = 1 Then
+                    If fileReader.ReadLine() = sf(18972) Then
                         .Behaviour = fileReader.ReadLine()
                     End If
-                    .Yielded = (ValR(fileReader.ReadLine()) = 1)
+                    .Yielded = (fileReader.ReadLine() = sf(18972))
                 End With
             Next
         End If
@@ -435,7 +435,7 @@ Public Class RisultatiEstesi
         ' marker, flag, 2, 2, 1.5, 2.0, 1, 3.0.
         If versione >= 6 Then
             fileReader.ReadLine()
-            If ValR(fileReader.ReadLine()) = 1 Then
+            If fileReader.ReadLine() = sf(18972) Then
                 For i0 As Integer = 0 To CInt(ValR(fileReader.ReadLine()) - 1)
                     Dim n As Double = ValR(fileReader.ReadLine())
                     Dim el(CInt(n - 1)) As Double
@@ -450,7 +450,7 @@ Public Class RisultatiEstesi
         'snapshot Spettri RSL
         fileReader.ReadLine()
         Dim snapshotsSpettriRSL As List(Of SnapshotSpettroRSL) = Nothing
-        If ValR(fileReader.ReadLine()) = 1 Then
+        If fileReader.ReadLine() = sf(18972) Then
             snapshotsSpettriRSL = New List(Of SnapshotSpettroRSL)
             Dim n As Integer = CInt(ValR(fileReader.ReadLine()))
             For i As Integer = 1 To n
@@ -461,7 +461,7 @@ Public Class RisultatiEstesi
                 ' Reordering either the parameters or the writes shifts every later read. Files
                 ' older than version 5 hold no normalized values, so those get 0 without a read.
                 Dim s As New SnapshotSpettroRSL(fileReader.ReadLine(), ValR(fileReader.ReadLine()), CInt(ValR(fileReader.ReadLine())), ValR(fileReader.ReadLine()), CShort(ValR(fileReader.ReadLine())), CSng(ValR(fileReader.ReadLine())), CSng(ValR(fileReader.ReadLine())), CSng(ValR(fileReader.ReadLine())), CSng(ValR(fileReader.ReadLine())), CSng(ValR(fileReader.ReadLine())), CSng(ValR(fileReader.ReadLine())), CSng(ValR(fileReader.ReadLine())),
-                                                ValR(fileReader.ReadLine()) = 1, ValR(fileReader.ReadLine()) = 1, ValR(fileReader.ReadLine()) = 1, ValR(fileReader.ReadLine()) = 1, CInt(ValR(fileReader.ReadLine())), CInt(ValR(fileReader.ReadLine())),
+                                                fileReader.ReadLine() = sf(18972), fileReader.ReadLine() = sf(18972), fileReader.ReadLine() = sf(18972), fileReader.ReadLine() = sf(18972), CInt(ValR(fileReader.ReadLine())), CInt(ValR(fileReader.ReadLine())),
                                                 ApriChart(versione, fileReader), ApriChart(versione, fileReader), ApriChart(versione, fileReader),
                                                 CSng(If(versione > 4, ValR(fileReader.ReadLine()), 0)), CSng(If(versione > 4, ValR(fileReader.ReadLine()), 0)), CSng(If(versione > 4, ValR(fileReader.ReadLine()), 0)), 'fa, fv, tb
                                                  CSng(If(versione > 4, ValR(fileReader.ReadLine()), 0)), CSng(If(versione > 4, ValR(fileReader.ReadLine()), 0)), CSng(If(versione > 4, ValR(fileReader.ReadLine()), 0)), 'tc, td, sa/o
@@ -532,8 +532,8 @@ Public Class RisultatiEstesi
     End Function
 
     Private Shared Sub ApriMatriceGenerica(ByVal versione As Integer, fileReader As StreamReader, ByRef m(,) As Object)
-        ' A line that parses to 0 means the matrix was saved as Nothing.
-        If ValR(fileReader.ReadLine()) = 0 Then m = Nothing : Exit Sub
+        ' The null marker means the matrix was saved as Nothing.
+        If fileReader.ReadLine() = sf(31992) Then m = Nothing : Exit Sub
         Dim nr = CInt(ValR(fileReader.ReadLine()))     'righe
         Dim nc = CInt(ValR(fileReader.ReadLine()))     'colonne
         ' A saved count of 0 gives an upper bound of -1, so the matrix comes back empty rather
@@ -569,7 +569,7 @@ Public Class RisultatiEstesi
     End Sub
 
     Private Shared Sub ApriMatriceGenerica(versione As Integer, fileReader As StreamReader, ByRef m(,) As Double)
-        If ValR(fileReader.ReadLine()) = 0 Then m = Nothing : Exit Sub
+        If fileReader.ReadLine() = sf(31885) Then m = Nothing : Exit Sub
         Dim nr = CInt(ValR(fileReader.ReadLine()))     'righe
         Dim nc = CInt(ValR(fileReader.ReadLine()))     'colonne
         ReDim m(nr - 1, nc - 1)
