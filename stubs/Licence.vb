@@ -26,9 +26,9 @@ Public NotInheritable Class ClassRegistrazione
     End Function
 
     Public Shared Sub MostraAbout()
-        MessageBox.Show(Application.ProductName & Environment.NewLine & "Versione " & LicenzaGPA_WP.version & Environment.NewLine &
+        MessageBox.Show(DalroDexMan.PRODUCT_KEY & Environment.NewLine & "Versione " & LicenzaGPA_WP.version & Environment.NewLine &
                         If(DEMO, "Licenza non attiva: versione dimostrativa.", "Licenza attiva fino al " & LicenzaGPA_WP.ExpirationDateReturnedActivation),
-                        Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        DalroDexMan.PRODUCT_KEY, MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
     ''' <summary>The activation window: a key is asked for and handed to the licence, which refuses it.</summary>

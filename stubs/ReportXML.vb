@@ -27,7 +27,8 @@ Namespace ReportXML
         Private ReadOnly doc As WordprocessingDocument, body As W.Body
         Private par As W.Paragraph
         Private tabStops As CustomTabStop() = {}
-        Private colonne As Integer = 1, nImmagini, nSegnalibri As Integer
+        Private nImmagini, nSegnalibri As Integer
+        Private fineSezione, finePagina, fineIndice As W.Paragraph
 
         Public Property FontParagrafo As New Font("Arial", 10)
         Public Property Tabelle_Font As New Font("Arial", 8)
@@ -130,20 +131,32 @@ Namespace ReportXML
             ScriviTitolo(titolo, 4, inIndice, aCapo)
         End Sub
 
+        ''' <summary>A page break, unless the last thing written is one already.</summary>
         Public Sub NuovaPagina()
             par = Nothing
-            body.Append(New W.Paragraph(New W.Run(New W.Break With {.Type = W.BreakValues.Page})))
+            If finePagina IsNot Nothing AndAlso body.LastChild Is finePagina Then Exit Sub
+            finePagina = body.AppendChild(New W.Paragraph(New W.Run(New W.Break With {.Type = W.BreakValues.Page})))
         End Sub
 
-        ''' <summary>A table-of-contents field over heading levels 1-3, filled in when Word opens the file.</summary>
+        ''' <summary>A table-of-contents field over heading levels 1-3: Word fills in the page numbers when it opens the file;
+        ''' until then it holds the titles written by the time the file is closed.</summary>
         Public Sub AggiungiTOC(nuovaPaginaPrima As Boolean, nuovaPaginaDopo As Boolean)
             If nuovaPaginaPrima Then NuovaPagina()
             par = Nothing
             body.Append(New W.Paragraph(New W.Run(New W.FieldChar With {.FieldCharType = W.FieldCharValues.Begin, .Dirty = True}),
                                         New W.Run(New W.FieldCode(" TOC \o ""1-3"" \h \z \u ") With {.Space = SpaceProcessingModeValues.Preserve}),
-                                        New W.Run(New W.FieldChar With {.FieldCharType = W.FieldCharValues.Separate}),
-                                        New W.Run(New W.FieldChar With {.FieldCharType = W.FieldCharValues.End})))
+                                        New W.Run(New W.FieldChar With {.FieldCharType = W.FieldCharValues.Separate})))
+            fineIndice = body.AppendChild(New W.Paragraph(New W.Run(New W.FieldChar With {.FieldCharType = W.FieldCharValues.End})))
             If nuovaPaginaDopo Then NuovaPagina()
+        End Sub
+
+        Private Sub ScriviIndice()
+            For Each p In body.Elements(Of W.Paragraph)().ToList()
+                Dim stile = p.ParagraphProperties?.ParagraphStyleId?.Val?.Value, livello = 0
+                If stile Is Nothing OrElse Not stile.StartsWith("Heading") OrElse Not Integer.TryParse(stile.Substring(7), livello) OrElse livello > 3 Then Continue For
+                fineIndice.InsertBeforeSelf(New W.Paragraph(New W.ParagraphProperties(New W.Indentation With {.Left = ((livello - 1) * 400).ToString()}),
+                                                            Corsa(p.InnerText, NomeFont(FontParagrafo), FontParagrafo.Size, livello = 1, False, Nothing)))
+            Next
         End Sub
 
         Public Sub AggiungiSegnalibro(livello As Integer)
@@ -156,22 +169,22 @@ Namespace ReportXML
             tabStops = tabs
         End Sub
 
-        ''' <summary>Closes the running section (continuous break) and lays out what follows in n page columns.</summary>
+        ''' <summary>Ends the running section here (continuous break): what was written since the previous break is laid out
+        ''' in n page columns. Nothing written since then: no break.</summary>
         Public Sub ImpostaLayoutMulticolonna(n As Integer)
-            If n = colonne Then Exit Sub
             par = Nothing
-            body.Append(New W.Paragraph(New W.ParagraphProperties(Sezione())))
-            colonne = n
+            If fineSezione IsNot Nothing AndAlso body.LastChild Is fineSezione OrElse Not body.HasChildren Then Exit Sub
+            fineSezione = body.AppendChild(New W.Paragraph(New W.ParagraphProperties(Sezione(n))))
         End Sub
 
-        Private Function Sezione() As W.SectionProperties
+        Private Shared Function Sezione(colonne As Integer) As W.SectionProperties
             Return New W.SectionProperties(New W.SectionType With {.Val = W.SectionMarkValues.Continuous},
                                            New W.PageSize With {.Width = 11906UI, .Height = 16838UI},
                                            New W.PageMargin With {.Top = 1134, .Bottom = 1134, .Left = 1134UI, .Right = 1134UI, .Header = 709UI, .Footer = 709UI, .Gutter = 0UI},
                                            New W.Columns With {.ColumnCount = CShort(colonne), .Space = "425"})
         End Function
 
-        ''' <summary>The picture at the given width (0: its own size, at most the column width) and height (Nothing: in proportion).</summary>
+        ''' <summary>The picture at the given width (0: its own size, at most the text width) and height (Nothing: in proportion).</summary>
         Public Sub AggiungiImmagine(immagine As Image, larghezzaCm As Double, Optional altezzaCm As Object = Nothing, Optional didascalia As String = Nothing, Optional aCapo As Boolean = True)
             Dim parte = doc.MainDocumentPart.AddImagePart(ImagePartType.Png)
             Using ms As New MemoryStream()
@@ -179,7 +192,7 @@ Namespace ReportXML
                 ms.Position = 0
                 parte.FeedData(ms)
             End Using
-            Dim larg = If(larghezzaCm > 0, larghezzaCm, System.Math.Min(immagine.Width / 96 * 2.54, LarghezzaTesto / colonne))
+            Dim larg = If(larghezzaCm > 0, larghezzaCm, System.Math.Min(immagine.Width / 96 * 2.54, LarghezzaTesto))
             Dim cx = CLng(larg * Emu), cy = CLng(If(altezzaCm IsNot Nothing, CDbl(altezzaCm), larg * immagine.Height / immagine.Width) * Emu)
             nImmagini += 1
             Dim figura As New PIC.Picture(
@@ -198,10 +211,10 @@ Namespace ReportXML
             If aCapo Then par = Nothing
         End Sub
 
-        ''' <summary>A bordered table of empty cells, larghezza cm wide (0: the column width).</summary>
+        ''' <summary>A bordered table of empty cells, larghezza cm wide (0: the text width).</summary>
         Public Function AggiungiTabella(righe As Integer, colonneTabella As Integer, larghezza As Single) As W.Table
             par = Nothing
-            Dim totale = CInt(If(larghezza > 0, larghezza, LarghezzaTesto / colonne) * Twip), lc = (totale \ System.Math.Max(colonneTabella, 1)).ToString()
+            Dim totale = CInt(If(larghezza > 0, larghezza, LarghezzaTesto) * Twip), lc = (totale \ System.Math.Max(colonneTabella, 1)).ToString()
             Dim t As New W.Table(New W.TableProperties(New W.TableWidth With {.Width = totale.ToString(), .Type = W.TableWidthUnitValues.Dxa},
                                                        New W.TableBorders(Bordo(Of W.TopBorder)(), Bordo(Of W.LeftBorder)(), Bordo(Of W.BottomBorder)(), Bordo(Of W.RightBorder)(),
                                                                           Bordo(Of W.InsideHorizontalBorder)(), Bordo(Of W.InsideVerticalBorder)())),
@@ -261,19 +274,26 @@ Namespace ReportXML
             ProprietaCella(Cella(t, r, c), New W.Shading With {.Val = W.ShadingPatternValues.Clear, .Color = "auto", .Fill = Esadecimale(colore)})
         End Sub
 
+        ''' <summary>The first cell of a merge keeps its text; the cells it covers are emptied.</summary>
+        Private Shared Sub Unisci(cl As W.TableCell, primo As Boolean, unione As OpenXmlElement)
+            ProprietaCella(cl, unione)
+            If Not primo Then cl.GetFirstChild(Of W.Paragraph)().RemoveAllChildren()
+        End Sub
+
         Public Sub UnisciCelleRigaTabella(t As W.Table, riga As Integer, primaColonna As Integer, ultimaColonna As Integer)
             For c = primaColonna To ultimaColonna
-                ProprietaCella(Cella(t, riga, c), New W.HorizontalMerge With {.Val = If(c = primaColonna, W.MergedCellValues.Restart, W.MergedCellValues.Continue)})
+                Unisci(Cella(t, riga, c), c = primaColonna, New W.HorizontalMerge With {.Val = If(c = primaColonna, W.MergedCellValues.Restart, W.MergedCellValues.Continue)})
             Next
         End Sub
 
         Public Sub UnisciCelleColonnaTabella(t As W.Table, primaRiga As Integer, ultimaRiga As Integer, colonna As Integer)
             For r = primaRiga To ultimaRiga
-                ProprietaCella(Cella(t, r, colonna), New W.VerticalMerge With {.Val = If(r = primaRiga, W.MergedCellValues.Restart, W.MergedCellValues.Continue)})
+                Unisci(Cella(t, r, colonna), r = primaRiga, New W.VerticalMerge With {.Val = If(r = primaRiga, W.MergedCellValues.Restart, W.MergedCellValues.Continue)})
             Next
         End Sub
 
-        ''' <summary>Imports a .docx, .rtf, .htm(l), .mht or .txt file at this point of the document.</summary>
+        ''' <summary>Imports a .docx, .rtf, .htm(l), .mht or .txt file at this point of the document; a file of another
+        ''' extension by what it begins with (a zip: .docx, {\rtf: .rtf, &lt;: .html, else text).</summary>
         Public Sub IncludiFile(percorso As String)
             Dim tipo As PartTypeInfo
             Select Case Path.GetExtension(percorso).ToLowerInvariant()
@@ -282,7 +302,10 @@ Namespace ReportXML
                 Case ".htm", ".html" : tipo = AlternativeFormatImportPartType.Html
                 Case ".mht", ".mhtml" : tipo = AlternativeFormatImportPartType.Mht
                 Case ".txt" : tipo = AlternativeFormatImportPartType.TextPlain
-                Case Else : Throw New NotSupportedException(percorso)
+                Case Else
+                    Dim inizio = New String(File.ReadAllBytes(percorso).Take(5).Select(Function(b) ChrW(b)).ToArray())
+                    tipo = If(inizio.StartsWith("PK"), AlternativeFormatImportPartType.WordprocessingML, If(inizio = "{\rtf", AlternativeFormatImportPartType.Rtf,
+                           If(inizio.TrimStart().StartsWith("<"), AlternativeFormatImportPartType.Html, AlternativeFormatImportPartType.TextPlain)))
             End Select
             Dim parte = doc.MainDocumentPart.AddAlternativeFormatImportPart(tipo)
             Using fs = File.OpenRead(percorso)
@@ -293,7 +316,8 @@ Namespace ReportXML
         End Sub
 
         Public Sub ChiudiFile()
-            body.Append(Sezione())
+            If fineIndice IsNot Nothing Then ScriviIndice()
+            body.Append(Sezione(1))
             doc.Dispose()
         End Sub
     End Class

@@ -6,7 +6,20 @@ Namespace Geostru.Translation
     Public Class ClassTranslate
         Private Shared istanza As ClassTranslate
         Private ReadOnly testi As New Dictionary(Of String, String)
-        Public Property CurrentLanguage As String = "Italiano"
+        ' The chosen language is kept in the user's settings folder, so that it holds after the restart that applies it.
+        Private Shared ReadOnly FileLingua As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "DalroDex", "Lingua.txt")
+        Private lingua As String = If(IO.File.Exists(FileLingua), IO.File.ReadAllText(FileLingua).Trim(), "Italiano")
+
+        Public Property CurrentLanguage As String
+            Get
+                Return lingua
+            End Get
+            Set(value As String)
+                lingua = value
+                IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(FileLingua))
+                IO.File.WriteAllText(FileLingua, value)
+            End Set
+        End Property
 
         Public Shared Function Translate() As ClassTranslate
             If istanza Is Nothing Then istanza = New ClassTranslate

@@ -73,7 +73,14 @@ Namespace Geostru.xDirectCad
                 Dim e = o.Estensione()
                 If e.HasValue Then r = If(r.HasValue, RectangleF.Union(r.Value, e.Value), e.Value)
             Next
-            If r.HasValue Then ZoomRect(r.Value.Left, r.Value.Top, r.Value.Right, r.Value.Bottom) Else Invalidate()
+            If r.HasValue Then ZoomRect(r.Value.Left, r.Value.Top, r.Value.Right, r.Value.Bottom) : vistaTotale = {Scala, Cx, Cy} Else Invalidate()
+        End Sub
+
+        ' The view ZoomAll left (scale, centre): a resize that finds it unchanged fits the drawing to the new size.
+        Private vistaTotale As Double()
+        Protected Overrides Sub OnResize(e As EventArgs)
+            MyBase.OnResize(e)
+            If vistaTotale IsNot Nothing AndAlso vistaTotale.SequenceEqual({Scala, Cx, Cy}) Then ZoomAll()
         End Sub
 
         Public Sub ZoomIn()

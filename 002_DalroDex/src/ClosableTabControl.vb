@@ -41,6 +41,8 @@ Public Class ClosableTabControl
 
     Public Sub Initialize()
         Me.TabPages.Clear()
+        ' Windows takes the designer's zero tab height as the default height, Mono literally.
+        If Me.ItemSize.Height = 0 Then Me.ItemSize = New Size(Me.ItemSize.Width, Me.Font.Height + 7)
     End Sub
 
     ''' <summary>
@@ -50,6 +52,7 @@ Public Class ClosableTabControl
     Public Sub BindForm(f As Form)
         AddHandler f.TextChanged, AddressOf FormVisibilityChanged
         AddHandler f.VisibleChanged, AddressOf FormVisibilityChanged
+        AddHandler f.Shown, AddressOf FormVisibilityChanged ' Mono raises no VisibleChanged for a form that is not top-level
         f.TopLevel = False
         f.ControlBox = False
         f.Dock = DockStyle.Fill

@@ -119,8 +119,8 @@ salta1:
         Next
 
         ' In earthquake analysis the stress and strain column comes from Righe at the selected
-        ' earthquake plus one, not from the stage matched above.
-        If Analysis = 8 Then SismaToChoose = SismaSelezionato + 1
+        ' earthquake's block: the solver writes record r of the last stage in block stage + r - 1.
+        If Analysis = 8 Then SismaToChoose = Math.Max(1, UBound(G_StageConstruction) + SismaSelezionato - 1)
 
         If Parameter = df.sf(13671) Or Parameter = df.sf(13592) Or Parameter = df.sf(13568) Or
            Parameter = df.sf(13622) Or Parameter = df.sf(13608) Or Parameter = df.sf(13767) Then

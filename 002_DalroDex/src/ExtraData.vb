@@ -27,6 +27,7 @@ Namespace Global.ExtraData
             {24887, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.vb:574
             {25251, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.vb:375
             {25381, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.vb:479
+            {7298, 22663}, ' no-stage label, testoFase before any Disegna (the animation's frames): DisegnoRisultati.vb:54 / DisegnoRisultati.3.vb:133
             {13671, 22874}, ' stress x: DisegnoRisultati.vb:170 / DisegnoRisultati.6.vb:88
             {13592, 22850}, ' stress y: DisegnoRisultati.vb:174 / DisegnoRisultati.6.vb:89
             {13568, 22896}, ' stress xy: DisegnoRisultati.vb:178 / DisegnoRisultati.6.vb:90

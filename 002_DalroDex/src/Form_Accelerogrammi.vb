@@ -53,7 +53,7 @@ Public Class Form_Accelerogrammi
             ' Extension matching ignores case. Files with any other extension are ignored.
             If {".dat", ".asc"}.Contains(lcase) Then
                 fileRaw.Add(file)
-            ElseIf {".xml", ".csv"}.Contains(lcase) Then
+            ElseIf {".itr", ".zip"}.Contains(lcase) Then
                 fileRexel.Add(file)
             ElseIf {".txt"}.Contains(lcase) Then
                 fileCAEsAR.Add(file)

@@ -109,6 +109,12 @@ Public Class Form_AnalisiModale
 
         StatoAnalisi = StatiAnalisi.NonAvviato
 
+        ' imposta le proprieta' e le colonne: before the combo boxes below, whose SelectedIndexChanged
+        ' fills the seven value columns of row 1.
+        fg.Cols.Count = 7
+        ' Row 0 holds the headers and row 1 holds the values.
+        fg.Rows.Count = 2
+
         With CB_TipoSpettro.Items
             .Add("NTC")
             .Add("Eurocode8")
@@ -130,10 +136,6 @@ Public Class Form_AnalisiModale
         End With
         CB_TipoTerreno.SelectedIndex = 0
 
-        ' imposta le proprieta' e le colonne
-        fg.Cols.Count = 7
-        ' Row 0 holds the headers and row 1 holds the values.
-        fg.Rows.Count = 2
         SetFGridProperties(fg, True)
 
         fg(0, 0) = "Spettro di risposta elastico"

@@ -107,7 +107,7 @@ Partial Public Class Form_Disegno
       Case Tools.T_FaldaEdit
         nodoFaldaInModifica = CercaPuntoFalda(p)
     End Select
-    MostraTemporanei(p)
+    If Tool <> Tools.T_None Then MostraTemporanei(p)
   End Sub
 
   Private Sub Canvas1_MouseUp(sender As Object, e As MouseEventArgs) Handles Canvas1.MouseUp

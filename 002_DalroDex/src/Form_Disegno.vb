@@ -10,7 +10,6 @@ Imports Tipologie = DalroDex.Form_SceltaSelezione.Tipologie
 ''' The drawing tab: the model drawn on Canvas1 for the current stage, the generic selection and the
 ''' tools that pick or add objects with the mouse (Form_Disegno.2.vb).
 ''' </summary>
-<System.Runtime.Versioning.SupportedOSPlatform("windows")>
 Partial Public Class Form_Disegno
 
   Public Enum Tools

@@ -95,7 +95,8 @@ Public Class Form_LetturaAccelerogrammi
                      End Sub)
         ElseIf tipologia = TipologieAccelerogrammi.Rexel Then
             Dim rexlFilename = fileList(0)
-            CB_Separatore.SelectedIndex = 2
+            ' Index 1 is ";", the separator CaricaRexel writes between time and acceleration.
+            CB_Separatore.SelectedIndex = 1
             ' The catalogue formats fix the separator, the first row and the unit, so these
             ' controls are locked.
             CB_Separatore.Enabled = False
@@ -118,7 +119,7 @@ Public Class Form_LetturaAccelerogrammi
                                 End Sub)
                      End Sub)
         ElseIf tipologia = TipologieAccelerogrammi.CAEsAR Then
-            CB_Separatore.SelectedIndex = 2
+            CB_Separatore.SelectedIndex = 1
             CB_Separatore.Enabled = False
             Num_PrimaRiga.Enabled = False
             CB_UnitMisura.Enabled = False
@@ -193,7 +194,7 @@ Public Class Form_LetturaAccelerogrammi
         Dim n = 1
         ReDim nRighe(elencoAccelerogrammi.Count - 1)
         For Each accItem In elencoAccelerogrammi
-            nRighe(n - 1) = accItem.AccelerogramTime.Count - 1
+            nRighe(n - 1) = accItem.AccelerogramTime.Count
             If fg_input.Rows.Count < accItem.AccelerogramTime.Count + 1 Then fg_input.Rows.Count = accItem.AccelerogramTime.Count + 1
             If fg_input.Cols.Count < n + 1 Then fg_input.Cols.Count = n + 1
             fg_input(0, n) = accItem.Nome

@@ -139,7 +139,7 @@ Public Class Form_ReportSetting
 
         'Controllo cosa è stato richiesto che generi
         For Each nodo As TreeNode In CustomTreeView1.Nodes
-            If nodo.Name = "Relazione(child)" Then
+            If nodo.Name = "Relazione" Then
                 Dim nn = nodo.Text
                 If nn = Lr(1529) Then
                     cosaGeneriamo.Copertina = nodo.Checked

@@ -47,6 +47,8 @@ Partial Class Form_RisultatiNumerici
         Me.TableLayoutPanel1.Controls.Add(Me.FlexGridFilterBar1, 1, 0)
         Me.TableLayoutPanel1.Controls.Add(Me.TreeView1, 0, 0)
         Me.TableLayoutPanel1.Controls.Add(Me.fg, 1, 1)
+        Me.TableLayoutPanel1.SetRowSpan(Me.TreeView1, 2)
+        Me.TableLayoutPanel1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.TableLayoutPanel1.Location = New System.Drawing.Point(0, 0)
         Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
         Me.TableLayoutPanel1.RowCount = 2
@@ -98,6 +100,7 @@ Partial Class Form_RisultatiNumerici
         Me.Chart1.ChartAreas.Add(ChartArea1)
         Legend1.Name = "Legend1"
         Me.Chart1.Legends.Add(Legend1)
+        Me.Chart1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Chart1.Location = New System.Drawing.Point(552, 31)
         Me.Chart1.Name = "Chart1"
         Series1.ChartArea = "ChartArea1"

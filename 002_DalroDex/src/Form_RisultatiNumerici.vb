@@ -65,7 +65,13 @@ Public Class Form_RisultatiNumerici
             Dim n As TreeNode = TreeView1.Nodes.Add(KEY_PARENT, Lr(ramo(0), ramo(0)))
             n.Tag = Views.None
             For Each v As Views In ramo.Skip(1)
-                n.Nodes.Add(KEY_CHILD, Lr(v.ToString, v.ToString)).Tag = v
+                ' The time histories get a leaf a record, whose ToolTipText is the record's 1-based index AfterSelect reads.
+                Dim storie = If(v = Views.TimeHistorySpostamenti AndAlso risultati.frm_TimeHistoryNodes_Grids_ind0 IsNot Nothing, risultati.frm_TimeHistoryNodes_Grids_ind0.Count, 1)
+                For k = 1 To Math.Max(1, storie)
+                    With n.Nodes.Add(KEY_CHILD, Lr(v.ToString, v.ToString) & If(storie > 1, " " & k, ""))
+                        .Tag = v : .ToolTipText = k.ToString
+                    End With
+                Next
             Next
         Next
         TreeView1.ExpandAll()
@@ -908,11 +914,11 @@ Public Class Form_RisultatiNumerici
                     Next
 
                 Case Views.Grafico
-                    ' The grid and filter bar are detached so that the chart takes their place in
+                    ' The grid and filter bar are detached so that the chart takes the grid's cell in
                     ' the layout panel. The next selection reverses this at the top of the method.
                     FlexGridFilterBar1.Parent = Nothing
                     fg.Parent = Nothing
-                    Chart1.Parent = TableLayoutPanel1
+                    TableLayoutPanel1.Controls.Add(Chart1, 1, 1)
 
                     ' Clearing removes the designer's Series1 and any series left from an earlier
                     ' draw, so that Series(i) matches phase i + 1.

@@ -172,7 +172,7 @@ Partial Public Class MdiForm1
 
 
         ElseIf senderTAG = TAG_SelezionaPolilinea Then
-            If Me.Form_Disegno.form_SceltaSelezione.ShowDialog(Me) Then
+            If Me.Form_Disegno.form_SceltaSelezione.ShowDialog(Me) = DialogResult.OK Then
                 Me.Form_Disegno.Tool = Form_Disegno.Tools.T_SelezioneGenericaPoligono
             End If
         ElseIf senderTAG = TAG_SelezionaNodoSingolo Then

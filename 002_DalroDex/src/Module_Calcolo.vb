@@ -197,12 +197,12 @@ Friend Module Module_Calcolo
                     End If
 
                     G_Kh = .Kh
-                    ' Any choice other than Unit counts as initial groundwater.
+                    ' Any choice other than None counts as initial groundwater.
                     initialGWT = .AcquaDelTerreno <> Settaggi_FormAnalisiNonLineare.AcquaDelTerreno_Types.None
                     ' This clears a module-level table, so the change outlives this call. The
                     ' Solver then receives Nothing as its last argument.
                     If Not initialGWT Then backup_Frm_GroundWaterTable_VSFlexGrid2 = Nothing
-                    ' Every choice other than GWT, Unit included, gives code 2.
+                    ' Every choice other than GWT, None included, gives code 2.
                     If .AcquaDelTerreno = Settaggi_FormAnalisiNonLineare.AcquaDelTerreno_Types.GWT Then
                         GTipoAcquaDelTerreno = 1
                     Else : GTipoAcquaDelTerreno = 2 : End If
@@ -224,11 +224,13 @@ Friend Module Module_Calcolo
 
                     If .TipoCalcolo = Settaggi_FormAnalisiConFalda.TipiCalcolo.SoloFalda Then
                         ' A static analysis of the initial groundwater table runs once as a flow
-                        ' analysis. Other static choices run as steady-state analyses.
+                        ' analysis. Other static choices run as steady-state seepage analyses, which
+                        ' the solver also assembles with one head per node (singleTimeAnalysis).
                         If .Tipologia = Settaggi_FormAnalisiConFalda.Tipologie.GWT Then
                             singleTimeAnalysis = True
                             solverTipoAnalisi = Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT
                         Else
+                            singleTimeAnalysis = True
                             solverTipoAnalisi = Solver.TipiAnalisi.SteadyStateAnalisys_4
                         End If
                     Else
@@ -258,7 +260,7 @@ Friend Module Module_Calcolo
                     seismicDisplacementRelativeOption = .SenzaSpostamentiRigidi
                     seismic_AbsoluteDisplacementOption = .SpostamentiEVelocitRelativi
 
-                    ' These are two independent checks, so any mass type other than Lumped or
+                    ' These are two independent checks, so any mass type other than Puntuale or
                     ' Consistente leaves the code at 0.
                     If .TipoMatriceMassa = Settaggi_FormAnalisiRispostaSismica.TipiMatriceMassa.Puntuale Then
                         seismic_MassType = 2
@@ -447,7 +449,7 @@ Friend Module Module_Calcolo
         For i = 1 To UBound(G_Fixed_Potentials)
 
             With G_Fixed_Potentials(i)
-                ' The code is 1 for Unknown constraints and 2 for every other type.
+                ' The code is 1 for fixed (Fisso) heads and 2 for variable ones.
                 .Tip = If(vincoliIdraulici(i - 1).Tipologia = VincoloIdraulico.Tipologie.Fisso, 1, 2)
 
                 .Val_Renamed = vincoliIdraulici(i - 1).Valore
@@ -649,7 +651,7 @@ Friend Module Module_Calcolo
             AbsorbentBoundarys(j).StageStart = contTemp.FaseInizio + 1
             AbsorbentBoundarys(j).StageEnd = contTemp.FaseFine + 1
             'normale
-            AbsorbentBoundarys(j).Dirrection = If(contTemp.Normale = ContornoSmorzante.Normali.Verticale, df.sf(57402), df.sf(60503))
+            AbsorbentBoundarys(j).Dirrection = If(contTemp.Normale = ContornoSmorzante.Normali.Orizzontale, df.sf(57402), df.sf(60503))
             contTemp = Nothing
         Next
         ReDim Dynamic_Loads(carichiDinamici.Count)
@@ -688,10 +690,10 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
     ''' </summary>
     Function GeneraG_BeamMaterial() As BeamMaterial_Type()
 
-        ReDim GeneraG_BeamMaterial(materialiBeam.Count)
-        For i = 1 To UBound(GeneraG_BeamMaterial)
+        Dim g(materialiBeam.Count) As BeamMaterial_Type
+        For i = 1 To UBound(g)
 
-            With GeneraG_BeamMaterial(i)
+            With g(i)
                 .Number = i
                 .Name = materialiBeam.Item(i - 1).Name
                 .YoungModulus = materialiBeam.Item(i - 1).ModuloElastico
@@ -707,15 +709,16 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
             End With
         Next
 
+        Return g
     End Function
 
     ''' <summary>
     ''' Builds the one-based bolt array. Element, material and stage ids each get +1.
     ''' </summary>
     Function GeneraG_BoltElements() As Bolt_Element_Type()
-        ReDim GeneraG_BoltElements(chiodi.Count)
-        For j = 1 To UBound(GeneraG_BoltElements)
-            With GeneraG_BoltElements(j)
+        Dim g(chiodi.Count) As Bolt_Element_Type
+        For j = 1 To UBound(g)
+            With g(j)
                 .Initialize()
                 .PlaneElement(1) = chiodi(j - 1).IDElementA + 1
                 .PlaneElement(2) = chiodi(j - 1).IDElementB + 1
@@ -733,15 +736,16 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
                 .Yielded = False
             End With
         Next
+        Return g
     End Function
 
     ''' <summary>
     ''' Builds the one-based geosynthetic array. Node, material and stage ids each get +1.
     ''' </summary>
     Function GeneraG_Geosynthetics() As Geosynthetic_Element_Type()
-        ReDim GeneraG_Geosynthetics(geosintetici.Count)
-        For j = 1 To UBound(GeneraG_Geosynthetics)
-            With GeneraG_Geosynthetics(j)
+        Dim g(geosintetici.Count) As Geosynthetic_Element_Type
+        For j = 1 To UBound(g)
+            With g(j)
                 .Initialize()
                 .Name = CInt(j)
                 .Nodes(1) = geosintetici(j - 1).IdNodeA + 1
@@ -752,6 +756,7 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
                 .Yielded = False
             End With
         Next
+        Return g
     End Function
 
     ''' <summary>
@@ -854,9 +859,9 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
     ''' Builds the one-based plane elements. Nodes 4 to 6 are used only for six-node triangles.
     ''' </summary>
     Function GeneraG_Elements() As Element_Type()
-        ReDim GeneraG_Elements(elementiPiani.Count)
-        For j = 1 To UBound(GeneraG_Elements)
-            With GeneraG_Elements(j)
+        Dim g(elementiPiani.Count) As Element_Type
+        For j = 1 To UBound(g)
+            With g(j)
                 .Initialize()
                 .Name = CInt(j)
                 .Nodes(1) = CInt(elementiPiani.Item(j - 1).IdNodes(0) + 1)
@@ -879,25 +884,26 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
         Next
 
 
-        Return GeneraG_Elements
+        Return g
     End Function
 
     Function GeneraG_Nodes() As Node_Type()
-        ReDim GeneraG_Nodes(nodi.Count)
-        For j = 1 To UBound(GeneraG_Nodes)
-            With GeneraG_Nodes(j)
+        Dim g(nodi.Count) As Node_Type
+        For j = 1 To UBound(g)
+            With g(j)
                 .Name = CInt(j)
 
                 .x = ValR(nodi.Item(j - 1).X.ToString)
                 .y = ValR(nodi.Item(j - 1).Y.ToString)
             End With
         Next
+        Return g
     End Function
 
     Function GeneraG_Material() As Material_Type()
-        ReDim GeneraG_Material(materiali.Count)
-        For j = 1 To UBound(GeneraG_Material)
-            With GeneraG_Material(j)
+        Dim g(materiali.Count) As Material_Type
+        For j = 1 To UBound(g)
+            With g(j)
                 .Number = j
                 .Name = materiali.Item(j - 1).Name
                 .YoungModulus = materiali.Item(j - 1).ModuloElastico
@@ -916,16 +922,17 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
                 .color = ColorTranslator.ToOle(materiali.Item(j - 1).Colore)
             End With
         Next
+        Return g
     End Function
 
     ''' <summary>
     ''' Builds one entry per stage, holding a state label for each region.
     ''' </summary>
     Function GeneraG_StageConstruction() As Staged_Type()
-        ReDim GeneraG_StageConstruction(fasi.Count)
+        Dim g(fasi.Count) As Staged_Type
         Dim tmpString As String
-        For j = 1 To UBound(GeneraG_StageConstruction)
-            With GeneraG_StageConstruction(j)
+        For j = 1 To UBound(g)
+            With g(j)
                 .Initialize()
                 .Name = j
 
@@ -949,6 +956,7 @@ PrescribedAcceleration, AbsorbentBoundarys, Dynamic_Loads, monitoredNodes, spect
             End With
 
         Next
+        Return g
     End Function
 
 #End Region

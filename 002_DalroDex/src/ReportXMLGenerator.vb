@@ -917,8 +917,8 @@ Public Class ReportXMLGenerator
         wg.AggiungiTesto(Lr(1628, "Di seguito sono riportati i risultati numerici di tutte le analisi."), True)
         wg.AggiungiTesto("", True)
 
-        ' Only tree nodes listed in Nodi_RisultatiNumerici are written. Unlike the input data,
-        ' their children are not filtered.
+        ' Only tree nodes listed in Nodi_RisultatiNumerici are written, and of those only the
+        ' children listed there too, as for the input data.
         For Each Node As TreeNode In fRisultatiNumerici.TreeView1.Nodes
             If Not argomentiInclusi.Nodi_RisultatiNumerici.Contains(Node.Text) Then Continue For
 
@@ -927,6 +927,7 @@ Public Class ReportXMLGenerator
             RaiseEvent EndingStep_Event(Me)
 
             For Each NodoFase As TreeNode In Node.Nodes
+                If Not argomentiInclusi.Nodi_RisultatiNumerici.Contains(NodoFase.Text) Then Continue For
                 RaiseEvent StartingStep_Event(Me, NodoFase.Text)
                 fRisultatiNumerici.GetViewFromNode(NodoFase)
                 wg.AggiungiSottoSottoCapitolo(NodoFase.Text, True, False)
@@ -1471,6 +1472,8 @@ Public Class ReportXMLGenerator
             wg.ImpostaLayoutMulticolonna(1)
             FlexGrid_To_TXTextTable(wg, cflex, 7)
             wg.ImpostaLayoutMulticolonna(2)
+        Else
+            FlexGrid_To_TXTextTable(wg, cflex)
         End If
 
         wg.AggiungiTesto("", True)

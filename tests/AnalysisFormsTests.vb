@@ -1,0 +1,254 @@
+Imports System.IO
+Imports System.IO.Compression
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports DalroDex
+Imports DaltaBex
+
+''' <summary>
+''' Each analysis window's own path on a small block in Module_Dati (nx x ny cells of two triangles, base fixed, sides on
+''' rollers, one stage, gravity and a load on the top): the window's settings through GuiToData, Module_Calcolo.CreaSolver,
+''' Calcola on its thread with the progress fed by the solver's events, GeneraRisultati and RisultatiEstesi. Where the trial
+''' stops B_Calcola_Click, the code behind the check is called. Windows are made on the test's thread and given a handle, so
+''' the progress handlers' Invoke is served by the window's own DoEvents loop; every message box is closed and counted.
+''' </summary>
+<Collection("UI")>
+Public Class AnalysisFormsTests
+    Private messaggi As New List(Of String)
+    Private Const Tutti = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
+
+    Private Shared Function Chiama(o As Object, nome As String, ParamArray args As Object()) As Object
+        Return o.GetType.GetMethod(nome, Tutti).Invoke(o, args)
+    End Function
+
+    Private Shared Function Membro(o As Object, nome As String) As Object
+        Dim p = o.GetType.GetProperty(nome, Tutti)
+        Return If(p IsNot Nothing, p.GetValue(o), o.GetType.GetField(nome, Tutti).GetValue(o))
+    End Function
+
+    Private Shared Sub Clic(f As Form, bottone As String)
+        Chiama(f, bottone & "_Click", Nothing, EventArgs.Empty)
+    End Sub
+
+    ''' <summary>Runs a job while a timer hands every other window to dialogo (default: close it and count it).</summary>
+    Private Sub ConDialoghi(lavoro As Action, Optional dialogo As Func(Of Form, Boolean) = Nothing)
+        Dim occupato = False
+        Using t As New Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   If occupato Then Return
+                                   occupato = True
+                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                       If TypeOf f Is MdiForm1 OrElse TypeOf f Is Form_Disegno OrElse Not f.Modal Then Continue For
+                                       If dialogo Is Nothing OrElse Not dialogo(f) Then messaggi.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text))) : f.Close()
+                                   Next
+                                   occupato = False
+                               End Sub
+            t.Start()
+            lavoro()
+        End Using
+    End Sub
+
+    Private Shared Sub Modello(mdi As MdiForm1, Optional nx As Integer = 2, Optional ny As Integer = 2)
+        Chiama(mdi, "NuovoProgetto", True, False)
+        For j = 0 To ny
+            For i = 0 To nx
+                nodi.Add(New PointF(i, j))
+                If j = 0 Or i = 0 Or i = nx Then nodiFissi.Add(New NodoFisso(nodi.Count - 1, True, j = 0, 0, 0))
+            Next
+        Next
+        For j = 0 To ny - 1
+            For i = 0 To nx - 1
+                Dim n = j * (nx + 1) + i
+                elementiPiani.AddRange({New ElementoPiano(n, n + 1, n + nx + 2, 0, 0), New ElementoPiano(n, n + nx + 2, n + nx + 1, 0, 0)})
+            Next
+        Next
+        mesh = New MeshClass(nodi.ToList, New List(Of Regione) From {New Regione({0, nx, nodi.Count - 1, nodi.Count - nx - 1}, 0, False)}, 0, 0, 0.5, 2 * nx * ny, Nothing)
+        LSB = 2 * (nx + 3) + 2
+        fasi.Add(New Fase({StatoRegione.Attiva}))
+        stagedAnalysis.Add(True)
+        carichiGravitazionali.Add(New Boolean() {True})
+        carichiNodali.Add(New CaricoNodale(nodi.Count - 1, 0, -100, 0, 0))
+    End Sub
+
+    ''' <summary>Runs the window's calculation (B_Calcola_Click, or the method it would start) and checks what it kept.</summary>
+    Private Function Calcola(f As Form, Optional metodo As String = "B_Calcola_Click", Optional dialogo As Func(Of Form, Boolean) = Nothing) As Solver.RisultatiAnalisi
+        Dim h = f.Handle
+        ConDialoghi(Sub()
+                        If metodo = "Calcola" Then Chiama(f, "GuiToData")
+                        Chiama(f, metodo, If(metodo = "Calcola", {}, {Nothing, EventArgs.Empty}))
+                    End Sub, dialogo)
+        Assert.True(messaggi.Count = 0, String.Join(vbLf, messaggi))
+        Assert.NotNull(risultati)
+        Return risultati.RisultatiCore
+    End Function
+
+    ''' <summary>The bars the solver's events moved, as the window shows them.</summary>
+    Private Shared Function Avanzamento(contenitore As Control) As Integer
+        Return contenitore.Controls.Cast(Of Control).Sum(Function(c) If(TypeOf c Is CustomProgressBar, CType(c, CustomProgressBar).Value, Avanzamento(c)))
+    End Function
+
+    <Fact>
+    Public Sub AnalisiLineare()
+        Using mdi As New MdiForm1, f As New Form_AnalisiLineare
+            Modello(mdi)
+            Membro(f, "RB_TensionePiana").Checked = True
+            Dim r = Calcola(f)
+            Assert.Equal(Solver.TipiAnalisi.LinearAnalysis, r.TipoAnalisi)
+            Assert.Equal(1S, r.Stare)
+            Assert.Equal(Settaggi_FormAnalisiLineare.StatiElemento.TensionePiana, Module_Dati.settaggi_FormAnalisiLineare.StatoElemento)
+            Assert.True(Avanzamento(Membro(f, "ProgressBarFrmAnalysis1")) > 0)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("Radio_FaseCostruzione", Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction)>
+    <InlineData("Radio_AnalisiCapPortante", Solver.TipiAnalisi.NonlinearAnalysis_BearingCapacity)>
+    <InlineData("Radio_AnalisiFattSicurezza", Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability)>
+    Public Sub AnalisiNonLineare(radio As String, tipo As Solver.TipiAnalisi)
+        Using mdi As New MdiForm1, f As New Form_AnalisiNonLineare
+            Modello(mdi)
+            materiali(0).CriterioRottura = Materiale.CriteriDiRottura.Mohr_Coulomb
+            Membro(f, radio).Checked = True
+            Membro(f, "TB_MaxNumPassi").Text = "3"
+            Dim r = Calcola(f, "Calcola")
+            Assert.Equal(tipo, r.TipoAnalisi)
+            Assert.Equal(3, Module_Dati.settaggi_FormAnalisiNonLineare.MassimoNumeroPassi)
+            Assert.True(Avanzamento(Membro(f, "ProgressBarFrmAnalysis1")) > 0)
+        End Using
+    End Sub
+
+    <Theory>
+    <InlineData("RB_AnalisiFlussoStazionario", Solver.TipiAnalisi.SteadyStateAnalisys_4)>
+    <InlineData("RB_GWT", Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT)>
+    Public Sub AnalisiConFalda(radio As String, tipo As Solver.TipiAnalisi)
+        Using mdi As New MdiForm1, f As New Form_AnalisiConFalda
+            Modello(mdi)
+            vincoliIdraulici.AddRange({New VincoloIdraulico(0, VincoloIdraulico.Tipologie.Fisso, 2, 0, 0), New VincoloIdraulico(2, VincoloIdraulico.Tipologie.Fisso, 1, 0, 0)})
+            falda.AddRange({New NodoFalda(0, 1.5, 0, 0), New NodoFalda(2, 1, 0, 0)})
+            Membro(f, radio).Checked = True
+            Membro(f, "RB_SoloFalda").Checked = True
+            Assert.Equal(tipo, Calcola(f, "Calcola").TipoAnalisi)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnalisiModale()
+        Using mdi As New MdiForm1, f As New Form_AnalisiModale
+            Modello(mdi)
+            Membro(f, "TB_NumeroFormeModali").Text = "3"
+            Membro(f, "RB_TensionePiana").Checked = True
+            Dim r = Calcola(f)
+            Assert.Equal(Solver.TipiAnalisi.ModalAnalysis, r.TipoAnalisi)
+            Assert.Equal(3S, r.NMODES)
+            Assert.Equal(1S, r.Stare)
+            Assert.True(Avanzamento(f) > 0)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A record file as RexelManager reads it (64 header lines, the count at line 29, the unit at line 33, one value a
+    ''' line in cm/s² after them), alone and inside a .zip, handed to the accelerogram window as its file dialog and drop
+    ''' area hand them: the reading window fills its grid, Anteprima and Ok; the trial keeps only the first record.
+    ''' </summary>
+    <Fact>
+    Public Sub LetturaAccelerogrammi()
+        Dim itr = Path.Combine(Path.GetTempPath(), "registrazione.itr"), zip = Path.ChangeExtension(itr, ".zip")
+        File.WriteAllLines(itr, Enumerable.Range(1, 64).Select(Function(i) If(i = 29, "numero punti: 6", If(i = 33, "molt-pisecondi", "-"))).Concat({"0", "50", "100", "-80", "30", "0"}))
+        File.Delete(zip)
+        Using z = ZipFile.Open(zip, ZipArchiveMode.Create) : z.CreateEntryFromFile(itr, "interna.itr") : End Using
+        Using mdi As New MdiForm1
+            Chiama(mdi, "NuovoProgetto", True, False)
+            Using f As New Form_Accelerogrammi(Module_Dati.accelerogrammi)
+                Dim area As DropArea = Membro(f, "DropArea1")
+                area.File.AddRange({itr, zip})
+                ConDialoghi(Sub() Chiama(f, "DropArea1_FileListUpdated", area, EventArgs.Empty),
+                            Function(d)
+                                If Not TypeOf d Is Form_LetturaAccelerogrammi Then Return False
+                                If Membro(d, "fg_input").Cols.Count = 3 Then Clic(d, "B_Genera") : Clic(d, "B_Ok")
+                                Return True
+                            End Function)
+                Assert.Equal({"registrazione", "interna"}, CType(Membro(f, "DraggableListBox1"), ListBox).Items.Cast(Of String))
+                ConDialoghi(Sub() Clic(f, "B_Ok"))
+            End Using
+        End Using
+        Assert.Single(messaggi)
+        Assert.Equal(itr, Module_Dati.accelerogrammi.Single.Nome)
+        Assert.Equal({0, 0.5F, 1, -0.8F, 0.3F, 0}, Module_Dati.accelerogrammi(0).GroundAcceleration)
+    End Sub
+
+    ''' <summary>
+    ''' The RSL2D set-up and analysis as the program chains them: the automatic design wizard on a 20 x 10 region (the four
+    ''' corners picked on its drawing, left-top first, then triangulation, boundary conditions, a monitored node on the top,
+    ''' a record in memory), then the site response window, whose pre-checks find the acceleration moved out of the
+    ''' seismic stage, correct it, and let the run go with the window's analysis type.
+    ''' </summary>
+    <Fact>
+    Public Sub ProgettoAutomaticoERispostaSismica()
+        Using mdi As New MdiForm1
+            Chiama(mdi, "NuovoProgetto", True, False)
+            mesh = New MeshClass(New List(Of PointF) From {New PointF(0, 0), New PointF(20, 0), New PointF(20, 10), New PointF(0, 10)},
+                                 New List(Of Regione) From {New Regione({0, 1, 2, 3}, 0, False)}, 0, 0, 0.5, 40, Nothing)
+            fasi.Add(New Fase({StatoRegione.Attiva}))
+            Module_Dati.accelerogrammi.Add(New Accelerogramma("sisma", Enumerable.Range(0, 200).Select(Function(i) CSng(Math.Sin(i / 5))).ToArray, 0.01))
+            Dim lascia = Function(d As Form) TypeOf d Is Form_Loading
+            Using f As New Form_ProgettoAutomatico(mdi)
+                Dim h = f.Handle
+                Chiama(f, "ProgettoAutomatico_Load", f, EventArgs.Empty)
+                Dim punta = Sub(tela As Control, evento As String, x As Single, y As Single)
+                                Dim d = CType(tela, Object).ActiveDocument, s = d.xPixToPt(1) - d.xPixToPt(0)
+                                Chiama(f, evento, tela, New MouseEventArgs(MouseButtons.Left, 1, CInt((x - d.xPixToPt(0)) / s), CInt((d.yPixToPt(0) - y) / s), 0))
+                            End Sub
+                For Each p In {New PointF(0, 10), New PointF(0, 0), New PointF(20, 0), New PointF(20, 10)}
+                    punta(Membro(f, "Canvas1"), "Canvas1_MouseDown", p.X, p.Y)
+                Next
+                ConDialoghi(Sub()
+                                For i = 1 To 3 : Clic(f, "B_Avanti") : Next
+                                Dim cima = nodi.FindIndex(Function(n) n.Y = 10 AndAlso n.X > 5 AndAlso n.X < 15)
+                                punta(Membro(f, "Canvas2"), "Canvas2_MouseDown", nodi(cima).X, nodi(cima).Y)
+                                For i = 1 To 3 : Clic(f, "B_Avanti") : Next
+                            End Sub, lascia)
+                Assert.Equal(DialogResult.OK, f.DialogResult)
+            End Using
+            Assert.Equal(2, fasi.Count)
+            Assert.Single(nodiMonitorizzati)
+            Assert.All(accelerazioniAssegnate, Sub(a) Assert.Equal(0F, nodi(a.NodeId).Y))
+            accelerazioniAssegnate(0).FaseInizio = 0
+
+            Dim controlli As New List(Of String)
+            Using f As New Form_AnalisiRispostaSismica
+                Membro(f, "CB_TipoAnalisi").SelectedIndex = Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.LineareConSmorzamentoCostante
+                Dim r = Calcola(f, "B_Calcola_Click", Function(d)
+                                                          If Not TypeOf d Is Form_ControlliAnalisiRSL Then Return lascia(d)
+                                                          controlli.Add(Membro(d, "L_Risolvibili").Text & Membro(d, "L_NonRisolvibili").Text)
+                                                          Clic(d, "B_CorreggiErrori")
+                                                          controlli.Add(Membro(d, "L_Risolvibili").Text & Membro(d, "L_NonRisolvibili").Text)
+                                                          Clic(d, "B_Ok")
+                                                          Return True
+                                                      End Function)
+                Assert.Equal({"10", "00"}, controlli)
+                Assert.Equal(1, accelerazioniAssegnate(0).FaseInizio)
+                Assert.Equal(Solver.TipiAnalisi.SeismicAnalysis_ConstantDamping, r.TipoAnalisi)
+                Assert.Equal(1S, r.Number_OF_EARTHQUAKES)
+                Assert.NotNull(r.frm_TimeHistoryNodes_Grids_ind0)
+                Assert.True(Avanzamento(f) > 0)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Calcola pressed again while the worker runs stops it: one notice, no error message, no results.</summary>
+    <Fact>
+    Public Sub InterruzioneCalcolo()
+        Using mdi As New MdiForm1, f As New Form_AnalisiLineare, t As New Timer With {.Interval = 20}
+            Modello(mdi, 60, 60)
+            AddHandler t.Tick, Sub()
+                                   If Membro(f, "threadCalcolo")?.IsAlive Then t.Stop() : Clic(f, "B_Calcola")
+                               End Sub
+            t.Start()
+            Dim h = f.Handle
+            ConDialoghi(Sub() Clic(f, "B_Calcola"))
+            Assert.False(Membro(f, "threadCalcolo").IsAlive)
+        End Using
+        Assert.Single(messaggi)
+        Assert.Null(risultati)
+    End Sub
+End Class

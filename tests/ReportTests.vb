@@ -1,0 +1,77 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+Imports DalroDex
+Imports DocumentFormat.OpenXml.Packaging
+Imports W = DocumentFormat.OpenXml.Wordprocessing
+
+''' <summary>
+''' The Word report of a 1 x 2 m block of 1 x 2 cells (two triangles each) in Module_Dati, base fixed, sides on rollers,
+''' a load on the top and one accelerogram loaded (the plot chapter draws its plots once per accelerogram), solved by the
+''' program's own path (Module_Calcolo.CreaSolver, Calcola, GeneraRisultati, RisultatiEstesi), written by
+''' ReportXMLGenerator.GeneraRelazione with the drawing tab open and read back.
+''' </summary>
+<Collection("UI")>
+Public Class ReportTests
+    <Fact>
+    Public Sub RelazioneDiUnModelloAnalizzato()
+        Dim file = Path.Combine(Path.GetTempPath(), "relazione_prova.docx")
+        Using mdi As New MdiForm1
+            mdi.GetType.GetMethod("NuovoProgetto", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mdi, {True, False})
+            For j = 0 To 2
+                For i = 0 To 1
+                    nodi.Add(New PointF(i, j))
+                    If j = 0 Or i = 0 Or i = 1 Then nodiFissi.Add(New NodoFisso(nodi.Count - 1, True, j = 0, 0, 0))
+                Next
+            Next
+            For n = 0 To 2 Step 2
+                elementiPiani.AddRange({New ElementoPiano(n, n + 1, n + 3, 0, 0), New ElementoPiano(n, n + 3, n + 2, 0, 0)})
+            Next
+            mesh = New MeshClass(nodi.ToList, New List(Of Regione) From {New Regione({0, 1, 5, 4}, 0, False)}, 0, 0, 0.5, 4, Nothing)
+            fasi.Add(New Fase({StatoRegione.Attiva}))
+            stagedAnalysis.Add(True)
+            carichiGravitazionali.Add(New Boolean() {True})
+            carichiNodali.Add(New CaricoNodale(5, 0, -100, 0, 0))
+            datiGenerali.Progettista = "Ing. Rossi"
+            accelerogrammi.Add(New Accelerogramma("acc", New Single() {0, 0.01, 0.02}, New Single() {0, 0.2, -0.1}, 0.01))
+            Dim calcolo = GetType(MdiForm1).Assembly.GetType("DalroDex.Module_Calcolo")
+            Dim s As DaltaBex.Solver = calcolo.GetMethod("CreaSolver").Invoke(Nothing, {[Enum].ToObject(calcolo.GetNestedType("FinestreAvvioCalcolo"), 0)})
+            s.Calcola(CancellationToken.None)
+            risultati = New RisultatiEstesi(s.GeneraRisultati())
+
+            ' Asked for: cover, theory (no file here: left out), the nodes table of the input data, the settings, the
+            ' plots, and the Gauss-point stresses of the numeric results.
+            Dim scelta As New Form_ReportSetting.RobaStampabile With {.Copertina = True, .CenniTeorici = True, .DatiInput = True,
+                .ImpostazioniAnalisi = True, .PlotRisultati = True, .RisultatiNumerici = True}
+            scelta.Nodi_DatiInput.AddRange({"Nodi", "Elenco"})
+            scelta.Nodi_RisultatiNumerici.AddRange({"Tensioni", "TensioniAiPuntiDiGauss"})
+            Dim disegno As Form = GetType(MdiForm1).GetField("Form_Disegno", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(mdi)
+            disegno.Show()
+            Call New ReportXMLGenerator(file, scelta).GeneraRelazione(CancellationToken.None)
+            disegno.Close()
+        End Using
+
+        Using doc = WordprocessingDocument.Open(file, False)
+            Dim corpo = doc.MainDocumentPart.Document.Body
+            Dim titoli = corpo.Elements(Of W.Paragraph).Where(Function(p) p.ParagraphProperties?.ParagraphStyleId IsNot Nothing).
+                Select(Function(p) p.ParagraphProperties.ParagraphStyleId.Val.Value & ":" & p.InnerText).ToList
+            Assert.Equal({"Heading1:Dati", "Heading1:Analisi Lineare"}, titoli.Where(Function(t) t.StartsWith("Heading1")))
+            Assert.Equal({"Heading2:Impostazioni comuni", "Heading2:Plot risultati", "Heading2:Risultati numerici", "Heading3:Tensioni", "Heading4:TensioniAiPuntiDiGauss"},
+                         titoli.SkipWhile(Function(t) t <> "Heading1:Analisi Lineare").Skip(1))
+            Assert.Contains("Heading3:Nodi", titoli)
+            Assert.DoesNotContain(titoli, Function(t) t.Contains("Cenni teorici"))
+            Assert.Contains("Ing. Rossi", corpo.InnerText)
+            Dim tabelle = corpo.Descendants(Of W.Table).Select(Function(t) t.Elements(Of W.TableRow).Select(Function(r) r.Elements(Of W.TableCell).Select(Function(c) c.InnerText).ToArray).ToArray).ToList
+            ' The nodes: number, x, y; the Gauss-point stresses: two header rows, then element 1's sigma x and sigma y.
+            Assert.Contains(tabelle, Function(t) t.Length = nodi.Count + 1 AndAlso nodi.Select(Function(n, i) String.Join(";", t(i + 1).Take(3))).SequenceEqual(nodi.Select(Function(n, i) $"{i + 1};{n.X};{n.Y}")))
+            Dim sg = risultati.RisultatiCore.Frm_GaussSTresses_VSFlexGrid1, tensioni = tabelle.Last
+            Assert.Equal(elementiPiani.Count + 2, tensioni.Length)
+            Assert.Equal(CDbl(sg(2, 1)), Double.Parse(tensioni(2)(1), Globalization.CultureInfo.InvariantCulture), 2)
+            Assert.Equal(CDbl(sg(2, 2)), Double.Parse(tensioni(2)(2), Globalization.CultureInfo.InvariantCulture), 2)
+            ' Mesh, triangulation, stage and result plots, each placed once.
+            Assert.True(doc.MainDocumentPart.ImageParts.Count > 4)
+            Assert.Equal(doc.MainDocumentPart.ImageParts.Count, corpo.Descendants(Of W.Drawing).Count)
+        End Using
+    End Sub
+End Class
