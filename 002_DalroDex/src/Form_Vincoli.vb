@@ -7,9 +7,10 @@ Public Class Form_Vincoli
 
     Public Sub New(selectedNodes As List(Of Integer), faseCorrente As Integer)
         InitializeComponent()
-        ' Shrinks the 565x580 designer layout to the left column only. The one group box in use is
-        ' brought into view by moving it to gPosition.
-        Me.Size = New Size(280, 278)
+        ' Shrinks the 565x580 designer layout to the left column only, measured on the controls as
+        ' scaled to the font, so that it fits at any scale. The one group box in use is brought into
+        ' view by moving it to gPosition.
+        Me.ClientSize = New Size(B_Cancel.Right + GB_NodiFissi.Left, B_Cancel.Bottom + GB_NodiFissi.Left)
         ' Taken before any group box is moved, while GB_NodiFissi still sits at its designer place
         ' (12, 36) in the left column.
         gPosition = New Point(GB_NodiFissi.Location.X, GB_NodiFissi.Location.Y) 'la posizione del griupbox nodi fissi, è quella da usare di default, in quanto è quella che si vede nella progettazione
