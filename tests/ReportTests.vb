@@ -41,11 +41,14 @@ Public Class ReportTests
             risultati = New RisultatiEstesi(s.GeneraRisultati())
 
             ' Asked for: cover, theory (no file here: left out), the nodes table of the input data, the settings, the
-            ' plots, and the Gauss-point stresses of the numeric results.
+            ' plots, and every numeric result the results window lists, as the settings form ticks them by default.
             Dim scelta As New Form_ReportSetting.RobaStampabile With {.Copertina = True, .CenniTeorici = True, .DatiInput = True,
                 .ImpostazioniAnalisi = True, .PlotRisultati = True, .RisultatiNumerici = True}
             scelta.Nodi_DatiInput.AddRange({"Nodi", "Elenco"})
-            scelta.Nodi_RisultatiNumerici.AddRange({"Tensioni", "TensioniAiPuntiDiGauss"})
+            Using f As New Form_RisultatiNumerici(risultati.RisultatiCore, Nothing)
+                Dim albero As TreeView = f.GetType.GetProperty("TreeView1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                scelta.Nodi_RisultatiNumerici.AddRange(albero.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode).Prepend(n)).Select(Function(n) n.Text))
+            End Using
             Dim disegno As Form = GetType(MdiForm1).GetField("Form_Disegno", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(mdi)
             disegno.Show()
             Call New ReportXMLGenerator(file, scelta).GeneraRelazione(CancellationToken.None)
@@ -57,7 +60,9 @@ Public Class ReportTests
             Dim titoli = corpo.Elements(Of W.Paragraph).Where(Function(p) p.ParagraphProperties?.ParagraphStyleId IsNot Nothing).
                 Select(Function(p) p.ParagraphProperties.ParagraphStyleId.Val.Value & ":" & p.InnerText).ToList
             Assert.Equal({"Heading1:Dati", "Heading1:Analisi Lineare"}, titoli.Where(Function(t) t.StartsWith("Heading1")))
-            Assert.Equal({"Heading2:Impostazioni comuni", "Heading2:Plot risultati", "Heading2:Risultati numerici", "Heading3:Tensioni", "Heading4:TensioniAiPuntiDiGauss"},
+            Assert.Equal({"Heading2:Impostazioni comuni", "Heading2:Plot risultati", "Heading2:Risultati numerici", "Heading3:Tensioni", "Heading4:TensioniAiPuntiDiGauss",
+                          "Heading3:Deformazioni", "Heading4:DeformazioneAiPuntiDiGauss", "Heading3:Spostamenti", "Heading4:SpostamentiElementiPiani",
+                          "Heading3:Analisi non lineare", "Heading4:RelazioneAnalisiNonLineare", "Heading4:Grafico"},
                          titoli.SkipWhile(Function(t) t <> "Heading1:Analisi Lineare").Skip(1))
             Assert.Contains("Heading3:Nodi", titoli)
             Assert.DoesNotContain(titoli, Function(t) t.Contains("Cenni teorici"))
@@ -65,7 +70,7 @@ Public Class ReportTests
             Dim tabelle = corpo.Descendants(Of W.Table).Select(Function(t) t.Elements(Of W.TableRow).Select(Function(r) r.Elements(Of W.TableCell).Select(Function(c) c.InnerText).ToArray).ToArray).ToList
             ' The nodes: number, x, y; the Gauss-point stresses: two header rows, then element 1's sigma x and sigma y.
             Assert.Contains(tabelle, Function(t) t.Length = nodi.Count + 1 AndAlso nodi.Select(Function(n, i) String.Join(";", t(i + 1).Take(3))).SequenceEqual(nodi.Select(Function(n, i) $"{i + 1};{n.X};{n.Y}")))
-            Dim sg = risultati.RisultatiCore.Frm_GaussSTresses_VSFlexGrid1, tensioni = tabelle.Last
+            Dim sg = risultati.RisultatiCore.Frm_GaussSTresses_VSFlexGrid1, tensioni = tabelle.First(Function(t) t(0)(0) = "Elemento piano")
             Assert.Equal(elementiPiani.Count + 2, tensioni.Length)
             Assert.Equal(CDbl(sg(2, 1)), Double.Parse(tensioni(2)(1), Globalization.CultureInfo.InvariantCulture), 2)
             Assert.Equal(CDbl(sg(2, 2)), Double.Parse(tensioni(2)(2), Globalization.CultureInfo.InvariantCulture), 2)

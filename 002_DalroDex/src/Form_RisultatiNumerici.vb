@@ -65,17 +65,47 @@ Public Class Form_RisultatiNumerici
             Dim n As TreeNode = TreeView1.Nodes.Add(KEY_PARENT, Lr(ramo(0), ramo(0)))
             n.Tag = Views.None
             For Each v As Views In ramo.Skip(1)
+                If Not HaDati(v) Then Continue For
                 ' The time histories get a leaf a record, whose ToolTipText is the record's 1-based index AfterSelect reads.
-                Dim storie = If(v = Views.TimeHistorySpostamenti AndAlso risultati.frm_TimeHistoryNodes_Grids_ind0 IsNot Nothing, risultati.frm_TimeHistoryNodes_Grids_ind0.Count, 1)
-                For k = 1 To Math.Max(1, storie)
+                Dim storie = If(v = Views.TimeHistorySpostamenti, risultati.frm_TimeHistoryNodes_Grids_ind0.Count, 1)
+                For k = 1 To storie
                     With n.Nodes.Add(KEY_CHILD, Lr(v.ToString, v.ToString) & If(storie > 1, " " & k, ""))
                         .Tag = v : .ToolTipText = k.ToString
                     End With
                 Next
             Next
+            If n.Nodes.Count = 0 Then n.Remove()
         Next
         TreeView1.ExpandAll()
     End Sub
+
+    ''' <summary>
+    ''' Whether the array(s) the view reads in AfterSelect exist. As in the plot tree of Form_Risultati, views without
+    ''' results get no leaf, so the report's tables are never the 1x1 notice.
+    ''' </summary>
+    Private Function HaDati(v As Views) As Boolean
+        Select Case v
+            Case Views.TensioniAiPuntiDiGauss : Return risultati.Frm_GaussSTresses_VSFlexGrid1 IsNot Nothing
+            Case Views.TensioniMedieAiNodi : Return risultati.Frm_GaussSTresses_VSFlexGrid2 IsNot Nothing
+            Case Views.SforziChiodi : Return risultati.Frm_GaussSTresses_VSFlexGrid3 IsNot Nothing
+            Case Views.SforziElementiLineari : Return risultati.Frm_GaussSTresses_VSFlexGrid4 IsNot Nothing
+            Case Views.SforziGeogriglia : Return risultati.Frm_GaussSTresses_VSFlexGrid5 IsNot Nothing
+            Case Views.SforziAncoraggi : Return risultati.Frm_GaussSTresses_VSFlexGrid6 IsNot Nothing
+            Case Views.SpostamentiElementiPiani : Return risultati.Frm_Displacements_VSFlexGrid1 IsNot Nothing
+            Case Views.Flussi : Return risultati.Frm_Displacements_VSFlexGrid2 IsNot Nothing
+            Case Views.SpostamentiElementiLineari : Return risultati.Frm_Displacements_VSFlexGrid3 IsNot Nothing
+            Case Views.SpostamentiChiodi : Return risultati.Frm_Displacements_VSFlexGrid4 IsNot Nothing
+            Case Views.SpostamentiGeogriglie : Return risultati.Frm_Displacements_VSFlexGrid5 IsNot Nothing
+            Case Views.SpostamentiAncoraggi : Return risultati.Frm_Displacements_VSFlexGrid6 IsNot Nothing
+            Case Views.FormeModali : Return risultati.Frm_ModalShapes_VSFlexGrid1 IsNot Nothing
+            Case Views.ForzeSismiche : Return risultati.Frm_SeismicForces_VSFlexGrid1 IsNot Nothing
+            Case Views.TimeHistorySpostamenti : Return risultati.frm_TimeHistoryNodes_Grids_ind0 IsNot Nothing AndAlso risultati.frm_TimeHistoryNodes_Grids_ind0.Count > 0
+            Case Views.DeformazioneAiPuntiDiGauss : Return risultati.Frm_Strains_VSFlexGrid1 IsNot Nothing
+            Case Views.DeformazioniMedieAiNodi : Return risultati.Frm_Strains_VSFlexGrid2 IsNot Nothing
+            Case Views.RelazioneAnalisiNonLineare, Views.Grafico : Return risultati.Frm_NonlinearRepot_VSFlexGrid1 IsNot Nothing
+        End Select
+        Return False
+    End Function
 
     Private Sub TreeView1_AfterSelect(sender As Object, e As TreeViewEventArgs) _
                                 Handles TreeView1.AfterSelect
