@@ -1,4 +1,4 @@
-' Stand-in for the ComponentOne FlexGrid for WinForms (namespace C1.Win.FlexGrid), written from the
+' Stand-in for the FlexGrid grid control for WinForms (namespace C1.Win.FlexGrid), written from the
 ' calls DalroDex makes (Module_FlexC1, Module_Utility, FlexGridFilterBar, the Form_* grids), not
 ' from the vendor's library. A plain editable grid Control: fixed rows and columns, cell values,
 ' styles, check boxes and images, merging of equal neighbouring cells, a text or list editor, and
@@ -32,12 +32,13 @@ Namespace C1.Win.FlexGrid
         End Sub
     End Class
 
+    ''' <summary>The app reads neither range: the event only tells that the cursor or the columns changed.</summary>
     Public Class RangeEventArgs
         Inherits EventArgs
         Public ReadOnly Property OldRange As CellRange
         Public ReadOnly Property NewRange As CellRange
         Public Sub New(oldRange As CellRange, newRange As CellRange)
-            _OldRange = oldRange : _NewRange = newRange
+            Me.OldRange = oldRange : Me.NewRange = newRange
         End Sub
     End Class
 
@@ -66,6 +67,7 @@ Namespace C1.Win.FlexGrid
         Public Property Font As Font
         Public Property TextAlign As TextAlignEnum
         Public Property WordWrap As Boolean
+        ''' <summary>The app only clears it, so no style draws an image.</summary>
         Public Property BackgroundImage As Image
 
         ''' <summary>Lays the set parts of another style over this one.</summary>
@@ -75,7 +77,6 @@ Namespace C1.Win.FlexGrid
             If Not s.ForeColor.IsEmpty Then ForeColor = s.ForeColor
             If s.Font IsNot Nothing Then Font = s.Font
             If s.TextAlign <> TextAlignEnum.General Then TextAlign = s.TextAlign
-            If s.BackgroundImage IsNot Nothing Then BackgroundImage = s.BackgroundImage
             WordWrap = WordWrap Or s.WordWrap
         End Sub
     End Class
@@ -408,21 +409,14 @@ Namespace C1.Win.FlexGrid
             End Set
         End Property
 
-        Public Sub BeginUpdate()
+        ''' <summary>Also the designer's BeginInit: no repaint until the matching EndUpdate.</summary>
+        Public Sub BeginUpdate() Implements ISupportInitialize.BeginInit
             _updating += 1
         End Sub
 
-        Public Sub EndUpdate()
+        Public Sub EndUpdate() Implements ISupportInitialize.EndInit
             _updating = Math.Max(0, _updating - 1)
             Changed(True)
-        End Sub
-
-        Private Sub BeginInit() Implements ISupportInitialize.BeginInit
-            BeginUpdate()
-        End Sub
-
-        Private Sub EndInit() Implements ISupportInitialize.EndInit
-            EndUpdate()
         End Sub
 
         Private Function CellAt(r As Integer, c As Integer, create As Boolean) As GridCell
@@ -438,8 +432,7 @@ Namespace C1.Win.FlexGrid
 
         Default Public Property Item(row As Integer, col As Integer) As Object
             Get
-                Dim x = CellAt(row, col, False)
-                Return If(x Is Nothing, Nothing, x.Value)
+                Return CellAt(row, col, False)?.Value
             End Get
             Set(value As Object)
                 CellAt(row, col, True).Value = value
@@ -484,8 +477,7 @@ Namespace C1.Win.FlexGrid
 
         ''' <summary>The cell's own style, or Nothing when it has none.</summary>
         Public Function GetCellStyle(row As Integer, col As Integer) As CellStyle
-            Dim x = CellAt(row, col, False)
-            Return If(x Is Nothing, Nothing, x.Style)
+            Return CellAt(row, col, False)?.Style
         End Function
 
         Public Sub SetCellImage(row As Integer, col As Integer, image As Image)
@@ -494,8 +486,7 @@ Namespace C1.Win.FlexGrid
         End Sub
 
         Public Function GetCellImage(row As Integer, col As Integer) As Image
-            Dim x = CellAt(row, col, False)
-            Return If(x Is Nothing, Nothing, x.Image)
+            Return CellAt(row, col, False)?.Image
         End Function
 
         Public Sub SetCellCheck(row As Integer, col As Integer, check As CheckEnum)
@@ -504,8 +495,7 @@ Namespace C1.Win.FlexGrid
         End Sub
 
         Public Function GetCellCheck(row As Integer, col As Integer) As CheckEnum
-            Dim x = CellAt(row, col, False)
-            Return If(x Is Nothing, CheckEnum.None, x.Check)
+            Return If(CellAt(row, col, False)?.Check, CheckEnum.None)
         End Function
 
         Public Function GetCellRange(r1 As Integer, c1 As Integer, r2 As Integer, c2 As Integer) As CellRange
@@ -750,11 +740,10 @@ Namespace C1.Win.FlexGrid
         End Function
 
         Private Sub MoveCursor(r As Integer, c As Integer, rs As Integer, cs As Integer, Optional force As Boolean = False)
-            Dim old = Selection
             Dim moved = r <> _Row OrElse c <> _Col
             _Row = r : _Col = c : _RowSel = rs : _ColSel = cs
             Changed(False)
-            If moved OrElse force Then RaiseEvent AfterRowColChange(Me, New RangeEventArgs(old, Selection))
+            If moved OrElse force Then RaiseEvent AfterRowColChange(Me, New RangeEventArgs(Nothing, Nothing))
         End Sub
 
         ''' <summary>Keeps the cursor inside the grid after a count change; a column change is always reported.</summary>
@@ -1014,7 +1003,6 @@ Namespace C1.Win.FlexGrid
             Using b As New SolidBrush(back)
                 g.FillRectangle(b, rc)
             End Using
-            If st.BackgroundImage IsNot Nothing Then g.DrawImage(st.BackgroundImage, rc)
             Dim x = rc.X + 2
             Dim cell = CellAt(r, c, False)
             If cell IsNot Nothing AndAlso cell.Check <> CheckEnum.None Then

@@ -1,4 +1,4 @@
-' Stand-in for ComponentOne's C1BitmapIcon (namespace C1.Framework), written from the ribbon
+' Stand-in for C1BitmapIcon (namespace C1.Framework), written from the ribbon
 ' designer code of DalroDex, not from the vendor's library: an icon of a given size that the
 ' ribbon items keep in their IconSet and draw.
 Namespace C1.Framework

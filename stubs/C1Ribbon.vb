@@ -1,4 +1,4 @@
-' Stand-in for the ComponentOne Ribbon and StatusBar for WinForms (namespace C1.Win.Ribbon), written
+' Stand-in for the Ribbon and StatusBar controls for WinForms (namespace C1.Win.Ribbon), written
 ' from the calls DalroDex makes (MdiForm1, Form_GenerazioneMesh, Form_Risultati, Module_Ribbon,
 ' Updater_Mdi), not from the vendor's library. Plain owner-drawn Controls: the ribbon shows the
 ' application-menu button, the tabs (contextual ones too), the selected tab's groups and items and

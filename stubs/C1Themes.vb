@@ -1,4 +1,4 @@
-' Stand-in for ComponentOne Themes (C1.Win.Themes.C1ThemeController), written from DalroDex's
+' Stand-in for the theme controller C1.Win.Themes.C1ThemeController, written from DalroDex's
 ' designer code, not from the vendor's library. Themes are cosmetic: the stand-in applies none,
 ' so every control keeps the colours its form gives it.
 Imports System.ComponentModel

@@ -4,7 +4,7 @@
 ' Form_PropDinamiche, Form_RisultatiNumerici, Form_SpettriRSL, SnapshotSpettroRSL, RisultatiEstesi,
 ' ReportXMLGenerator), not from the library: a Control that paints its chart areas (axes with automatic
 ' or set limits, logarithmic scale, grid lines, a secondary Y axis, series as lines, splines, areas,
-' columns or points with markers and labels, axis titles), its titles and legends; Control.DrawToBitmap
+' columns or points with markers and labels, axis titles) and its legends; Control.DrawToBitmap
 ' paints the same into a bitmap.
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
@@ -117,6 +117,7 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public Property LabelBackColor As Color = Color.Empty
         Public Property LabelBorderColor As Color = Color.Empty
         Public Property IsVisibleInLegend As Boolean = True
+        ''' <summary>The app turns value labels off (a point shows its own Label only), so these two are kept, not drawn.</summary>
         Public Property IsValueShownAsLabel As Boolean
         Public Property LabelFormat As String = ""
         Public Property YAxisType As AxisType = AxisType.Primary
@@ -161,7 +162,7 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         Public Property AutoScroll As Boolean = True
     End Class
 
-    ''' <summary>Size of a chart area in percent of the space left by titles and legends; 0 fills it.</summary>
+    ''' <summary>Size of a chart area in percent of the space left by the legends; 0 fills it.</summary>
     Public Class ElementPosition
         Public Property Width As Single
         Public Property Height As Single
@@ -276,9 +277,9 @@ Namespace System.Windows.Forms.DataVisualization.Charting
         End Sub
     End Class
 
+    ''' <summary>The app only clears the chart's titles, so a title holds nothing to draw.</summary>
     Public Class Title
         Inherits ChartNamedElement
-        Public Property Text As String = ""
     End Class
 
     Public Class Chart
@@ -343,12 +344,6 @@ Namespace System.Windows.Forms.DataVisualization.Charting
                 End Using
             End If
             r.Inflate(-4, -4)
-            Dim centrato As New StringFormat With {.Alignment = StringAlignment.Center}
-            For Each t In Titles
-                Dim h = CInt(g.MeasureString(t.Text, Font).Height)
-                g.DrawString(t.Text, Font, Brushes.Black, New RectangleF(r.X, r.Y, r.Width, h), centrato)
-                r = New Rectangle(r.X, r.Y + h, r.Width, r.Height - h)
-            Next
             For Each l In Legends
                 r = DisegnaLegenda(g, l, r)
             Next
@@ -525,8 +520,8 @@ Namespace System.Windows.Forms.DataVisualization.Charting
             For i = 0 To punti.Count - 1
                 If Not New RectangleF(p.X - 1, p.Y - 1, p.Width + 2, p.Height + 2).Contains(punti(i)) Then Continue For
                 DisegnaMarcatore(g, s, colore, punti(i))
-                If valori(i).Label = "" AndAlso Not s.IsValueShownAsLabel Then Continue For
-                Dim testo = If(valori(i).Label <> "", valori(i).Label, valori(i).YValues(0).ToString(s.LabelFormat))
+                If valori(i).Label = "" Then Continue For
+                Dim testo = valori(i).Label
                 Dim m = g.MeasureString(testo, f)
                 Dim box As New RectangleF(punti(i).X - m.Width / 2, punti(i).Y - m.Height - s.MarkerSize, m.Width, m.Height)
                 If Not s.LabelBackColor.IsEmpty Then

@@ -1,7 +1,9 @@
 ' Stands in for the licence, registration, promotion and maintenance services the program reaches through
-' ClassRegistrazione, RenbeRel.Class_WPActivation, ClassPub, DalroDexMan, DalroDex.DormetoAI and DalroDex.DormetoMaintenance.
-' There is no licence server here: no key can be confirmed, so the licence is never active, DEMO is True and every
-' trial check stays in force; the update check finds no update; no promotion or maintenance bar is shown.
+' ClassRegistrazione, RenbeRel.Class_WPActivation, ClassPub, DalroDexMan, DalroDex.DormetoAI and DalroDex.DormetoMaintenance,
+' written from their callers in DalroDex (MdiForm1, UpdaterFlow, the trial checks of the forms), not from those services.
+' There is no licence server here: no key is ever confirmed, so the licence always refuses, DEMO is True and every
+' trial check stays in force; the update check finds no update; no promotion or maintenance bar is shown; nothing
+' goes to the network.
 Imports DalroDex
 
 Public NotInheritable Class DalroDexMan
@@ -27,8 +29,7 @@ Public NotInheritable Class ClassRegistrazione
 
     Public Shared Sub MostraAbout()
         MessageBox.Show(DalroDexMan.PRODUCT_KEY & Environment.NewLine & "Versione " & LicenzaGPA_WP.version & Environment.NewLine &
-                        If(DEMO, "Licenza non attiva: versione dimostrativa.", "Licenza attiva fino al " & LicenzaGPA_WP.ExpirationDateReturnedActivation),
-                        DalroDexMan.PRODUCT_KEY, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        "Licenza non attiva: versione dimostrativa.", DalroDexMan.PRODUCT_KEY, MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
     ''' <summary>The activation window: a key is asked for and handed to the licence, which refuses it.</summary>
@@ -70,36 +71,33 @@ End Class
 
 Namespace RenbeRel
 
+    ''' <summary>The licence: no server confirms a key here, so it is never active and returns no expiry date.</summary>
     Public Class Class_WPActivation
-        Private attivata As Boolean
         Public ReadOnly Property version As String = DalroDexUpdater.DetectCurrentVersion()
-        Public Property ExpirationDateReturnedActivation As String = ""
+        Public ReadOnly Property ExpirationDateReturnedActivation As String = ""
         Public Property LastCheckResult As String = ""
-        Public Property UpdateAvailable As Boolean
+        Public ReadOnly Property UpdateAvailable As Boolean
         Public Property UpdateVersion As String = ""
-        Public Property UpdateVersionForUser As String = ""
-        Public Property UpdateLinkExe As String = ""
+        Public ReadOnly Property UpdateVersionForUser As String = ""
+        Public ReadOnly Property UpdateLinkExe As String = ""
 
-        ''' <summary>No licence server can confirm a key here, so the activation is refused.</summary>
+        ''' <summary>Every key is refused: none can be confirmed here.</summary>
         Public Function Attiva(chiave As String) As Boolean
             LastCheckResult = If(String.IsNullOrWhiteSpace(chiave), "chiave mancante", "server di licenza non raggiungibile")
-            Return attivata
+            Return False
         End Function
 
         Public Function LicenseEXPDate() As Date
-            Dim d As Date
-            Return If(Date.TryParse(ExpirationDateReturnedActivation, d), d, Date.MinValue)
+            Return Date.MinValue
         End Function
 
         Public Function IsLicenseUseful() As Boolean
-            Return attivata AndAlso LicenseEXPDate() >= Date.Today
+            Return False
         End Function
 
-        ''' <summary>No update service is reached: the installed version is the latest one.</summary>
+        ''' <summary>No update service is reached: the installed version is the latest one, and none is offered.</summary>
         Public Sub CheckUpdates()
             UpdateVersion = version
-            UpdateVersionForUser = ""
-            UpdateAvailable = False
             LastCheckResult = "OK"
         End Sub
 
@@ -107,10 +105,10 @@ Namespace RenbeRel
             Return LastCheckResult
         End Function
 
-        ''' <summary>g is 1 for an activated licence, 0 otherwise; result tells whether it may be used.</summary>
+        ''' <summary>g is 0 (no licence is activated here) and result False (the licence may not be used).</summary>
         Public Sub CheckUpdateUserCor(utente As String, ByRef g As Short, aggiorna As Boolean, ByRef result As Boolean)
             If aggiorna Then CheckUpdates()
-            g = If(attivata, 1S, 0S)
+            g = 0S
             result = IsLicenseUseful()
         End Sub
     End Class
@@ -133,13 +131,9 @@ Namespace DalroDex.DormetoAI
             Return New AIPromoInfoBar With {.Text = productKey, .AutoSize = False, .Height = 24, .BackColor = SystemColors.Info}
         End Function
 
+        ''' <summary>The promotion's art is not here: a blank placeholder.</summary>
         Public Shared Function Icon() As Image
-            Dim bmp As New Bitmap(32, 32)
-            Using g = Graphics.FromImage(bmp), f As New Font(FontFamily.GenericSansSerif, 12, FontStyle.Bold, GraphicsUnit.Pixel)
-                g.FillEllipse(Brushes.SteelBlue, 1, 1, 30, 30)
-                g.DrawString("AI", f, Brushes.White, 7, 8)
-            End Using
-            Return bmp
+            Return New Bitmap(32, 32)
         End Function
 
         Public Shared Sub OpenSite(sender As Object, e As EventArgs)

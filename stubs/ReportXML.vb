@@ -1,5 +1,6 @@
-' Stands in for the ReportXML Word report writer (WordGenerator, CustomTabStop): a small .docx writer on the
-' DocumentFormat.OpenXml package. It writes sections and chapters as heading styles a table of contents picks up,
+' Stands in for the report writer of namespace ReportXML (WordGenerator, CustomTabStop), written from its one caller
+' in DalroDex, ReportXMLGenerator, not from the library: a small .docx writer on the DocumentFormat.OpenXml package.
+' It writes sections and chapters as heading styles a table of contents picks up,
 ' text with fonts, colours, alignment and tab stops, tables with header, merged, coloured and check cells, images,
 ' page breaks, page columns, bookmarks, and includes another file as an imported chunk. Sizes are in cm.
 Imports System.Drawing.Imaging
@@ -30,9 +31,9 @@ Namespace ReportXML
         Private nImmagini, nSegnalibri As Integer
         Private fineSezione, finePagina, fineIndice As W.Paragraph
 
-        Public Property FontParagrafo As New Font("Arial", 10)
+        Public ReadOnly Property FontParagrafo As New Font("Arial", 10)
         Public Property Tabelle_Font As New Font("Arial", 8)
-        Public Property coloreSezione As Color = Color.FromArgb(31, 78, 121)
+        Public ReadOnly Property coloreSezione As Color = Color.FromArgb(31, 78, 121)
 
         Public Sub New(fileName As String)
             doc = WordprocessingDocument.Create(fileName, WordprocessingDocumentType.Document)
@@ -138,7 +139,7 @@ Namespace ReportXML
             finePagina = body.AppendChild(New W.Paragraph(New W.Run(New W.Break With {.Type = W.BreakValues.Page})))
         End Sub
 
-        ''' <summary>A table-of-contents field over heading levels 1-3: Word fills in the page numbers when it opens the file;
+        ''' <summary>A table-of-contents field over heading levels 1-3: the word processor fills in the page numbers when it opens the file;
         ''' until then it holds the titles written by the time the file is closed.</summary>
         Public Sub AggiungiTOC(nuovaPaginaPrima As Boolean, nuovaPaginaDopo As Boolean)
             If nuovaPaginaPrima Then NuovaPagina()

@@ -1,4 +1,5 @@
-' Stands in for System.Runtime.Versioning.SupportedOSPlatformAttribute of .NET 5 and later, which net48 lacks.
+' Stands in for System.Runtime.Versioning.SupportedOSPlatformAttribute of .NET 5 and later, which net48 lacks,
+' written from DalroDex's uses of it: a marker on the forms and classes that run on Windows only.
 Namespace System.Runtime.Versioning
 
     <AttributeUsage(AttributeTargets.All, AllowMultiple:=True, Inherited:=False)>

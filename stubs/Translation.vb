@@ -1,6 +1,7 @@
-' Stands in for the translation library (Geostru.Translation, also spelled Dormeto.Translation; the callers use the
-' first): no language files here, so each id gives the Italian text the program supplies with it (as fallback text or
-' as the Text of a control whose Tag is the id), else the id itself. Also the Integer.Lr extension.
+' Stands in for the translation library (namespace Geostru.Translation), written from DalroDex's callers (the Lr calls,
+' Module_Utility's translateForm and language choice), not from the library: no language files here, so each
+' id gives the Italian text the program supplies with it (as fallback text or as the Text of a control whose Tag is
+' the id), else the id itself. Also the Integer.Lr extension.
 Namespace Geostru.Translation
 
     Public Class ClassTranslate

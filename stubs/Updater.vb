@@ -1,6 +1,7 @@
-' Stands in for the updater library (Geostru.Updater, also spelled Dormeto.Updater; the callers use the first), for
-' the program's update engine DalroDex.DalroDexUpdater and for the toast GeostruNotification. Nothing goes to the
-' network: the licence stand-in finds no update, and an installer is staged only from a local folder.
+' Stands in for the updater library (namespace Geostru.Updater), for the program's update engine
+' DalroDex.DalroDexUpdater and for the toast GeostruNotification, written from their callers in DalroDex
+' (UpdaterFlow, Form_UpdateProgress, Module_Utility), not from the library. Nothing goes to the network: the
+' licence stand-in finds no update, and an installer is staged only from a local folder.
 Imports System.IO
 Imports System.Threading
 Imports System.Threading.Tasks
@@ -23,13 +24,10 @@ Namespace Geostru.Updater
         Public Property FilesTotal As Integer
     End Class
 
+    ''' <summary>Caught by the app; never thrown here, as no setup server is reached.</summary>
     Public Class SetupReinstallRequiredException
         Inherits Exception
         Public ReadOnly Property SetupUrl As String
-        Public Sub New(messaggio As String, setupUrl As String)
-            MyBase.New(messaggio)
-            Me.SetupUrl = setupUrl
-        End Sub
     End Class
 
 End Namespace

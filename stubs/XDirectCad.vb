@@ -1,6 +1,8 @@
-' Stands in for the xDirectCad CAD library (Geostru.xDirectCad): the Canvas control, its DirectCAD document,
-' the GCad* entities, the print dialog and the DXF export. It keeps what the app draws, paints it with GDI+,
-' zooms (all, in, out, window, wheel), pans, converts pixels to drawing units and renders the view to a bitmap.
+' Stands in for the CAD library of namespace Geostru.xDirectCad, written from DalroDex's callers (Form_Disegno,
+' Form_Risultati, Form_GenerazioneMesh, Form_ProgettoAutomatico, Form_FasiDiCostruzione, DisegnoRisultati,
+' Modulo_CadInteractions, MdiForm1), not from the library: the Canvas control, its DirectCAD document, the GCad*
+' entities, the print dialog and the DXF export. It keeps what the app draws, paints it with GDI+, zooms (all, in,
+' out, window, wheel), pans, converts pixels to drawing units and renders the view to a bitmap.
 Imports System.Drawing.Drawing2D
 Imports System.Drawing.Printing
 Imports System.Globalization
@@ -219,9 +221,10 @@ Namespace Geostru.xDirectCad
         Inherits PrintPreviewDialog
 
         Public Class GCadPrintSettings
-            Public Language As String, Orientation As Integer, ScaleXPercent, ScaleYPercent, Margin As Single, Copies, ColorMode As Integer
+            Public Orientation As Integer, ScaleXPercent, ScaleYPercent, Margin As Single, Copies, ColorMode As Integer
+            ''' <summary>The language names the dialog's texts; the stand-in's print preview has none of its own.</summary>
             Sub New(language As String, orientation As Integer, scaleXPercent As Single, scaleYPercent As Single, margin As Single, copies As Integer, colorMode As Integer)
-                Me.Language = language : Me.Orientation = orientation : Me.ScaleXPercent = scaleXPercent : Me.ScaleYPercent = scaleYPercent
+                Me.Orientation = orientation : Me.ScaleXPercent = scaleXPercent : Me.ScaleYPercent = scaleYPercent
                 Me.Margin = margin : Me.Copies = copies : Me.ColorMode = colorMode
             End Sub
         End Class
@@ -335,7 +338,7 @@ Namespace Geostru.xDirectCad.GeoStruCad
             Return v.Cy - (py - v.H / 2) / v.S
         End Function
 
-        ''' <summary>Writes the entities as an R12 DXF ENTITIES section; with no name a save dialog asks for one.</summary>
+        ''' <summary>Writes the entities as a plain DXF ENTITIES section; with no name a save dialog asks for one.</summary>
         Public Sub DXFExportGUI(nomeFile As String)
             If String.IsNullOrEmpty(nomeFile) Then
                 Using d As New SaveFileDialog With {.Filter = "DXF (*.dxf)|*.dxf", .DefaultExt = "dxf"}

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.IO.Compression
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports DalroDex
 Imports DaltaBex
@@ -15,59 +14,18 @@ Imports DaltaBex
 <Collection("UI")>
 Public Class AnalysisFormsTests
     Private messaggi As New List(Of String)
-    Private Const Tutti = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
-
-    Private Shared Function Chiama(o As Object, nome As String, ParamArray args As Object()) As Object
-        Return o.GetType.GetMethod(nome, Tutti).Invoke(o, args)
-    End Function
-
-    Private Shared Function Membro(o As Object, nome As String) As Object
-        Dim p = o.GetType.GetProperty(nome, Tutti)
-        Return If(p IsNot Nothing, p.GetValue(o), o.GetType.GetField(nome, Tutti).GetValue(o))
-    End Function
 
     Private Shared Sub Clic(f As Form, bottone As String)
         Chiama(f, bottone & "_Click", Nothing, EventArgs.Empty)
     End Sub
 
-    ''' <summary>Runs a job while a timer hands every other window to dialogo (default: close it and count it).</summary>
+    ''' <summary>Runs a job while every modal window goes to dialogo; those it leaves (default: all) are closed and counted.</summary>
     Private Sub ConDialoghi(lavoro As Action, Optional dialogo As Func(Of Form, Boolean) = Nothing)
-        Dim occupato = False
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   If occupato Then Return
-                                   occupato = True
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If TypeOf f Is MdiForm1 OrElse TypeOf f Is Form_Disegno OrElse Not f.Modal Then Continue For
-                                       If dialogo Is Nothing OrElse Not dialogo(f) Then messaggi.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text))) : f.Close()
-                                   Next
-                                   occupato = False
-                               End Sub
-            t.Start()
+        Using TimerDialoghi(Sub(f)
+                                If dialogo Is Nothing OrElse Not dialogo(f) Then messaggi.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text))) : f.Close()
+                            End Sub)
             lavoro()
         End Using
-    End Sub
-
-    Private Shared Sub Modello(mdi As MdiForm1, Optional nx As Integer = 2, Optional ny As Integer = 2)
-        Chiama(mdi, "NuovoProgetto", True, False)
-        For j = 0 To ny
-            For i = 0 To nx
-                nodi.Add(New PointF(i, j))
-                If j = 0 Or i = 0 Or i = nx Then nodiFissi.Add(New NodoFisso(nodi.Count - 1, True, j = 0, 0, 0))
-            Next
-        Next
-        For j = 0 To ny - 1
-            For i = 0 To nx - 1
-                Dim n = j * (nx + 1) + i
-                elementiPiani.AddRange({New ElementoPiano(n, n + 1, n + nx + 2, 0, 0), New ElementoPiano(n, n + nx + 2, n + nx + 1, 0, 0)})
-            Next
-        Next
-        mesh = New MeshClass(nodi.ToList, New List(Of Regione) From {New Regione({0, nx, nodi.Count - 1, nodi.Count - nx - 1}, 0, False)}, 0, 0, 0.5, 2 * nx * ny, Nothing)
-        LSB = 2 * (nx + 3) + 2
-        fasi.Add(New Fase({StatoRegione.Attiva}))
-        stagedAnalysis.Add(True)
-        carichiGravitazionali.Add(New Boolean() {True})
-        carichiNodali.Add(New CaricoNodale(nodi.Count - 1, 0, -100, 0, 0))
     End Sub
 
     ''' <summary>Runs the window's calculation (B_Calcola_Click, or the method it would start) and checks what it kept.</summary>
@@ -96,6 +54,7 @@ Public Class AnalysisFormsTests
             Assert.Equal(Solver.TipiAnalisi.LinearAnalysis, r.TipoAnalisi)
             Assert.Equal(1S, r.Stare)
             Assert.Equal(Settaggi_FormAnalisiLineare.StatiElemento.TensionePiana, Module_Dati.settaggi_FormAnalisiLineare.StatoElemento)
+            Assert.True(r.Frm_Displacements_VSFlexGrid1(r.NrNoduri + 1, 2) < 0) ' the loaded top corner settles
             Assert.True(Avanzamento(Membro(f, "ProgressBarFrmAnalysis1")) > 0)
         End Using
     End Sub
@@ -113,21 +72,25 @@ Public Class AnalysisFormsTests
             Dim r = Calcola(f, "Calcola")
             Assert.Equal(tipo, r.TipoAnalisi)
             Assert.Equal(3, Module_Dati.settaggi_FormAnalisiNonLineare.MassimoNumeroPassi)
+            Assert.True(r.Frm_Displacements_VSFlexGrid1(r.NrNoduri + 1, 2) < 0)
             Assert.True(Avanzamento(Membro(f, "ProgressBarFrmAnalysis1")) > 0)
         End Using
     End Sub
 
     <Theory>
-    <InlineData("RB_AnalisiFlussoStazionario", Solver.TipiAnalisi.SteadyStateAnalisys_4)>
-    <InlineData("RB_GWT", Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT)>
-    Public Sub AnalisiConFalda(radio As String, tipo As Solver.TipiAnalisi)
+    <InlineData("RB_AnalisiFlussoStazionario", Solver.TipiAnalisi.SteadyStateAnalisys_4, 1.5)>
+    <InlineData("RB_GWT", Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT, -12.5)>
+    Public Sub AnalisiConFalda(radio As String, tipo As Solver.TipiAnalisi, atteso As Double)
         Using mdi As New MdiForm1, f As New Form_AnalisiConFalda
             Modello(mdi)
             vincoliIdraulici.AddRange({New VincoloIdraulico(0, VincoloIdraulico.Tipologie.Fisso, 2, 0, 0), New VincoloIdraulico(2, VincoloIdraulico.Tipologie.Fisso, 1, 0, 0)})
             falda.AddRange({New NodoFalda(0, 1.5, 0, 0), New NodoFalda(2, 1, 0, 0)})
             Membro(f, radio).Checked = True
             Membro(f, "RB_SoloFalda").Checked = True
-            Assert.Equal(tipo, Calcola(f, "Calcola").TipoAnalisi)
+            Dim r = Calcola(f, "Calcola")
+            Assert.Equal(tipo, r.TipoAnalisi)
+            ' The middle base node: head halfway between the fixed heads 2 and 1 / pressure under 1.25 m of water.
+            Assert.Equal(atteso, CDbl(If(tipo = Solver.TipiAnalisi.SteadyStateAnalisys_4, r.Frm_Displacements_VSFlexGrid2, r.Frm_GroundWaterTable_VSFlexGrid2)(3, 1)), 6)
         End Using
     End Sub
 
@@ -140,6 +103,7 @@ Public Class AnalysisFormsTests
             Dim r = Calcola(f)
             Assert.Equal(Solver.TipiAnalisi.ModalAnalysis, r.TipoAnalisi)
             Assert.Equal(3S, r.NMODES)
+            Assert.True(CDbl(r.Frm_ModalShapes_VSFlexGrid1(r.NrNoduri + 3, 2)) > 0) ' omega squared of mode 1
             Assert.Equal(1S, r.Stare)
             Assert.True(Avanzamento(f) > 0)
         End Using

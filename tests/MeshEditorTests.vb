@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports C1.Win.FlexGrid
 Imports DalroDex
@@ -11,13 +10,6 @@ Imports DalroDex
 ''' </summary>
 <Collection("UI")>
 Public Class MeshEditorTests
-    Private Const Tutti = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
-
-    Private Shared Function Membro(o As Object, nome As String) As Object
-        Dim p = o.GetType.GetProperty(nome, Tutti)
-        Return If(p IsNot Nothing, p.GetValue(o), o.GetType.GetMethod(nome, Tutti)?.Invoke(o, Nothing))
-    End Function
-
     Private Shared Sub Scrivi(fg As C1FlexGrid, r As Integer, c As Integer, v As Object)
         fg(r, c) = v
         DirectCast(GetType(C1FlexGrid).GetField("AfterEditEvent", Tutti).GetValue(fg), [Delegate]).DynamicInvoke(fg, New RowColEventArgs(r, c))
@@ -32,28 +24,24 @@ Public Class MeshEditorTests
     Public Sub DalleRegioniDigitateAllaMeshRaffinata()
         Dim altre As Integer, scritto As Boolean
         Dim x = {0, 10, 10, 0, 10, 0}, y = {0, 0, 5, 5, 8, 8}
-        Using mdi As New MdiForm1, t As New Timer With {.Interval = 100}
-            mdi.GetType.GetMethod("NuovoProgetto", Tutti).Invoke(mdi, {True, False})
-            AddHandler t.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If TypeOf f Is Form_GenerazioneMesh AndAlso Not scritto Then
-                                           scritto = True
-                                           Dim pt As C1FlexGrid = Membro(f, "Fg_Points"), rg As C1FlexGrid = Membro(f, "Fg_Regions")
-                                           For i = 0 To 5
-                                               Scrivi(pt, i + 1, 1, x(i))
-                                               Scrivi(pt, i + 1, 2, y(i))
-                                           Next
-                                           Scrivi(rg, 1, 3, "1 2 3 4")
-                                           Scrivi(rg, 2, 1, 1)
-                                           Scrivi(rg, 2, 3, "4-3-5-6")
-                                           f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(Membro(f, "B_Genera"), Button).PerformClick)) ' after the tick: Mono has no nested ticks
-                                       ElseIf f IsNot mdi AndAlso Not TypeOf f Is Form_Disegno AndAlso Not TypeOf f Is Form_Loading AndAlso Not (TypeOf f Is Form_GenerazioneMesh AndAlso altre = 0) Then
-                                           altre += 1 : f.Close()
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
-            Membro(mdi, "GenerazioneMesh")
+        Using mdi As New MdiForm1, t = TimerDialoghi(Sub(f)
+                                                        If TypeOf f Is Form_GenerazioneMesh AndAlso Not scritto Then
+                                                            scritto = True
+                                                            Dim pt As C1FlexGrid = Membro(f, "Fg_Points"), rg As C1FlexGrid = Membro(f, "Fg_Regions")
+                                                            For i = 0 To 5
+                                                                Scrivi(pt, i + 1, 1, x(i))
+                                                                Scrivi(pt, i + 1, 2, y(i))
+                                                            Next
+                                                            Scrivi(rg, 1, 3, "1 2 3 4")
+                                                            Scrivi(rg, 2, 1, 1)
+                                                            Scrivi(rg, 2, 3, "4-3-5-6")
+                                                            f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(Membro(f, "B_Genera"), Button).PerformClick)) ' after the tick: Mono has no nested ticks
+                                                        ElseIf Not TypeOf f Is Form_Loading AndAlso Not (TypeOf f Is Form_GenerazioneMesh AndAlso altre = 0) Then
+                                                            altre += 1 : f.Close()
+                                                        End If
+                                                    End Sub, True)
+            Chiama(mdi, "NuovoProgetto", True, False)
+            Chiama(mdi, "GenerazioneMesh")
             Assert.Equal(0, altre)
             Assert.Equal({3, 2, 4, 5}, mesh.Regioni(1).IDPoints)
             Dim n3 = elementiPiani.Count
@@ -63,14 +51,14 @@ Public Class MeshEditorTests
             Assert.All(elementiPiani, Sub(e) Assert.Equal(If(e.IdNodes.Take(3).Average(Function(k) nodi(k).Y) < 5, 0, 1), e.IdMaterial))
             Assert.Single(fasi)
 
-            Membro(mdi, "InfittimentoMesh")
+            Chiama(mdi, "InfittimentoMesh")
             Assert.True(elementiPiani.Count > n3)
             Assert.Equal(80, elementiPiani.Sum(Function(e) Area(e)), 3)
             Dim n = elementiPiani.Count, nn = nodi.Count
-            Membro(mdi, "TrasformaElementiOrdineSuperiore")
+            Chiama(mdi, "TrasformaElementiOrdineSuperiore")
             Assert.Equal(n, elementiPiani.Count)
             Assert.True(nodi.Count > nn AndAlso elementiPiani.All(Function(e) e.IdNodes.Count = 6))
-            mdi.GetType.GetMethod("EliminaElementiSelezionati", Tutti).Invoke(mdi, {New List(Of Integer) From {0, 1}})
+            Chiama(mdi, "EliminaElementiSelezionati", New List(Of Integer) From {0, 1})
             Assert.Equal(n - 2, elementiPiani.Count)
             Assert.Equal(0, altre)
         End Using

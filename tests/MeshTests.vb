@@ -13,9 +13,9 @@ Public Class MeshTests
     Private Shared ReadOnly Buchi As Boolean() = {False, True, False}
     Private Shared ReadOnly Materiali As Integer() = {2, 0, 1}
 
-    Private Shared Function Genera(tipo As Solver.TipiMesh, elem As Solver.ElementTypes) As Solver
+    Private Shared Function Genera(tipo As Solver.TipiMesh, elem As Solver.ElementTypes, Optional n As Integer = 300) As Solver
         Dim regioni = Enumerable.Range(0, 3).Select(Function(r) New FortranTriangulation.Region(Anelli(r), Buchi(r), Materiali(r))).ToArray()
-        Dim s As New Solver(Punti, regioni, tipo, 0.25, 300, elem)
+        Dim s As New Solver(Punti, regioni, tipo, 0.25, n, elem)
         s.Calcola()
         Return s
     End Function
@@ -92,14 +92,13 @@ Public Class MeshTests
         Assert.Equal(2 * (Banda(el, If(sei, 6, 3)) + 1), s.GetLSB())
     End Sub
 
+    ''' <summary>The uniform mesh type differs only by its fineness factor: its mesh is checked under ToHigherOrder.</summary>
     <Theory>
-    <InlineData(Solver.TipiMesh.Graduato, Solver.ElementTypes.Triangolo3Nodi)>
-    <InlineData(Solver.TipiMesh.Graduato, Solver.ElementTypes.Triangolo6Nodi)>
-    <InlineData(Solver.TipiMesh.Uniforme, Solver.ElementTypes.Triangolo3Nodi)>
-    <InlineData(Solver.TipiMesh.Uniforme, Solver.ElementTypes.Triangolo6Nodi)>
-    Public Sub Calcola_MeshaLeRegioniSenzaIlBuco(tipo As Solver.TipiMesh, elem As Solver.ElementTypes)
-        Dim s = Genera(tipo, elem)
-        Assert.InRange(s.GetElements().GetLength(0), 50, 2000)
+    <InlineData(Solver.ElementTypes.Triangolo3Nodi, 4000)>
+    <InlineData(Solver.ElementTypes.Triangolo6Nodi, 300)>
+    Public Sub Calcola_MeshaLeRegioniSenzaIlBuco(elem As Solver.ElementTypes, n As Integer)
+        Dim s = Genera(Solver.TipiMesh.Graduato, elem, n)
+        Assert.InRange(s.GetElements().GetLength(0), n \ 2, 2 * n)
         Controlla(s, elem = Solver.ElementTypes.Triangolo6Nodi, {96, 0, 60})
     End Sub
 

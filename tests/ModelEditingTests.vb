@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports C1.Win.FlexGrid
 Imports DalroDex
@@ -12,21 +11,9 @@ Imports Tipologie = DalroDex.Form_SceltaSelezione.Tipologie
 ''' </summary>
 <Collection("UI")>
 Public Class ModelEditingTests
-    Private Const Tutti = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static
     Private ReadOnly messaggi As New List(Of String)
     Private ReadOnly passi As New Queue(Of Action(Of Form))
     Private mdi As MdiForm1, disegno As Form_Disegno
-
-    Private Shared Function Chiama(o As Object, nome As String, ParamArray args As Object()) As Object
-        Dim t = o.GetType
-        While t.GetMethod(nome, Tutti) Is Nothing : t = t.BaseType : End While
-        Return t.GetMethod(nome, Tutti).Invoke(o, args)
-    End Function
-
-    Private Shared Function Membro(o As Object, nome As String) As Object
-        Dim p = o.GetType.GetProperty(nome, Tutti)
-        Return If(p IsNot Nothing, p.GetValue(o), o.GetType.GetField(nome, Tutti).GetValue(o))
-    End Function
 
     Private Shared Function Ctl(f As Control, nome As String) As Object
         Return f.Controls.Find(nome, True)(0)
@@ -41,19 +28,16 @@ Public Class ModelEditingTests
     Private Sub ConDialoghi(lavoro As Action, dialoghi As Action(Of Form)())
         Array.ForEach(dialoghi, AddressOf passi.Enqueue)
         Dim visti As New HashSet(Of Form)
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal AndAlso x.Visible AndAlso visti.Add(x)).ToList
-                                       ' Run from the message loop, not in the tick: a dialog opened by a step is served by the same timer.
-                                       If f.GetType.DeclaringType Is GetType(MessageBox) Then
-                                           messaggi.Add(f.Text) : f.Close()
-                                       Else
-                                           Dim passo = passi.Dequeue()
-                                           f.BeginInvoke(Sub() passo(f))
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
+        Using TimerDialoghi(Sub(f)
+                                If Not f.Visible OrElse Not visti.Add(f) Then Return
+                                ' Run from the message loop, not in the tick: a dialog opened by a step is served by the same timer.
+                                If f.GetType.DeclaringType Is GetType(MessageBox) Then
+                                    messaggi.Add(f.Text) : f.Close()
+                                Else
+                                    Dim passo = passi.Dequeue()
+                                    f.BeginInvoke(Sub() passo(f))
+                                End If
+                            End Sub)
             lavoro()
         End Using
         Assert.Empty(passi)

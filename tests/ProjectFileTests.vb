@@ -17,23 +17,15 @@ Imports DaltaBex
 Public Class ProjectFileTests
     Private messaggi As Integer
 
-    Private Shared Function Chiama(mdi As MdiForm1, nome As String, ParamArray args As Object()) As Object
-        Return GetType(MdiForm1).GetMethod(nome, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mdi, args)
-    End Function
-
     Private Shared Sub Trascina(mdi As MdiForm1, file As String)
         Chiama(mdi, "MdiForm1_DragDrop", mdi, New DragEventArgs(New DataObject(DataFormats.FileDrop, {file}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
     End Sub
 
-    ''' <summary>Runs a job with a timer that closes every window other than the main one and the drawing tab.</summary>
-    Private Sub ChiudendoMessaggi(mdi As MdiForm1, lavoro As Action)
-        Using t As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
-                                       If f IsNot mdi AndAlso Not TypeOf f Is Form_Disegno Then messaggi += 1 : f.Close()
-                                   Next
-                               End Sub
-            t.Start()
+    ''' <summary>Runs a job while every window other than the main one and the drawing tab is closed and counted.</summary>
+    Private Sub ChiudendoMessaggi(lavoro As Action)
+        Using TimerDialoghi(Sub(f)
+                                messaggi += 1 : f.Close()
+                            End Sub, True)
             lavoro()
         End Using
     End Sub
@@ -106,24 +98,24 @@ Public Class ProjectFileTests
     Public Sub SalvaNuovoRiapri()
         Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid.ToString("N") & estensioneFiles)
         Using mdi As New MdiForm1
-            ChiudendoMessaggi(mdi, Sub()
-                                       Chiama(mdi, "NuovoProgetto", True, False)
-                                       CostruisciModello()
-                                       Dim prima = Modello()
-                                       Assert.True(CBool(Chiama(mdi, "SalvaProgetto", file)))
-                                       Assert.Equal(file, MdiForm1.gestoreFileCorrente.CurrentFile)
+            ChiudendoMessaggi(Sub()
+                                  Chiama(mdi, "NuovoProgetto", True, False)
+                                  CostruisciModello()
+                                  Dim prima = Modello()
+                                  Assert.True(CBool(Chiama(mdi, "SalvaProgetto", file)))
+                                  Assert.Equal(file, MdiForm1.gestoreFileCorrente.CurrentFile)
 
-                                       Chiama(mdi, "NuovoProgetto", False, True)
-                                       Assert.Empty(nodi)
-                                       Assert.Null(risultati)
+                                  Chiama(mdi, "NuovoProgetto", False, True)
+                                  Assert.Empty(nodi)
+                                  Assert.Null(risultati)
 
-                                       Trascina(mdi, file)
-                                       Dim dopo = Modello()
-                                       For Each k In prima.Keys
-                                           Assert.Equal(k & "=" & prima(k), k & "=" & dopo(k))
-                                       Next
-                                       Assert.Equal(file, MdiForm1.gestoreFileCorrente.CurrentFile)
-                                   End Sub)
+                                  Trascina(mdi, file)
+                                  Dim dopo = Modello()
+                                  For Each k In prima.Keys
+                                      Assert.Equal(k & "=" & prima(k), k & "=" & dopo(k))
+                                  Next
+                                  Assert.Equal(file, MdiForm1.gestoreFileCorrente.CurrentFile)
+                              End Sub)
         End Using
         IO.File.Delete(file)
         Assert.Equal(0, messaggi)
@@ -139,18 +131,18 @@ Public Class ProjectFileTests
         IO.File.WriteAllLines(testo, {"uno", "due", "tre"})
         IO.File.Copy(testo, falso, True)
         Using mdi As New MdiForm1
-            ChiudendoMessaggi(mdi, Sub()
-                                       Chiama(mdi, "NuovoProgetto", True, False)
-                                       nodi.Add(New PointF(1, 2))
-                                       Trascina(mdi, testo)
-                                       Assert.Single(nodi)
-                                       Assert.Equal(0, messaggi)
+            ChiudendoMessaggi(Sub()
+                                  Chiama(mdi, "NuovoProgetto", True, False)
+                                  nodi.Add(New PointF(1, 2))
+                                  Trascina(mdi, testo)
+                                  Assert.Single(nodi)
+                                  Assert.Equal(0, messaggi)
 
-                                       Trascina(mdi, falso)
-                                       Assert.Empty(nodi)
-                                       Assert.Equal(2, materiali.Count)
-                                       Assert.Null(MdiForm1.gestoreFileCorrente.CurrentFile)
-                                   End Sub)
+                                  Trascina(mdi, falso)
+                                  Assert.Empty(nodi)
+                                  Assert.Equal(2, materiali.Count)
+                                  Assert.Null(MdiForm1.gestoreFileCorrente.CurrentFile)
+                              End Sub)
         End Using
         IO.File.Delete(testo) : IO.File.Delete(falso)
         Assert.Equal(1, messaggi)

@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Threading
 Imports System.Windows.Forms
 Imports DalroDex
@@ -18,27 +17,10 @@ Public Class ReportTests
     Public Sub RelazioneDiUnModelloAnalizzato()
         Dim file = Path.Combine(Path.GetTempPath(), "relazione_prova.docx")
         Using mdi As New MdiForm1
-            mdi.GetType.GetMethod("NuovoProgetto", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(mdi, {True, False})
-            For j = 0 To 2
-                For i = 0 To 1
-                    nodi.Add(New PointF(i, j))
-                    If j = 0 Or i = 0 Or i = 1 Then nodiFissi.Add(New NodoFisso(nodi.Count - 1, True, j = 0, 0, 0))
-                Next
-            Next
-            For n = 0 To 2 Step 2
-                elementiPiani.AddRange({New ElementoPiano(n, n + 1, n + 3, 0, 0), New ElementoPiano(n, n + 3, n + 2, 0, 0)})
-            Next
-            mesh = New MeshClass(nodi.ToList, New List(Of Regione) From {New Regione({0, 1, 5, 4}, 0, False)}, 0, 0, 0.5, 4, Nothing)
-            fasi.Add(New Fase({StatoRegione.Attiva}))
-            stagedAnalysis.Add(True)
-            carichiGravitazionali.Add(New Boolean() {True})
-            carichiNodali.Add(New CaricoNodale(5, 0, -100, 0, 0))
+            Modello(mdi, 1, 2)
             datiGenerali.Progettista = "Ing. Rossi"
             accelerogrammi.Add(New Accelerogramma("acc", New Single() {0, 0.01, 0.02}, New Single() {0, 0.2, -0.1}, 0.01))
-            Dim calcolo = GetType(MdiForm1).Assembly.GetType("DalroDex.Module_Calcolo")
-            Dim s As DaltaBex.Solver = calcolo.GetMethod("CreaSolver").Invoke(Nothing, {[Enum].ToObject(calcolo.GetNestedType("FinestreAvvioCalcolo"), 0)})
-            s.Calcola(CancellationToken.None)
-            risultati = New RisultatiEstesi(s.GeneraRisultati())
+            Analizza(0)
 
             ' Asked for: cover, theory (no file here: left out), the nodes table of the input data, the settings, the
             ' plots, and every numeric result the results window lists, as the settings form ticks them by default.
@@ -46,10 +28,10 @@ Public Class ReportTests
                 .ImpostazioniAnalisi = True, .PlotRisultati = True, .RisultatiNumerici = True}
             scelta.Nodi_DatiInput.AddRange({"Nodi", "Elenco"})
             Using f As New Form_RisultatiNumerici(risultati.RisultatiCore, Nothing)
-                Dim albero As TreeView = f.GetType.GetProperty("TreeView1", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
+                Dim albero As TreeView = Membro(f, "TreeView1")
                 scelta.Nodi_RisultatiNumerici.AddRange(albero.Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode).Prepend(n)).Select(Function(n) n.Text))
             End Using
-            Dim disegno As Form = GetType(MdiForm1).GetField("Form_Disegno", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(mdi)
+            Dim disegno As Form = Membro(mdi, "Form_Disegno")
             disegno.Show()
             Call New ReportXMLGenerator(file, scelta).GeneraRelazione(CancellationToken.None)
             disegno.Close()

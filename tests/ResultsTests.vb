@@ -1,5 +1,3 @@
-Imports System.Reflection
-Imports System.Threading
 Imports System.Windows.Forms
 Imports System.Windows.Forms.DataVisualization.Charting
 Imports DalroDex
@@ -11,60 +9,20 @@ Imports DalroDex
 ''' </summary>
 <Collection("UI")>
 Public Class ResultsTests
-    Private Const Tutti = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance
     Private dialoghi As New List(Of String)
 
-    Private Shared Function Chiama(o As Object, nome As String, ParamArray args As Object()) As Object
-        Return o.GetType.InvokeMember(nome, BindingFlags.InvokeMethod Or Tutti, Nothing, o, args)
-    End Function
-
-    Private Shared Function Membro(o As Object, nome As String) As Object
-        Dim p = o.GetType.GetProperty(nome, Tutti)
-        Return If(p IsNot Nothing, p.GetValue(o), o.GetType.GetField(nome, Tutti).GetValue(o))
-    End Function
-
-    ''' <summary>Runs a job while a timer closes (dialog result OK) and counts every modal window it opens.</summary>
+    ''' <summary>Runs a job while every modal window it opens is closed (dialog result OK) and counted.</summary>
     Private Sub ConDialoghi(lavoro As Action)
-        Using t As New Windows.Forms.Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                       dialoghi.Add(f.GetType.Name) : f.DialogResult = DialogResult.OK : f.Close()
-                                   Next
-                               End Sub
-            t.Start()
+        Using TimerDialoghi(Sub(f)
+                                dialoghi.Add(f.GetType.Name) : f.DialogResult = DialogResult.OK : f.Close()
+                            End Sub)
             lavoro()
         End Using
     End Sub
 
-    Private Shared Sub Analizza(finestra As Integer)
-        Dim calcolo = GetType(MdiForm1).Assembly.GetType("DalroDex.Module_Calcolo")
-        Dim s As DaltaBex.Solver = calcolo.GetMethod("CreaSolver").Invoke(Nothing, {[Enum].ToObject(calcolo.GetNestedType("FinestreAvvioCalcolo"), finestra)})
-        s.Calcola(CancellationToken.None)
-        risultati = New RisultatiEstesi(s.GeneraRisultati())
-    End Sub
-
     ''' <summary>A 2 x 4 m block of 2 x 4 cells (two triangles each), base fixed, sides on rollers, a load on the top: linear analysis.</summary>
     Private Shared Sub AnalisiLineare(mdi As MdiForm1)
-        Chiama(mdi, "NuovoProgetto", True, False)
-        Const nx = 2, ny = 4
-        For j = 0 To ny
-            For i = 0 To nx
-                nodi.Add(New PointF(i, j))
-                If j = 0 Or i = 0 Or i = nx Then nodiFissi.Add(New NodoFisso(nodi.Count - 1, True, j = 0, 0, 0))
-            Next
-        Next
-        For j = 0 To ny - 1
-            For i = 0 To nx - 1
-                Dim n = j * (nx + 1) + i
-                elementiPiani.AddRange({New ElementoPiano(n, n + 1, n + nx + 2, 0, 0), New ElementoPiano(n, n + nx + 2, n + nx + 1, 0, 0)})
-            Next
-        Next
-        mesh = New MeshClass(nodi.ToList, New List(Of Regione) From {New Regione({0, nx, nodi.Count - 1, nodi.Count - nx - 1}, 0, False)}, 0, 0, 0.5, 2 * nx * ny, Nothing)
-        LSB = 2 * (nx + 3) + 2
-        fasi.Add(New Fase({StatoRegione.Attiva}))
-        stagedAnalysis.Add(True)
-        carichiGravitazionali.Add(New Boolean() {True})
-        carichiNodali.Add(New CaricoNodale(nodi.Count - 1, 0, -100, 0, 0))
+        Modello(mdi, 2, 4)
         Analizza(0)
     End Sub
 
@@ -156,7 +114,7 @@ Public Class ResultsTests
     End Sub
 
     ''' <summary>
-    ''' Seismic response: the stress plot of the earthquake spans the record's block of the table; the spectrum at the top
+    ''' Seismic response: the horizontal displacement plot spans the nodes' values of the table; the spectrum at the top
     ''' node starts (T = 0) at the node's peak acceleration and can be kept as a snapshot; the animation has a frame a step.
     ''' </summary>
     <Fact>

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports DalroDex
 
@@ -10,28 +9,13 @@ Imports DalroDex
 ''' </summary>
 <Collection("UI")>
 Public Class StartTests
-    Private Const Interni = BindingFlags.NonPublic Or BindingFlags.Instance
-
-    Private Shared Function Membro(o As Object, nome As String) As Object
-        Dim p = o.GetType.GetProperty(nome, Interni)
-        Return If(p IsNot Nothing, p.GetValue(o), o.GetType.GetField(nome, Interni).GetValue(o))
-    End Function
-
     <Fact>
     Public Sub AvvioENuovoProgetto()
         Dim chiuse As New List(Of String)
-        Using mdi As New MdiForm1, t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                       chiuse.Add(f.Text) : f.Close()
-                                   Next
-                               End Sub
-            t.Start()
-            Try
-                mdi.Show()
-            Finally
-                DirectCast(Membro(mdi, "TimerDemo"), Timer).Stop()
-            End Try
+        Using mdi As New MdiForm1, t = TimerDialoghi(Sub(f)
+                                                        chiuse.Add(f.Text) : f.Close()
+                                                    End Sub)
+            Avvia(mdi)
             Assert.Equal(1, chiuse.Count)
 
             Dim schede As TabControl = Membro(mdi, "ClosableTabControl1"), disegno As Form_Disegno = Membro(mdi, "Form_Disegno")

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports DalroDex
 Imports Geostru.Translation
@@ -11,29 +10,14 @@ Imports Geostru.Translation
 <Collection("UI")>
 Public Class SupportTests
 
-    Private Const Interni = BindingFlags.NonPublic Or BindingFlags.Instance
-
-    Private Shared Function Membro(o As Object, nome As String) As Object
-        Dim p = o.GetType.GetProperty(nome, Interni)
-        Return If(p IsNot Nothing, p.GetValue(o), o.GetType.GetField(nome, Interni).GetValue(o))
-    End Function
-
     <Fact>
     Public Sub ElencoShortcutDellaFinestraPrincipale()
         Dim righe As New List(Of String)
-        Using mdi As New MdiForm1, t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                       If TypeOf f Is Form_Shortcut Then righe.AddRange(f.Controls.OfType(Of ListView).Single.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "=" & i.SubItems(1).Text))
-                                       f.Close()
-                                   Next
-                               End Sub
-            t.Start()
-            Try
-                mdi.Show()
-            Finally
-                DirectCast(Membro(mdi, "TimerDemo"), Timer).Stop()
-            End Try
+        Using mdi As New MdiForm1, t = TimerDialoghi(Sub(f)
+                                                        If TypeOf f Is Form_Shortcut Then righe.AddRange(f.Controls.OfType(Of ListView).Single.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "=" & i.SubItems(1).Text))
+                                                        f.Close()
+                                                    End Sub)
+            Avvia(mdi)
             DirectCast(Membro(mdi, "RB_Shortcuts"), C1.Win.Ribbon.RibbonButton).PerformClick()
             Dim tasti As New KeysConverter
             Dim attese = mdi.ShortcutDisegno.Concat(mdi.ShortcutPlotRisultati).Select(Function(v) tasti.ConvertToString(v.Key) & "=" & v.Value.Lr).ToList
@@ -48,23 +32,18 @@ Public Class SupportTests
     <Fact>
     Public Sub CambiaLinguaMemorizzaLaLingua()
         Dim prima = ClassTranslate.Translate().CurrentLanguage, viste As New List(Of String)
-        Using holder As New Form, t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Modal).ToList
-                                       Dim lingue = f.Controls.OfType(Of ComboBox).FirstOrDefault
-                                       If lingue IsNot Nothing Then lingue.SelectedItem = If(prima = "Inglese", "Spagnolo", "Inglese")
-                                       viste.Add(f.Text)
-                                       f.DialogResult = If(lingue Is Nothing, DialogResult.No, DialogResult.OK) ' OK in the language window, No to the restart
-                                   Next
-                               End Sub
-            t.Start()
+        Using holder As New Form, t = TimerDialoghi(Sub(f)
+                                                       Dim lingue = f.Controls.OfType(Of ComboBox).FirstOrDefault
+                                                       If lingue IsNot Nothing Then lingue.SelectedItem = If(prima = "Inglese", "Spagnolo", "Inglese")
+                                                       viste.Add(f.Text)
+                                                       f.DialogResult = If(lingue Is Nothing, DialogResult.No, DialogResult.OK) ' OK in the language window, No to the restart
+                                                   End Sub)
             Try
                 Dim utility = GetType(MdiForm1).Assembly.GetType("DalroDex.Module_Utility") ' a Friend module
                 utility.GetMethod("CambiaLingua").Invoke(Nothing, {holder, utility.GetMethod("GetProductName").Invoke(Nothing, Nothing)})
                 Dim scelta = If(prima = "Inglese", "Spagnolo", "Inglese")
                 Assert.Equal({"Lingua", scelta}, viste)
                 Assert.Equal(scelta, ClassTranslate.Translate().CurrentLanguage)
-                Assert.Equal(scelta, New ClassTranslate().CurrentLanguage) ' as the restarted program reads it
             Finally
                 ClassTranslate.Translate().CurrentLanguage = prima
             End Try

@@ -178,9 +178,9 @@ Partial Friend Class Triangulator
                 ErrorCode = 9
                 Return
             End If
-            ' Four slots per triangle: 3*edgeCount link entries, then edgeCount more from
-            ' extraIndex. For linkStart 1 and edgeCount 10, workSize must be at least 40.
-            If workSize < linkStart + 4 * edgeCount - 1 Then
+            ' One slot per triangle for the swap queue from extraIndex; the triangle links live in
+            ' neighbours, not in work. For linkStart 1 and edgeCount 10, workSize must be at least 10.
+            If workSize < linkStart + edgeCount - 1 Then
                 ErrorCode = 6
                 Return
             End If
@@ -206,7 +206,7 @@ Partial Friend Class Triangulator
             End If
 
             If ErrorCode = 0 Then
-                extraIndex = linkStart + 3 * edgeCount + workOffset - 1
+                extraIndex = linkStart + workOffset - 1
                 ' Dispatch works on a 1-based block of exactly edgeCount columns, so the new
                 ' triangles are copied out and back around the call.
                 ReDim block(3, edgeCount)

@@ -215,8 +215,11 @@ Public Class Form_Dati
         Return l.ToArray
     End Function
 
-    ''' <summary>An object is shown in a stage while Form_Disegno would draw it in that stage.</summary>
-    Private Shared Function Attivo(o As Object, fase As Integer) As Boolean
+    ''' <summary>
+    ''' Whether an object is shown in a stage (fase below 0: the whole model): in its stage range, from
+    ''' its stage on, or, for a plane element, while its region is not inactive. Form_Disegno draws by it too.
+    ''' </summary>
+    Friend Shared Function Attivo(o As Object, fase As Integer) As Boolean
         If fase < 0 Then Return True
         If TypeOf o Is IConFaseDoppia Then Return o.FaseInizio <= fase AndAlso fase <= o.FaseFine
         If TypeOf o Is IConFaseSingola Then Return o.IDStage <= fase

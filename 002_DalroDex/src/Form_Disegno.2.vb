@@ -89,7 +89,10 @@ Partial Public Class Form_Disegno
         ' Points snap to a node within the pick tolerance.
         nodo = CercaNodo(p)
         puntiClick.Add(If(nodo >= 0, nodi(nodo), p))
-        If Tool = Tools.T_Distanza AndAlso puntiClick.Count = 2 Then MostraDistanza()
+        If Tool = Tools.T_Distanza AndAlso puntiClick.Count = 2 Then
+          MostraDistanza(puntiClick(0), puntiClick(1), NomeTool(Tools.T_Distanza))
+          puntiClick.Clear()
+        End If
 
       Case Tools.T_CarichiDistribuiti, Tools.T_ElementoLiner, Tools.T_Geosintetico
         nodo = CercaNodo(p)
@@ -242,15 +245,8 @@ Partial Public Class Form_Disegno
     Dim t As Tipologie = Form_SceltaSelezione.Tipologia
     Dim l As List(Of Integer) = selezioneGenerica(t)
     For i As Integer = 0 To Lista(t).Count - 1
-      If Visibile(t, i) AndAlso Not l.Contains(i) AndAlso Module_Math.IsPointInPolygon(Centro(Geometria(t, i)), puntiClick) Then l.Add(i)
+      If Attivo(Lista(t)(i)) AndAlso Not l.Contains(i) AndAlso Module_Math.IsPointInPolygon(Centro(Geometria(t, i)), puntiClick) Then l.Add(i)
     Next
-  End Sub
-
-  Private Sub MostraDistanza()
-    Dim dx As Double = puntiClick(1).X - puntiClick(0).X, dy As Double = puntiClick(1).Y - puntiClick(0).Y
-    MessageBox.Show(String.Format("d = {0} m" & vbCrLf & "dx = {1} m" & vbCrLf & "dy = {2} m", Formatta2Decimali(Math.Sqrt(dx * dx + dy * dy)), Formatta2Decimali(dx), Formatta2Decimali(dy)),
-                    NomeTool(Tools.T_Distanza), MessageBoxButtons.OK, MessageBoxIcon.Information)
-    puntiClick.Clear()
   End Sub
 
   ''' <summary>
@@ -267,10 +263,10 @@ Partial Public Class Form_Disegno
   ''' Nearest water-table point shown in the current stage, within the pick tolerance, or -1.
   ''' </summary>
   Private Function CercaPuntoFalda(p As PointF) As Integer
-    Dim soglia As Double = Tolleranza()
+    Dim soglia As Double = GetCadTolerance(Canvas1)
     Dim trovato As Integer = -1
     For i As Integer = 0 To falda.Count - 1
-      Dim d As Double = Math.Sqrt((falda(i).X - p.X) ^ 2 + (falda(i).Y - p.Y) ^ 2)
+      Dim d As Double = Distanza(falda(i).X, falda(i).Y, p.X, p.Y)
       If d < soglia AndAlso Attivo(falda(i)) Then soglia = d : trovato = i
     Next
     Return trovato
@@ -403,19 +399,7 @@ Partial Public Class Form_Disegno
   ''' </summary>
   Private Sub Canvas1_Paint(sender As Object, e As PaintEventArgs) Handles Canvas1.Paint
     If mesh Is Nothing OrElse mesh.ImmagineDiRiferimento Is Nothing Then Exit Sub
-    Dim r As ImmagineRaster = mesh.ImmagineDiRiferimento
-    If r.ImgData IsNot datiImmagineRaster Then
-      If immagineRaster IsNot Nothing Then immagineRaster.Dispose()
-      immagineRaster = r.GetImage()
-      datiImmagineRaster = r.ImgData
-    End If
-    With Canvas1.ActiveDocument
-      Dim x0 As Double = .xPixToPt(0), y0 As Double = .yPixToPt(0)
-      Dim pixelPerUnitaX As Double = 1 / (.xPixToPt(1) - x0), pixelPerUnitaY As Double = 1 / (y0 - .yPixToPt(1))
-      Dim larghezza As Double = immagineRaster.Width * r.FattoreScala, altezza As Double = immagineRaster.Height * r.FattoreScala
-      e.Graphics.DrawImage(immagineRaster, CSng((r.Posizione.X - x0) * pixelPerUnitaX), CSng((y0 - r.Posizione.Y - altezza) * pixelPerUnitaY),
-                           CSng(larghezza * pixelPerUnitaX), CSng(altezza * pixelPerUnitaY))
-    End With
+    DisegnaImmagineRiferimento(e.Graphics, Canvas1, mesh.ImmagineDiRiferimento, immagineRaster, datiImmagineRaster)
   End Sub
 
 #End Region

@@ -220,19 +220,11 @@ Partial Public Class Form_Disegno
   End Function
 
   ''' <summary>
-  ''' An object with a stage range is shown in the stages of its range, one placed in a stage from
-  ''' that stage on; the whole model shows everything.
+  ''' Whether an object is shown in the stage drawn: in its stage range, from its stage on, a plane
+  ''' element while its region is not inactive; the whole model shows everything.
   ''' </summary>
   Private Function Attivo(o As Object) As Boolean
-    Dim f As Integer = FaseDisegno()
-    If f < 0 Then Return True
-    If TypeOf o Is IConFaseDoppia Then
-      Dim d As IConFaseDoppia = DirectCast(o, IConFaseDoppia)
-      Return d.FaseInizio <= f AndAlso f <= d.FaseFine
-    ElseIf TypeOf o Is IConFaseSingola Then
-      Return DirectCast(o, IConFaseSingola).IDStage <= f
-    End If
-    Return True
+    Return Form_Dati.Attivo(o, FaseDisegno())
   End Function
 
   Private Function StatoElemento(el As ElementoPiano) As StatoRegione
@@ -242,40 +234,10 @@ Partial Public Class Form_Disegno
   End Function
 
   ''' <summary>
-  ''' Plane elements are shown while their region is active or excavated; other objects while
-  ''' Attivo says so.
-  ''' </summary>
-  Private Function Visibile(t As Tipologie, i As Integer) As Boolean
-    Select Case t
-      Case Tipologie.Nodi, Tipologie.Nodimonitorizzati : Return True
-      Case Tipologie.ElementiPiani
-        Dim s As StatoRegione = StatoElemento(elementiPiani(i))
-        Return s = StatoRegione.Attiva OrElse s = StatoRegione.Scavata
-      Case Else : Return Attivo(Lista(t)(i))
-    End Select
-  End Function
-
-  ''' <summary>
-  ''' Index of the nearest node within the canvas pick tolerance, or -1.
+  ''' Index of the first node within the canvas pick tolerance, or -1.
   ''' </summary>
   Private Function CercaNodo(p As PointF) As Integer
-    Dim soglia As Double = Tolleranza()
-    Dim trovato As Integer = -1
-    For i As Integer = 0 To nodi.Count - 1
-      Dim d As Double = Math.Sqrt((nodi(i).X - p.X) ^ 2 + (nodi(i).Y - p.Y) ^ 2)
-      If d < soglia Then soglia = d : trovato = i
-    Next
-    Return trovato
-  End Function
-
-  ''' <summary>
-  ''' The pixel tolerance in drawing units: xPixToPt maps positions, so the image of pixel 0 is
-  ''' subtracted.
-  ''' </summary>
-  Private Function Tolleranza() As Double
-    With Canvas1.ActiveDocument
-      Return Math.Abs(.xPixToPt(.TollerancePixel) - .xPixToPt(0))
-    End With
+    Return Form_ProgettoAutomatico.FindPoint(nodi, p.X, p.Y, GetCadTolerance(Canvas1))
   End Function
 
   ''' <summary>
@@ -283,7 +245,7 @@ Partial Public Class Form_Disegno
   ''' </summary>
   Private Function CercaElemento(p As PointF) As Integer
     For i As Integer = 0 To elementiPiani.Count - 1
-      If Visibile(Tipologie.ElementiPiani, i) AndAlso Module_Math.IsPointInPolygon(p, Vertici(elementiPiani(i)).ToList) Then Return i
+      If Attivo(elementiPiani(i)) AndAlso Module_Math.IsPointInPolygon(p, Vertici(elementiPiani(i)).ToList) Then Return i
     Next
     Return -1
   End Function

@@ -123,7 +123,7 @@ Public Class Form_FasiDiCostruzione
                 Next
 
                 Dim p As Geostru.xDirectCad.GeoStruCad.Objects.GCadPoligon
-                ' HoleApply and any other state fall through to Case Else, so those regions get no
+                ' Inattiva and any other state fall through to Case Else, so those regions get no
                 ' polygon and no label.
                 Select Case fg(i + 2, 1)
                     Case StatoRegione.Attiva

@@ -80,18 +80,7 @@ Partial Public Class Form_GenerazioneMesh
     ''' </summary>
     Private Sub Canvas1_Paint(sender As Object, e As PaintEventArgs) Handles Canvas1.Paint
         If ImgRiferimento Is Nothing Then Exit Sub
-        If ImgRiferimento.ImgData IsNot datiImmagineRaster Then
-            If immagineRaster IsNot Nothing Then immagineRaster.Dispose()
-            immagineRaster = ImgRiferimento.GetImage()
-            datiImmagineRaster = ImgRiferimento.ImgData
-        End If
-        With Canvas1.ActiveDocument
-            Dim x0 As Double = .xPixToPt(0), y0 As Double = .yPixToPt(0)
-            Dim pixelPerUnita As Double = 1 / (.xPixToPt(1) - x0)
-            Dim larghezza As Double = immagineRaster.Width * ImgRiferimento.FattoreScala, altezza As Double = immagineRaster.Height * ImgRiferimento.FattoreScala
-            e.Graphics.DrawImage(immagineRaster, CSng((ImgRiferimento.Posizione.X - x0) * pixelPerUnita), CSng((y0 - ImgRiferimento.Posizione.Y - altezza) * pixelPerUnita),
-                                 CSng(larghezza * pixelPerUnita), CSng(altezza * pixelPerUnita))
-        End With
+        DisegnaImmagineRiferimento(e.Graphics, Canvas1, ImgRiferimento, immagineRaster, datiImmagineRaster)
     End Sub
 
 #End Region
@@ -230,16 +219,9 @@ Partial Public Class Form_GenerazioneMesh
         Return New PointF(CSng(Math.Round(x, MouseRoundValue)), CSng(Math.Round(y, MouseRoundValue)))
     End Function
 
-    ''' <summary>The canvas pick tolerance in drawing units.</summary>
-    Private Function Tolleranza() As Single
-        With Canvas1.ActiveDocument
-            Return CSng(Math.Abs(.xPixToPt(.TollerancePixel) - .xPixToPt(0)))
-        End With
-    End Function
-
     ''' <summary>The existing point within the tolerance of p, else p.</summary>
     Private Function Aggancia(p As PointF) As PointF
-        Dim i As Integer = Form_ProgettoAutomatico.FindPoint(Punti, p.X, p.Y, Tolleranza())
+        Dim i As Integer = Form_ProgettoAutomatico.FindPoint(Punti, p.X, p.Y, GetCadTolerance(Canvas1))
         Return If(i > -1, Punti(i), p)
     End Function
 
@@ -290,7 +272,7 @@ Partial Public Class Form_GenerazioneMesh
             doc.RemoveLastObject()
         End If
         ' The hand shows that a click picks an existing point.
-        Canvas1.Cursor = If(Form_ProgettoAutomatico.FindPoint(Punti, p.X, p.Y, Tolleranza()) > -1, Cursors.Hand, Cursors.Cross)
+        Canvas1.Cursor = If(Form_ProgettoAutomatico.FindPoint(Punti, p.X, p.Y, GetCadTolerance(Canvas1)) > -1, Cursors.Hand, Cursors.Cross)
         Canvas1.dwTempObject(temp)
     End Sub
 
@@ -311,7 +293,7 @@ Partial Public Class Form_GenerazioneMesh
             Case Tools.T_Poligono
                 p = Aggancia(p)
                 ' A click back on the first vertex closes the polygon.
-                If TMPPoints.Count > 2 AndAlso Distanza(p.X, p.Y, TMPPoints(0).X, TMPPoints(0).Y) < Tolleranza() Then
+                If TMPPoints.Count > 2 AndAlso Distanza(p.X, p.Y, TMPPoints(0).X, TMPPoints(0).Y) < GetCadTolerance(Canvas1) Then
                     ChiudiPoligono()
                 Else
                     TMPPoints.Add(p)
@@ -322,21 +304,24 @@ Partial Public Class Form_GenerazioneMesh
                 If TMPPoints.Count = 2 Then AggiungiCirconferenza()
             Case Tools.T_Distanza
                 TMPPoints.Add(Aggancia(p))
-                If TMPPoints.Count = 2 Then MostraDistanza()
+                If TMPPoints.Count = 2 Then
+                    MostraDistanza(TMPPoints(0), TMPPoints(1), RTB_Distanza.Text)
+                    TMPPoints.Clear()
+                End If
             Case Tools.T_CancellaPunti
-                Dim i As Integer = Form_ProgettoAutomatico.FindPoint(Punti, p.X, p.Y, Tolleranza())
+                Dim i As Integer = Form_ProgettoAutomatico.FindPoint(Punti, p.X, p.Y, GetCadTolerance(Canvas1))
                 If i < 0 Then Exit Sub
                 RimuoviPunti(New List(Of Integer) From {i})
                 DataToGrid()
             Case Tools.T_DividiPoligono
                 ' Both ends of the cut lie on a point or on a region side.
-                p = CercaPuntoDivisione(p.X, p.Y, Tolleranza())
+                p = CercaPuntoDivisione(p.X, p.Y, GetCadTolerance(Canvas1))
                 If p.Equals(wrongPoint) Then Exit Sub
                 TMPPoints.Add(p)
                 If TMPPoints.Count = 2 Then
                     Dim a As PointF = TMPPoints(0), b As PointF = TMPPoints(1)
                     TMPPoints.Clear()
-                    DividiRegioni(a, b, Tolleranza())
+                    DividiRegioni(a, b, GetCadTolerance(Canvas1))
                 End If
             Case Tools.T_TraslaImmagine
                 TraslaImmagine(p)
@@ -379,13 +364,6 @@ Partial Public Class Form_GenerazioneMesh
             Regioni.Add(New Regione(ids, f.CB_Material.SelectedIndex, f.Check_Foro.Checked))
         End Using
         DataToGrid()
-    End Sub
-
-    Private Sub MostraDistanza()
-        Dim dx As Double = TMPPoints(1).X - TMPPoints(0).X, dy As Double = TMPPoints(1).Y - TMPPoints(0).Y
-        TMPPoints.Clear()
-        MessageBox.Show(String.Format("d = {0}" & vbCrLf & "dx = {1}" & vbCrLf & "dy = {2}", Math.Round(Distanza(0, 0, dx, dy), 2), Math.Round(dx, 2), Math.Round(dy, 2)),
-                        RTB_Distanza.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
     ''' <summary>The clicked point of the image moves to the coordinates typed in Form_TraslaRaster.</summary>

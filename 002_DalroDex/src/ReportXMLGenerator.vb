@@ -917,8 +917,8 @@ Public Class ReportXMLGenerator
         wg.AggiungiTesto(Lr(1628, "Di seguito sono riportati i risultati numerici di tutte le analisi."), True)
         wg.AggiungiTesto("", True)
 
-        ' Only tree nodes listed in Nodi_RisultatiNumerici are written, and of those only the
-        ' children listed there too, as for the input data.
+        ' Only tree nodes listed in Nodi_RisultatiNumerici are written. Unlike the input data,
+        ' their children are not filtered.
         For Each Node As TreeNode In fRisultatiNumerici.TreeView1.Nodes
             If Not argomentiInclusi.Nodi_RisultatiNumerici.Contains(Node.Text) Then Continue For
 
@@ -927,7 +927,6 @@ Public Class ReportXMLGenerator
             RaiseEvent EndingStep_Event(Me)
 
             For Each NodoFase As TreeNode In Node.Nodes
-                If Not argomentiInclusi.Nodi_RisultatiNumerici.Contains(NodoFase.Text) Then Continue For
                 RaiseEvent StartingStep_Event(Me, NodoFase.Text)
                 fRisultatiNumerici.GetViewFromNode(NodoFase)
                 wg.AggiungiSottoSottoCapitolo(NodoFase.Text, True, False)
@@ -984,8 +983,8 @@ Public Class ReportXMLGenerator
 
     End Sub
     ''' <summary>
-    ''' Several solver types share one settings page. AnalisiIncrementale,
-    ''' ProgettazioneGeosinteticiArmati and GeostaticoCapacitàPortante map to AnalisiNonLineare. The
+    ''' Several solver types share one settings page. NonlinearAnalysis_StagedConstruction,
+    ''' NonlinearAnalysis_SlopeStability and NonlinearAnalysis_BearingCapacity map to AnalisiNonLineare. The
     ''' three sismic types map to AnalisiRispostaSismica, and the three GWT types map to
     ''' AnalisiConFalda.
     ''' </summary>

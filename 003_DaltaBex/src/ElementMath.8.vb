@@ -212,8 +212,7 @@ Partial Module ElementMath
                 UpdateElementStates(currentStage, displacements, elementCount, elementDofs, convergedFlag, iteration, maxIterations, residual, stageStresses, loadFactors(stepIndex), gaussStresses, gaussStrains, elementState, segmentForcesTotal, boltForcesTotal, geoForcesTotal)
             Loop While convergedFlag <> 1 And iteration <> maxIterations
             FindMaxAbsValue(displacements, dofCount, maxDisplacement)
-            ' ReDim Preserve can resize only the last dimension, so the rows are copied into a
-            ' table of stepIndex + 1 rows.
+            ' TableAX takes stepIndex + 1 rows, keeping the rows it holds.
             Dim grownTable(stepIndex, ModelData.TableAX.GetLength(1) - 1) As Object
             For i = 0 To Math.Min(stepIndex, ModelData.TableAX.GetUpperBound(0)) : For j = 0 To ModelData.TableAX.GetUpperBound(1) : grownTable(i, j) = ModelData.TableAX(i, j) : Next : Next
             ModelData.TableAX = grownTable

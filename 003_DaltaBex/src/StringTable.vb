@@ -54,11 +54,8 @@ Public NotInheritable Class StringTable
     ' Ids whose slot (id Mod Slots) another id takes first, and the slot they get instead; DalroDex holds the same list.
     Private Shared ReadOnly Moved As Integer(,) = {{22687, 1}, {22874, 2}, {37576, 3}, {50141, 4}, {50161, 5}, {50351, 6}, {52039, 7}, {61155, 9}, {78170, 11}, {79054, 12}, {97683, 13}, {118295, 15}}
     Private Const Slots As Integer = 6277
-    Private Const ResourceBaseName As Integer = 23838
 
     Public Shared Function a(id As Integer) As String
-        ' The resource base name takes the form My.Resources looks for: root namespace and file name.
-        If id = ResourceBaseName Then Return GetType(StringTable).Namespace & "." & NameOf(My.Resources.Resources)
         For i = 0 To Pairs.GetUpperBound(0)
             If Pairs(i, 0) = id Then id = Pairs(i, 1) : Exit For
         Next
