@@ -56,6 +56,9 @@ Public Class AnalysisFormsTests
             Assert.Equal(Settaggi_FormAnalisiLineare.StatiElemento.TensionePiana, Module_Dati.settaggi_FormAnalisiLineare.StatoElemento)
             Assert.True(r.Frm_Displacements_VSFlexGrid1(r.NrNoduri + 1, 2) < 0) ' the loaded top corner settles
             Assert.True(Avanzamento(Membro(f, "ProgressBarFrmAnalysis1")) > 0)
+            Dim cedimento = r.Frm_Displacements_VSFlexGrid1(r.NrNoduri + 1, 2)
+            Membro(f, "RB_GaussBandwith").Checked = True
+            Assert.Equal(cedimento, Calcola(f, "Calcola").Frm_Displacements_VSFlexGrid1(r.NrNoduri + 1, 2), 6) ' the Gauss-band solver adds the same self-weight
         End Using
     End Sub
 
@@ -69,11 +72,15 @@ Public Class AnalysisFormsTests
             materiali(0).CriterioRottura = Materiale.CriteriDiRottura.Mohr_Coulomb
             Membro(f, radio).Checked = True
             Membro(f, "TB_MaxNumPassi").Text = "3"
+            Membro(f, "TB_Kv").Text = "0"
             Dim r = Calcola(f, "Calcola")
             Assert.Equal(tipo, r.TipoAnalisi)
             Assert.Equal(3, Module_Dati.settaggi_FormAnalisiNonLineare.MassimoNumeroPassi)
             Assert.True(r.Frm_Displacements_VSFlexGrid1(r.NrNoduri + 1, 2) < 0)
             Assert.True(Avanzamento(Membro(f, "ProgressBarFrmAnalysis1")) > 0)
+            Dim cedimento = r.Frm_Displacements_VSFlexGrid1(r.NrNoduri + 1, 2)
+            Membro(f, "TB_Kv").Text = "0.5"
+            Assert.True(Calcola(f, "Calcola").Frm_Displacements_VSFlexGrid1(r.NrNoduri + 1, 2) > cedimento) ' Kv lightens the seismic stage's weight
         End Using
     End Sub
 

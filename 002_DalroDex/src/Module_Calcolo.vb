@@ -128,6 +128,9 @@ Friend Module Module_Calcolo
                         GTipoAcquaDelTerreno = If(.AcquaDelTerreno = Settaggi_FormAnalisiLineare.AcquaDelTerreno_Types.GWT, 1, 2)
                     End If
                     selfWeight = 1
+                    ' The Gauss-band solver reads no region gravity flags: it applies self-weight only when
+                    ' the Solver's GravityLoads slot, the one If_SafetyFactor_SetPhi fills, is True.
+                    If_SafetyFactor_SetPhi = carichiGravitazionali.Any(Function(fase) fase.Contains(True))
                     ' The code is 1 when ValutazioneForzeSismiche is 0 and 2 for any other value.
                     GMultipleModalAcceleration = If(.ValutazioneForzeSismiche = 0, 1, 2)
                     G_Kh = .Kh
@@ -197,6 +200,7 @@ Friend Module Module_Calcolo
                     End If
 
                     G_Kh = .Kh
+                    G_kv = .Kv
                     ' Any choice other than None counts as initial groundwater.
                     initialGWT = .AcquaDelTerreno <> Settaggi_FormAnalisiNonLineare.AcquaDelTerreno_Types.None
                     ' This clears a module-level table, so the change outlives this call. The
