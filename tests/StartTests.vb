@@ -29,6 +29,8 @@ Public Class StartTests
             disegno.Redraw(True)
             Dim entita = disegno.GetCanvas.ActiveDocument.GetObjectList
             Assert.NotEmpty(entita)
+            ' The ribbon's one text-tagged button fits no branch and is ignored.
+            DirectCast(Membro(mdi, "RibbonButton1"), C1.Win.Ribbon.RibbonButton).PerformClick()
             DirectCast(Membro(mdi, "RB_Nuovo"), C1.Win.Ribbon.RibbonButton).PerformClick()
 
             Assert.Empty(nodi)

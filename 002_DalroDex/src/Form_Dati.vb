@@ -122,7 +122,8 @@ Public Class Form_Dati
     ''' next selection.
     ''' </summary>
     Friend Function GetTabella(n As TreeNode) As C1FlexGrid
-        TreeView1.SelectedNode = n
+        ' Not on the report's hidden instance (shown and hidden on the report's thread): there Mono's tree waits forever on its scroll.
+        If Visible OrElse Not IsHandleCreated Then TreeView1.SelectedNode = n
         If n IsNot nodoCorrente Then Riempi(n)
         Return fg
     End Function

@@ -29,6 +29,7 @@ Partial Public Class MdiForm1
         ' no branch is ignored, and several tags (regions, contour elements, nodes, frames,
         ' sorting) lead to empty branches on purpose.
         Dim senderTAG As Object = sender.Tag
+        If Not IsNumeric(senderTAG) Then Exit Sub
 
         If senderTAG = TAG_Nuovo Then
             NuovoProgetto(True, True)
