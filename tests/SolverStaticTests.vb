@@ -70,14 +70,14 @@ Public Class SolverStaticTests
     End Sub
     ''' <summary>
     ''' A 4 x 2 m block in two layers; in stage 2 the upper right quarter (region 2) is taken out, a load goes on the
-    ''' top left corner and a nail, a geosynthetic and a liner enter, each stage in one load step. Stage 1 is
+    ''' top left corner and a nail (yielding), a geosynthetic and a liner enter, each stage in one load step. Stage 1 is
     ''' geostatic (sigma_y = -gamma depth, as a layer mean); the excavated elements carry no stress in stage 2; the nail
-    ''' is cut into one segment per host triangle, together as long as the nail; the geosynthetic, absent in stage 1,
+    ''' is cut into one segment per host triangle, together as long as the nail, none over its yield force; the geosynthetic, absent in stage 1,
     ''' carries N = EA (u2 - u1) / L from its end nodes' horizontal displacements in stage 2 (cm in the tables).
     ''' </summary>
     <Fact>
     Public Sub FasiCostruttiveConScavoChiodoGeosinteticoRivestimento()
-        Const Gamma As Double = 20, EA As Double = 200000
+        Const Gamma As Double = 20, EA As Double = 200000, Fy As Double = 10
         For Each rigidezza In {1S, 2S}
             Dim m As New SolverModello(4, 2, 4, 2, 2) With {.selfWeight = rigidezza, .StrainIncrement = 1}
             m.Materiale(10000, 0.3, Gamma, StringTable.a(24237), c:=50, phi:=30)
@@ -90,8 +90,8 @@ Public Class SolverStaticTests
             m.Gravita(2).Region(1) = StringTable.a(61401)
             m.Gravita(2).Region(2) = StringTable.a(61401)
             m.Carico(m.Nodo(0, 2), 0, -50, 2)
-            m.MaterialiBeam = {Nothing, New BeamMaterial_Type With {.Number = 1, .YoungModulus = EA * 1000, .area = 0.001, .InertialMoment = 0.000001, .ShearModulus = 80000000.0, .ShearArea = 0.001, .YieldStrength = 1000000.0}}
-            Dim chiodo As New Bolt_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 2, .ModelType = StringTable.a(37983), .Behaviour = StringTable.a(38181)}
+            m.MaterialiBeam = {Nothing, New BeamMaterial_Type With {.Number = 1, .YoungModulus = EA * 1000, .area = 0.001, .InertialMoment = 0.000001, .ShearModulus = 80000000.0, .ShearArea = 0.001, .YieldStrength = Fy}}
+            Dim chiodo As New Bolt_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 2, .ModelType = StringTable.a(37983), .Behaviour = StringTable.a(38346)}
             chiodo.Initialize()
             chiodo.x(1) = 0.25 : chiodo.Y(1) = 0.5 : chiodo.x(2) = 3.75 : chiodo.Y(2) = 0.5
             m.Chiodi = {Nothing, chiodo}
@@ -121,6 +121,11 @@ Public Class SolverStaticTests
                 Assert.Equal(0.5, s.Y1, 9)
                 Assert.InRange((s.X1 + s.x2) / 2, nodi.Min(Function(n) n.x), nodi.Max(Function(n) n.x))
                 Assert.Equal(2, s.Stage)
+            Next
+            ' Force rows are segment + 1, six columns a stage; a yielded segment shows asterisks.
+            For w = 2 To segmenti.Length + 1
+                Dim n = r.Frm_GaussSTresses_VSFlexGrid3(w, 7)
+                Assert.True(CStr(n) = "******" OrElse Math.Abs(CDbl(n)) <= Fy)
             Next
             Assert.Null(r.Frm_GaussSTresses_VSFlexGrid3(2, 1))
             Assert.NotNull(r.Frm_GaussSTresses_VSFlexGrid3(3, 7))

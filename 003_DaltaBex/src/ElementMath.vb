@@ -300,8 +300,7 @@ e_u:
             FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(N_iter_max)
             FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
 
-            ' Without Density, pointLoads has a single element. The bound check in
-            ' CopyMappedValues keeps reads inside it.
+            ' Without Density, pointLoads has a single element.
             If SimulationState.Density <> 0 Then
                 ReDim pointLoads(dofCount)
                 FiniteElementKernels.ClearVector(pointLoads, dofCount)
@@ -409,7 +408,7 @@ e_u:
                     SimulationState.Stage = 2
                     ' During iterations Stage is 2 and the previous-force arrays are passed. At
                     ' stage end Stage is 1 and Nothing is passed instead.
-                    CopyMappedValues(nodalValues, linerResults, pointLoads, SimulationState.CellCount, Spost_N, Spost_J, stageIndex)
+                    CopyMappedValues(nodalValues, linerResults, increment, SimulationState.CellCount, Spost_N, Spost_J, stageIndex)
                     BoltSegmentSolver.BuildElementMatrices(stageIndex, nodalValues, segmentForces, SimulationState.Stage, segmentForcesPrev)
                     BoltSegmentSolver.AssembleElementMatrices(stageIndex, nodalValues, boltForces, SimulationState.Stage, boltForcesPrev)
                     BoltSegmentSolver.ComputeStageEndForces(UBound(ModelData.GeosyntheticElementTypes, 1), stageIndex, increment, geoForces, geoForcesPrev)
@@ -458,7 +457,7 @@ e_u:
                 End If
             Next stepIndex
 
-            ' End-of-stage results read the last increment, while the iterations read pointLoads.
+            ' End-of-stage results read the last increment, as the iterations do.
             CopyMappedValues(nodalValues, linerResults, increment, SimulationState.CellCount, Spost_N, Spost_J, stageIndex)
             FillIndexTable(SimulationState.CellCount, Spost_N, Spost_J, nodalTotals, stageIndex)
             SimulationState.Stage = 1
