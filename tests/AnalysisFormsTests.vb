@@ -144,6 +144,7 @@ Public Class AnalysisFormsTests
         End Using
         Assert.Single(messaggi)
         Assert.Equal(itr, Module_Dati.accelerogrammi.Single.Nome)
+        Assert.Equal(0.01F, Module_Dati.accelerogrammi(0).Passo)
         Assert.Equal({0, 0.5F, 1, -0.8F, 0.3F, 0}, Module_Dati.accelerogrammi(0).GroundAcceleration)
     End Sub
 
@@ -151,7 +152,8 @@ Public Class AnalysisFormsTests
     ''' The RSL2D set-up and analysis as the program chains them: the automatic design wizard on a 20 x 10 region (the four
     ''' corners picked on its drawing, left-top first, then triangulation, boundary conditions, a monitored node on the top,
     ''' a record in memory), then the site response window, whose pre-checks find the acceleration moved out of the
-    ''' seismic stage, correct it, and let the run go with the window's analysis type.
+    ''' seismic stage, correct it, and let the run go with the window's analysis type (equivalent linear, whose first
+    ''' natural frequency is taken with the supports held).
     ''' </summary>
     <Fact>
     Public Sub ProgettoAutomaticoERispostaSismica()
@@ -187,7 +189,6 @@ Public Class AnalysisFormsTests
 
             Dim controlli As New List(Of String)
             Using f As New Form_AnalisiRispostaSismica
-                Membro(f, "CB_TipoAnalisi").SelectedIndex = Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.LineareConSmorzamentoCostante
                 Dim r = Calcola(f, "B_Calcola_Click", Function(d)
                                                           If Not TypeOf d Is Form_ControlliAnalisiRSL Then Return lascia(d)
                                                           controlli.Add(Membro(d, "L_Risolvibili").Text & Membro(d, "L_NonRisolvibili").Text)
@@ -198,10 +199,12 @@ Public Class AnalysisFormsTests
                                                       End Function)
                 Assert.Equal({"10", "00"}, controlli)
                 Assert.Equal(1, accelerazioniAssegnate(0).FaseInizio)
-                Assert.Equal(Solver.TipiAnalisi.SeismicAnalysis_ConstantDamping, r.TipoAnalisi)
+                Assert.Equal(Solver.TipiAnalisi.SeismicAnalysis_VariableDamping, r.TipoAnalisi)
                 Assert.Equal(1S, r.Number_OF_EARTHQUAKES)
                 Assert.NotNull(r.frm_TimeHistoryNodes_Grids_ind0)
                 Assert.True(Avanzamento(f) > 0)
+                ' The first natural frequency, taken with the supports held (without them it comes out 0).
+                Assert.True(CDbl(CStr(Membro(Membro(f, "PB_ProModalAnalysis2"), "CustomText")).Split(" "c).Last) > 0)
             End Using
         End Using
     End Sub

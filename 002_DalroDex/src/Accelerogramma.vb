@@ -31,7 +31,7 @@ Public Class Accelerogramma
         ' genera l’asse tempi
         Dim tempi(UBound(accelerazioni)) As Single
         For i = 0 To UBound(tempi)
-            tempi(i) = i * passo
+            tempi(i) = CSng(CDec(i) * CDec(passo))
         Next
         Me.Nome = nome
         Me.Passo = passo

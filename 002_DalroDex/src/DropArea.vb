@@ -106,6 +106,23 @@ Public Class DropArea
         Me.Refresh()
     End Sub
 
+    ''' <summary>
+    ''' The upper half invites the drop (Testo1); the lower half, the one a click opens the file dialog from, shows Testo2,
+    ''' or Testo3 underlined while the cursor is on it. The area takes the highlight colour while files are dragged over it.
+    ''' </summary>
+    Private Sub DropArea_Paint(sender As Object, e As PaintEventArgs) Handles Me.Paint
+        Dim meta = Height \ 2, cursore = PointToClient(Cursor.Position)
+        Dim sulLink = ClientRectangle.Contains(cursore) AndAlso cursore.Y > meta
+        e.Graphics.Clear(If(isDragging, ColoreEvidenziato, BackColor))
+        Using bordo As New Pen(Color.Gray) With {.DashStyle = Drawing2D.DashStyle.Dash},
+              centro As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center},
+              sottolineato As New Font(Font, FontStyle.Underline)
+            e.Graphics.DrawRectangle(bordo, 0, 0, Width - 1, Height - 1)
+            e.Graphics.DrawString(Testo1, Font, Brushes.Black, New RectangleF(0, 0, Width, meta), centro)
+            e.Graphics.DrawString(If(sulLink, Testo3, Testo2), If(sulLink, sottolineato, Font), Brushes.RoyalBlue, New RectangleF(0, meta, Width, Height - meta), centro)
+        End Using
+    End Sub
+
     Private Sub DropArea_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         Invalidate()
     End Sub

@@ -9,8 +9,11 @@ Public Module Module_Main
         RSL2D
     End Enum
 
-    ''' <summary>Mode 0 (DALRODEX) is the full product; RSL2D shows the site-response jobs instead.</summary>
-    Public SoftwareMode As SoftwareModes = SoftwareModes.DALRODEX
+    ''' <summary>
+    ''' Mode 0 (DALRODEX) is the full product; RSL2D shows the site-response jobs instead. The
+    ''' program starts as RSL2D when its command line holds /RSL2D (after the project file, if any).
+    ''' </summary>
+    Public SoftwareMode As SoftwareModes = If(Environment.GetCommandLineArgs().Skip(1).Contains("/RSL2D", StringComparer.OrdinalIgnoreCase), SoftwareModes.RSL2D, SoftwareModes.DALRODEX)
 
     ''' <summary>Lower-case project file extension with its dot.</summary>
     Public Const estensioneFiles As String = ".dalrodex"

@@ -148,7 +148,7 @@ Public Class RexelManager
 
         Loop
 
-        Return New Accelerogramma(name, tmp.ToArray(), sa)
+        Return New Accelerogramma(name, tmp.ToArray(), du)
 
     End Function
 

@@ -105,7 +105,7 @@ Partial Module StructuralSolver
                     rsl.RaiseLblIterValueTextChanged(CStr(pass))
                     AssembleMaterialStiffness(dampingMode, gaussCount, elementCount, n, k, m, c, work, heights, location, dofX, dofY, stage, massType, damping, frequency, young)
                     If dampingMode = 2 And (pass = 1 Or SimulationState.IsHidden) Then
-                        frequency = FundamentalFrequency(k, m, heights, n, dofX, stage)
+                        frequency = FundamentalFrequency(k, m, heights, n, dofX, dofY, stage)
                         rsl.RaiseLblOKEigenTextChanged(CStr(Math.Round(frequency / (2 * Math.PI), 4)))
                         AssembleMaterialStiffness(dampingMode, gaussCount, elementCount, n, k, m, c, work, heights, location, dofX, dofY, stage, massType, damping, frequency, young)
                     End If
@@ -204,10 +204,10 @@ Partial Module StructuralSolver
 
     ''' <summary>
     ''' First natural circular frequency by inverse iteration on K x = w² M x (skyline vectors),
-    ''' with the x equations of the acceleration-input nodes held, at most ResultBuffers.Weight
+    ''' with the supports' and the acceleration-input nodes' x equations held, at most ResultBuffers.Weight
     ''' iterations, relative tolerance ResultBuffers.Threshold.
     ''' </summary>
-    Private Function FundamentalFrequency(k() As Double, m() As Double, heights() As Integer, n As Integer, dofX() As Integer, stage As Integer) As Double
+    Private Function FundamentalFrequency(k() As Double, m() As Double, heights() As Integer, n As Integer, dofX() As Integer, dofY() As Integer, stage As Integer) As Double
         Dim kk() As Double = CType(k.Clone(), Double())
         Dim x(n), mx(n), y(n) As Double
         Dim lambda, previous, ymx, ymy As Double
@@ -216,6 +216,7 @@ Partial Module StructuralSolver
             i = dofX(ModelData.NodeNums(p.Name).LocalName)
             If i <> 0 And p.StageStart <= stage And p.StageEnd >= stage Then kk(heights(i)) += 1.0E+20
         Next
+        ApplySupportPenalties(UBound(ModelData.PrescribedDisplacements), heights, kk, dofX, dofY, stage)
         LinearSolver.DecomposeCholesky(kk, n, heights)
         For i = 1 To n
             x(i) = 1
