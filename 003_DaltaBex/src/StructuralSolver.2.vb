@@ -204,7 +204,7 @@ Partial Module StructuralSolver
 
     ''' <summary>
     ''' First natural circular frequency by inverse iteration on K x = w² M x (skyline vectors),
-    ''' with the supports' and the acceleration-input nodes' x equations held, at most ResultBuffers.Weight
+    ''' with the supports and the x equations of the acceleration-input nodes held, at most ResultBuffers.Weight
     ''' iterations, relative tolerance ResultBuffers.Threshold.
     ''' </summary>
     Private Function FundamentalFrequency(k() As Double, m() As Double, heights() As Integer, n As Integer, dofX() As Integer, dofY() As Integer, stage As Integer) As Double
