@@ -149,23 +149,21 @@ Namespace DalroDex.DormetoMaintenance
         Inherits Label
     End Class
 
-    ''' <summary>Maintenance follows the licence expiry date: the bar shows from 30 days before it.</summary>
+    ''' <summary>The licence gives no expiry date, so no maintenance bar or message is ever due.</summary>
     Public NotInheritable Class Maintenance
         Public Shared Function ShouldShow(productKey As String, scadenza As Date) As Boolean
-            Return scadenza <= Date.Today.AddDays(30)
+            Return False
         End Function
 
         Public Shared Function IsExpired(productKey As String, scadenza As Date) As Boolean
-            Return scadenza < Date.Today
+            Return False
         End Function
 
         Public Shared Function CreateInfoBar(productKey As String, scadenza As Date) As Control
-            Return New MaintenanceInfoBar With {.Text = productKey & ": manutenzione " & If(IsExpired(productKey, scadenza), "scaduta il ", "in scadenza il ") & scadenza.ToShortDateString(),
-                                                .AutoSize = False, .Height = 24, .BackColor = SystemColors.Info}
+            Return New MaintenanceInfoBar
         End Function
 
         Public Shared Sub ShowExpiredFeatureMessage(owner As Form, scadenza As Date)
-            MessageBox.Show(owner, "Manutenzione scaduta il " & scadenza.ToShortDateString() & ": servizio non disponibile.", Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Sub
     End Class
 

@@ -1,7 +1,7 @@
 ' Stands in for the updater library (namespace Geostru.Updater), for the program's update engine
 ' DalroDex.DalroDexUpdater and for the toast GeostruNotification, written from their callers in DalroDex
-' (UpdaterFlow, Form_UpdateProgress, Module_Utility), not from the library. Nothing goes to the network: the
-' licence stand-in finds no update, and an installer is staged only from a local folder.
+' (UpdaterFlow, Form_UpdateProgress, Module_Utility), not from the library. There is no update server: the
+' licence stand-in finds no update, no version is newer, and there is nothing to download or hand over.
 Imports System.IO
 Imports System.Threading
 Imports System.Threading.Tasks
@@ -35,12 +35,10 @@ End Namespace
 Namespace DalroDex
 
     Public Class DalroDexUpdater
-        Private ReadOnly baseUrl, installDir As String
         Public ReadOnly Property CurrentVersion As String
         Private Shared ReadOnly Staging As String = Path.Combine(Path.GetTempPath(), "DalroDexUpdate")
 
         Public Sub New(baseUrl As String, versione As String, installDir As String)
-            Me.baseUrl = baseUrl : Me.installDir = installDir
             CurrentVersion = ThreeSegmentOf(versione)
         End Sub
 
@@ -66,37 +64,22 @@ Namespace DalroDex
             Return String.Join(".", parti.Take(3))
         End Function
 
+        ''' <summary>With no update server no version is newer.</summary>
         Public Function IsNewer(versione As String) As Boolean
-            Return New Version(ThreeSegmentOf(versione)) > New Version(CurrentVersion)
+            Return False
         End Function
 
         Public Function IsMajorUpdate(versione As String) As Boolean
-            Return New Version(ThreeSegmentOf(versione)).Major > New Version(CurrentVersion).Major
+            Return False
         End Function
 
-        ''' <summary>Copies the files of that version from baseUrl, when it is a local folder, into the staging
-        ''' folder and returns the last one; a web address is not contacted.</summary>
-        Public Async Function DownloadAndStageAsync(versione As String, progresso As IProgress(Of DownloadProgress), token As CancellationToken) As Task(Of String)
-            Dim sorgente As New Uri(baseUrl)
-            If Not sorgente.IsFile Then Throw New InvalidOperationException("Updates are staged from a local folder only: " & baseUrl)
-            Dim files = Directory.GetFiles(sorgente.LocalPath, "*" & versione & "*")
-            If files.Length = 0 Then Throw New FileNotFoundException(versione, sorgente.LocalPath)
-            Directory.CreateDirectory(Staging)
-            Dim totale = files.Sum(Function(f) New FileInfo(f).Length), fatti As Long, destinazione As String = Nothing
-            For i = 0 To files.Length - 1
-                destinazione = Path.Combine(Staging, Path.GetFileName(files(i)))
-                Using a = File.OpenRead(files(i)), b = File.Create(destinazione)
-                    Await a.CopyToAsync(b, 81920, token)
-                End Using
-                fatti += New FileInfo(files(i)).Length
-                progresso?.Report(New DownloadProgress With {.CurrentFile = Path.GetFileName(files(i)), .BytesDone = fatti, .BytesTotal = totale, .FilesDone = i + 1, .FilesTotal = files.Length})
-            Next
-            Return destinazione
+        ''' <summary>There is nothing to download: no installer is staged.</summary>
+        Public Function DownloadAndStageAsync(versione As String, progresso As IProgress(Of DownloadProgress), token As CancellationToken) As Task(Of String)
+            Return Task.FromResult(Of String)(Nothing)
         End Function
 
-        ''' <summary>Starts the staged installer with the install folder and the program to restart.</summary>
+        ''' <summary>There is no installer to hand over to.</summary>
         Public Sub HandoffToUpdater(versione As String, exePath As String, appPath As String)
-            Process.Start(New ProcessStartInfo(exePath, String.Format("/dir=""{0}"" /restart=""{1}"" /version={2}", installDir, appPath, versione)) With {.UseShellExecute = True})
         End Sub
     End Class
 

@@ -250,7 +250,7 @@ Module EdgeTables
             End If
         Next triangle
 
-        c.b(3 * triangleNum, 4, col)
+        mysort(3 * triangleNum, 4, col)
 
         ' Every side starts as boundary, and only matched sides are overwritten.
         For i = 1 To 3

@@ -1,13 +1,13 @@
 ''' <summary>
 ''' Row sort of the side tables (TriangleTables, EdgeTables, Triangulator2).
 ''' </summary>
-Friend Module c
+Friend Module RowSort
 
     ''' <summary>
     ''' Sorts rows 1..rows of the 1-based table a(rows, cols) into ascending order, comparing column 1
     ''' first, then column 2 and so on, so that rows with equal keys end up next to each other.
     ''' </summary>
-    Public Sub b(ByVal rows As Integer, ByVal cols As Integer, ByRef a(,) As Integer)
+    Public Sub mysort(ByVal rows As Integer, ByVal cols As Integer, ByRef a(,) As Integer)
         Dim copia = CType(a.Clone(), Integer(,))
         Dim ordine = Enumerable.Range(1, rows).ToArray()
         Array.Sort(ordine, Function(r, s)

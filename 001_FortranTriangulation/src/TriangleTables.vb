@@ -166,7 +166,7 @@ Module TriangleTables
             End If
         Next triangle
 
-        c.b(3 * triangleNum, 4, col)
+        mysort(3 * triangleNum, 4, col)
 
         For i = 1 To 3
             For j = 1 To triangleNum

@@ -369,8 +369,8 @@ Module Triangulator2
         Next
 
         ' The scan below only matches equal sides that sit in consecutive rows, so the order
-        ' c.b leaves must put them together.
-        Call c.b(4 * ntriangles, 4, sides)
+        ' mysort leaves must put them together.
+        Call mysort(4 * ntriangles, 4, sides)
 
         For k = 1 To 4
             For j = 1 To ntriangles

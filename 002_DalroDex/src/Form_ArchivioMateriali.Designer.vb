@@ -31,7 +31,6 @@ Partial Class Form_ArchivioMateriali
         B_Aggiungi = New Button()
         B_Elimina = New Button()
         B_Curva = New Button()
-        B_ImportaCurva = New Button()
         B_Ok = New Button()
         B_Annulla = New Button()
         TabControl1.SuspendLayout()
@@ -123,16 +122,6 @@ Partial Class Form_ArchivioMateriali
         B_Curva.Text = "Proprietà dinamiche"
         B_Curva.UseVisualStyleBackColor = True
         ' 
-        ' B_ImportaCurva
-        ' 
-        B_ImportaCurva.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
-        B_ImportaCurva.Location = New Point(392, 420)
-        B_ImportaCurva.Name = "B_ImportaCurva"
-        B_ImportaCurva.Size = New Size(150, 23)
-        B_ImportaCurva.TabIndex = 4
-        B_ImportaCurva.Text = "Importa curva"
-        B_ImportaCurva.UseVisualStyleBackColor = True
-        ' 
         ' B_Ok
         ' 
         B_Ok.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
@@ -165,7 +154,6 @@ Partial Class Form_ArchivioMateriali
         Controls.Add(B_Aggiungi)
         Controls.Add(B_Elimina)
         Controls.Add(B_Curva)
-        Controls.Add(B_ImportaCurva)
         Controls.Add(B_Ok)
         Controls.Add(B_Annulla)
         MinimizeBox = False
@@ -191,7 +179,6 @@ Partial Class Form_ArchivioMateriali
     Friend WithEvents B_Aggiungi As Button
     Friend WithEvents B_Elimina As Button
     Friend WithEvents B_Curva As Button
-    Friend WithEvents B_ImportaCurva As Button
     Friend WithEvents B_Ok As Button
     Friend WithEvents B_Annulla As Button
 End Class

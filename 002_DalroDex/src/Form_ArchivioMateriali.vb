@@ -142,7 +142,6 @@ Public Class Form_ArchivioMateriali
 
     Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
         B_Curva.Enabled = GrigliaCorrente() Is fgMateriali
-        B_ImportaCurva.Enabled = B_Curva.Enabled
     End Sub
 
 #End Region
@@ -206,35 +205,7 @@ Public Class Form_ArchivioMateriali
         End Using
     End Sub
 
-    ''' <summary>
-    ''' Copies a curve file (name line, a line that is skipped, then strain, G/Gmax and damping rows)
-    ''' into the user's decay-curve folder under the name of the default curves, and reloads the
-    ''' folder keeping the curves already loaded.
-    ''' </summary>
-    Private Sub B_ImportaCurva_Click(sender As Object, e As EventArgs) Handles B_ImportaCurva.Click
-        Using od As New OpenFileDialog
-            If od.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
-            Dim prima As Integer = gestoreCurveDecadimento.Curve.Count
-            File.Copy(od.FileName, Path.Combine(GestoreDatabaseCurve.GetDecayCurvesFolder(), Path.GetFileNameWithoutExtension(od.FileName) & sf(22815)), True)
-            gestoreCurveDecadimento.CaricaDatabase(True)
-            If gestoreCurveDecadimento.Curve.Count = prima Then
-                MessageBox.Show(Lr("CurvaNonValida", "Il file non contiene una curva di decadimento nuova e valida."), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            End If
-        End Using
-        AggiornaMappaCurve()
-        RiempiGriglia(fgMateriali)
-    End Sub
-
     Private Sub B_Ok_Click(sender As Object, e As EventArgs) Handles B_Ok.Click
-        ' A curve that is no longer loaded would make the project unreadable (MdiForm1.6.vb checks it).
-        For i As Integer = 0 To mats.Count - 1
-            If gestoreCurveDecadimento.GetCurveFromName(mats(i).DynamicProperties) Is Nothing Then
-                MessageBox.Show(Lr("CurvaMancante", "Scegliere una curva di decadimento per il materiale") & " " & (i + 1), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
-                TabControl1.SelectedTab = TP_Terreni
-                fgMateriali.Select(i + 1, COL_CURVA)
-                Exit Sub
-            End If
-        Next
         materiali.Clear()
         materiali.AddRange(mats)
         materialiBeam.Clear()
