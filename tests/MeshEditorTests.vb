@@ -20,29 +20,60 @@ Public Class MeshEditorTests
         Return Math.Abs(CDbl(b.X - a.X) * (c.Y - a.Y) - CDbl(c.X - a.X) * (b.Y - a.Y)) / 2
     End Function
 
+    ''' <summary>Types the block's six points and two regions into the editor's grids.</summary>
+    Private Shared Sub Blocco(f As Form)
+        Dim pt As C1FlexGrid = Membro(f, "Fg_Points"), rg As C1FlexGrid = Membro(f, "Fg_Regions")
+        Dim x = {0, 10, 10, 0, 10, 0}, y = {0, 0, 5, 5, 8, 8}
+        For i = 0 To 5
+            Scrivi(pt, i + 1, 1, x(i))
+            Scrivi(pt, i + 1, 2, y(i))
+        Next
+        Scrivi(rg, 1, 3, "1 2 3 4")
+        Scrivi(rg, 2, 1, 1)
+        Scrivi(rg, 2, 3, "4-3-5-6")
+    End Sub
+
+    ''' <summary>Presses a button of f after the tick: Mono has no nested ticks.</summary>
+    Private Shared Sub Premi(f As Form, nome As String)
+        f.BeginInvoke(New MethodInvoker(Sub() Membro(f, nome).PerformClick()))
+    End Sub
+
+    ''' <summary>
+    ''' The mesh job from the ribbon: a timer hands each window to passo; one it does not take (False), and any after
+    ''' that but Form_Loading, is closed and counted. Returns the count.
+    ''' </summary>
+    Private Shared Function Genera(mdi As MdiForm1, passo As Func(Of Form, Boolean)) As Integer
+        Dim altre As Integer
+        Using t = TimerDialoghi(Sub(f)
+                                    If altre = 0 AndAlso passo(f) OrElse TypeOf f Is Form_Loading Then Return
+                                    altre += 1 : f.Close()
+                                End Sub, True)
+            Chiama(mdi, "GenerazioneMesh")
+        End Using
+        Return altre
+    End Function
+
+    ''' <summary>
+    ''' The block typed, then lavoro on the editor, and Genera two ticks later, once the editor's updater thread has shown
+    ''' the changes (FormClosing waits for it); caricamento runs on Form_Loading.
+    ''' </summary>
+    Private Shared Function GeneraBlocco(mdi As MdiForm1, Optional lavoro As Action(Of Form) = Nothing, Optional caricamento As Action = Nothing) As Integer
+        Dim tick As Integer
+        Chiama(mdi, "NuovoProgetto", True, False)
+        Return Genera(mdi, Function(f)
+                               If TypeOf f Is Form_Loading Then caricamento?.Invoke()
+                               If Not TypeOf f Is Form_GenerazioneMesh Then Return False
+                               tick += 1
+                               If tick = 1 Then Blocco(f) : lavoro?.Invoke(f)
+                               If tick = 3 Then Premi(f, "B_Genera")
+                               Return True
+                           End Function)
+    End Function
+
     <Fact>
     Public Sub DalleRegioniDigitateAllaMeshRaffinata()
-        Dim altre As Integer, scritto As Boolean
-        Dim x = {0, 10, 10, 0, 10, 0}, y = {0, 0, 5, 5, 8, 8}
-        Using mdi As New MdiForm1, t = TimerDialoghi(Sub(f)
-                                                        If TypeOf f Is Form_GenerazioneMesh AndAlso Not scritto Then
-                                                            scritto = True
-                                                            Dim pt As C1FlexGrid = Membro(f, "Fg_Points"), rg As C1FlexGrid = Membro(f, "Fg_Regions")
-                                                            For i = 0 To 5
-                                                                Scrivi(pt, i + 1, 1, x(i))
-                                                                Scrivi(pt, i + 1, 2, y(i))
-                                                            Next
-                                                            Scrivi(rg, 1, 3, "1 2 3 4")
-                                                            Scrivi(rg, 2, 1, 1)
-                                                            Scrivi(rg, 2, 3, "4-3-5-6")
-                                                            f.BeginInvoke(New MethodInvoker(AddressOf DirectCast(Membro(f, "B_Genera"), Button).PerformClick)) ' after the tick: Mono has no nested ticks
-                                                        ElseIf Not TypeOf f Is Form_Loading AndAlso Not (TypeOf f Is Form_GenerazioneMesh AndAlso altre = 0) Then
-                                                            altre += 1 : f.Close()
-                                                        End If
-                                                    End Sub, True)
-            Chiama(mdi, "NuovoProgetto", True, False)
-            Chiama(mdi, "GenerazioneMesh")
-            Assert.Equal(0, altre)
+        Using mdi As New MdiForm1
+            Assert.Equal(0, GeneraBlocco(mdi))
             Assert.Equal({3, 2, 4, 5}, mesh.Regioni(1).IDPoints)
             Dim n3 = elementiPiani.Count
             Assert.True(nodi.Count > 6 AndAlso n3 > 20)
@@ -60,7 +91,73 @@ Public Class MeshEditorTests
             Assert.True(nodi.Count > nn AndAlso elementiPiani.All(Function(e) e.IdNodes.Count = 6))
             Chiama(mdi, "EliminaElementiSelezionati", New List(Of Integer) From {0, 1})
             Assert.Equal(n - 2, elementiPiani.Count)
-            Assert.Equal(0, altre)
+        End Using
+    End Sub
+
+    ''' <summary>A cut from the upper region's bottom side (x 4) to its top side keeps its last vertex: full area.</summary>
+    <Fact>
+    Public Sub DividiPoligonoTieneTuttiIVertici()
+        Using mdi As New MdiForm1
+            Assert.Equal(0, GeneraBlocco(mdi, Sub(f)
+                                                  Membro(f, "RB_ZoomAll").PerformClick()
+                                                  Membro(f, "RTB_DividiPoligono").PerformClick()
+                                                  Chiama(f, "Clic", New PointF(4, 5))
+                                                  Chiama(f, "Clic", New PointF(4, 8))
+                                              End Sub))
+            Assert.Equal({3, 6, 7, 5}, mesh.Regioni(0).IDPoints)
+            Assert.Equal(80, elementiPiani.Sum(Function(e) Area(e)), 3)
+        End Using
+    End Sub
+
+    ''' <summary>An edit that leaves the first empty row empty adds no point.</summary>
+    <Fact>
+    Public Sub RigaVuotaNonAggiungePunti()
+        Using mdi As New MdiForm1
+            Assert.Equal(0, GeneraBlocco(mdi, Sub(f) Scrivi(Membro(f, "Fg_Points"), 7, 1, Nothing)))
+            Assert.Equal(6, mesh.Punti.Count)
+        End Using
+    End Sub
+
+    ''' <summary>The retaining wall in blocks, with the template's own fields, meshes.</summary>
+    <Fact>
+    Public Sub MuroABlocchiDelModelloSiGenera()
+        Dim passo As Integer
+        Using mdi As New MdiForm1
+            Chiama(mdi, "NuovoProgetto", True, False)
+            Assert.Equal(0, Genera(mdi, Function(f)
+                                            If f.Name = "Form_Template" AndAlso passo = 1 Then
+                                                passo = 2
+                                                DirectCast(Membro(f, "CB_Tipologia"), ComboBox).SelectedIndex = 4
+                                                Membro(f, "CmdOk").PerformClick()
+                                            ElseIf TypeOf f Is Form_GenerazioneMesh AndAlso (passo = 0 OrElse passo = 2) Then
+                                                Premi(f, If(passo = 0, "RB_Template", "B_Genera"))
+                                                passo += 1
+                                            End If
+                                            Return TypeOf f Is Form_GenerazioneMesh OrElse f.Name = "Form_Template"
+                                        End Function))
+            Assert.Equal(7, mesh.Regioni.Count)
+            Assert.True(elementiPiani.Count > 0)
+        End Using
+    End Sub
+
+    ''' <summary>A paint of the editor's canvas while the mesh is generated, after the editor held a reference image.</summary>
+    <Fact>
+    Public Sub ImmagineChiusaNonSiRidisegna()
+        Dim canvas As Control = Nothing, dipinto As Boolean, errore As Exception = Nothing, png As New IO.MemoryStream
+        Using b As New Bitmap(4, 4) : b.Save(png, Imaging.ImageFormat.Png) : End Using
+        Dim dipingi = Sub() canvas.DrawToBitmap(New Bitmap(20, 20), New Rectangle(0, 0, 20, 20))
+        Using mdi As New MdiForm1
+            Assert.Equal(0, GeneraBlocco(mdi, Sub(f)
+                                                  DirectCast(f, Form_GenerazioneMesh).ImgRiferimento = New ImmagineRaster(PointF.Empty, 1, png.ToArray)
+                                                  canvas = Membro(f, "Canvas1")
+                                                  dipingi()
+                                              End Sub, Sub()
+                                                           If dipinto Then Return
+                                                           dipinto = True
+                                                           Try : dipingi() : Catch ex As Exception : errore = ex : End Try
+                                                       End Sub))
+            Assert.True(dipinto)
+            Assert.Null(errore)
         End Using
     End Sub
 End Class

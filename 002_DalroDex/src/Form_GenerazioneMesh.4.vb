@@ -366,7 +366,7 @@ Partial Public Class Form_GenerazioneMesh
                             lista1.Add(Punti.Count - 2)
                             lista1.Add(Punti.Count - 1)
 
-                            If VP4 <> r.IDPoints(0) Then
+                            If VP4 <> 0 Then
                                 For i As Integer = VP4 To r.IDPoints.Count - 1
                                     lista1.Add(r.IDPoints(i))
                                 Next

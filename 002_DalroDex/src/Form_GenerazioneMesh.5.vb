@@ -135,10 +135,14 @@ Partial Public Class Form_GenerazioneMesh
         DataToGrid()
     End Sub
 
-    ''' <summary>An edit in a point row changes that point; one in an empty row below adds a point.</summary>
+    ''' <summary>An edit in a point row changes that point; one that leaves a value in an empty row below adds a point.</summary>
     Private Sub Fg_Points_AfterEdit(sender As Object, e As RowColEventArgs) Handles Fg_Points.AfterEdit
         Dim p As New PointF(CSng(ValR(Fg_Points(e.Row, 1))), CSng(ValR(Fg_Points(e.Row, 2))))
-        If e.Row - 1 < Punti.Count Then Punti(e.Row - 1) = p Else Punti.Add(p)
+        If e.Row - 1 < Punti.Count Then
+            Punti(e.Row - 1) = p
+        ElseIf Convert.ToString(Fg_Points(e.Row, 1)) <> "" OrElse Convert.ToString(Fg_Points(e.Row, 2)) <> "" Then
+            Punti.Add(p)
+        End If
         DataToGrid()
         Redraw(False)
     End Sub
@@ -537,6 +541,8 @@ Partial Public Class Form_GenerazioneMesh
     Private Sub Form_GenerazioneMesh_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Updater_GenerazioneMesh.StopThread()
         If immagineRaster IsNot Nothing Then immagineRaster.Dispose()
+        immagineRaster = Nothing
+        datiImmagineRaster = Nothing
     End Sub
 
 #End Region

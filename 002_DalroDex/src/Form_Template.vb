@@ -644,10 +644,10 @@ Partial Friend Class Form_Template
                     For i As Integer = 0 To N - 1
                         AggiungiConControlli(Punti, S1 + i * Sb1, (H2 * i))
                         AggiungiConControlli(Punti, S1 + i * Sb1 + Sb2, (H2 * i))
-                        AggiungiConControlli(Punti, S1 + i * Sb1 + Sb2, (H2 * i) + 1.0F)
-                        AggiungiConControlli(Punti, S1 + i * Sb1, (H2 * i) + 1.0F)
+                        AggiungiConControlli(Punti, S1 + i * Sb1 + Sb2, H2 * (i + 1))
+                        AggiungiConControlli(Punti, S1 + i * Sb1, H2 * (i + 1))
                         AggiungiConControlli(Punti, S2, (H2 * i))
-                        AggiungiConControlli(Punti, S2, (H2 * i) + 1.0F)
+                        AggiungiConControlli(Punti, S2, H2 * (i + 1))
                     Next
 
                 End With
@@ -726,7 +726,7 @@ Partial Friend Class Form_Template
     ''' neighbouring blocks is therefore stored once, and its index serves every region that touches
     ''' it.
     ''' </summary>
-    Private Sub AggiungiConControlli(punti As List(Of PointF), x As Single, y As Integer)
+    Private Sub AggiungiConControlli(punti As List(Of PointF), x As Single, y As Single)
         For Each p In punti
             If p.X = x AndAlso p.Y = y Then Exit Sub
         Next
