@@ -98,6 +98,24 @@ Public Class ResultsTests
         End Using
     End Sub
 
+    ''' <summary>The results tab closed by its X leaves the drawing tab alone (the one tab the analyses want), and opens again.</summary>
+    <Fact>
+    Public Sub ChiudiRisultati()
+        Using mdi As New MdiForm1, t = TimerDialoghi(Sub(f) f.Close())
+            Avvia(mdi)
+            AnalisiLineare(mdi)
+            Dim schede As TabControl = Membro(mdi, "ClosableTabControl1")
+            ApriPlot(mdi, DisegnoRisultati.EPLOTRESULT_TYPE.ID_PLOTRESULT_DISPy)
+            Dim x As Rectangle = Chiama(schede, "ItemToCloseBounds", schede.GetTabRect(1))
+            Chiama(schede, "Me_MouseDown", schede, New MouseEventArgs(MouseButtons.Left, 1, x.X + 2, x.Y + 2, 0))
+            Assert.Equal(1, schede.TabCount)
+            Using f = ApriPlot(mdi, DisegnoRisultati.EPLOTRESULT_TYPE.ID_PLOTRESULT_DISPy)
+                Assert.Same(f, schede.SelectedTab.Controls(0))
+            End Using
+            mdi.Close()
+        End Using
+    End Sub
+
     ''' <summary>The displacement table of the numeric results against the solver's table (cm).</summary>
     <Fact>
     Public Sub RisultatiNumerici()

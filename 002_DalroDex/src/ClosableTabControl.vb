@@ -53,6 +53,7 @@ Public Class ClosableTabControl
         AddHandler f.TextChanged, AddressOf FormVisibilityChanged
         AddHandler f.VisibleChanged, AddressOf FormVisibilityChanged
         AddHandler f.Shown, AddressOf FormVisibilityChanged ' Mono raises no VisibleChanged for a form that is not top-level
+        AddHandler f.Disposed, AddressOf FormVisibilityChanged ' nor on closing it: Close disposes it
         f.TopLevel = False
         f.ControlBox = False
         f.Dock = DockStyle.Fill
@@ -94,7 +95,7 @@ Public Class ClosableTabControl
     ''' </summary>
     Private Sub FormVisibilityChanged(sender As Object, e As EventArgs)
         Dim form As Form = DirectCast(sender, Form)
-        If Not form.Visible Then
+        If Not form.Visible OrElse form.IsDisposed Then
             Dim p As TabPage = Nothing
             For Each p In TabPages
                 If p.Tag = form.Tag Then Exit For
