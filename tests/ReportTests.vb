@@ -7,9 +7,8 @@ Imports W = DocumentFormat.OpenXml.Wordprocessing
 
 ''' <summary>
 ''' The Word report of a 1 x 2 m block of 1 x 2 cells (two triangles each) in Module_Dati, base fixed, sides on rollers,
-''' a load on the top and one accelerogram loaded (the plot chapter draws its plots once per accelerogram), solved by the
-''' program's own path (Module_Calcolo.CreaSolver, Calcola, GeneraRisultati, RisultatiEstesi), written by
-''' ReportXMLGenerator.GeneraRelazione with the drawing tab open and read back.
+''' a load on the top and no accelerogram (a DalroDex project), solved by the program's own path (Module_Calcolo.CreaSolver,
+''' Calcola, GeneraRisultati, RisultatiEstesi), written by ReportXMLGenerator.GeneraRelazione with the drawing tab open and read back.
 ''' </summary>
 <Collection("UI")>
 Public Class ReportTests
@@ -19,7 +18,6 @@ Public Class ReportTests
         Using mdi As New MdiForm1
             Modello(mdi, 1, 2)
             datiGenerali.Progettista = "Ing. Rossi"
-            accelerogrammi.Add(New Accelerogramma("acc", New Single() {0, 0.01, 0.02}, New Single() {0, 0.2, -0.1}, 0.01))
             Analizza(0)
 
             ' Asked for: cover, theory (no file here: left out), the nodes table of the input data, the settings, the
@@ -56,6 +54,9 @@ Public Class ReportTests
             Assert.Equal(elementiPiani.Count + 2, tensioni.Length)
             Assert.Equal(CDbl(sg(2, 1)), Double.Parse(tensioni(2)(1), Globalization.CultureInfo.InvariantCulture), 2)
             Assert.Equal(CDbl(sg(2, 2)), Double.Parse(tensioni(2)(2), Globalization.CultureInfo.InvariantCulture), 2)
+            ' The plot chapter holds the plots of the one analysis.
+            Dim capitolo = corpo.Elements.SkipWhile(Function(e) e.InnerText <> "Plot risultati" OrElse TryCast(e, W.Paragraph)?.ParagraphProperties?.ParagraphStyleId Is Nothing).TakeWhile(Function(e) e.InnerText <> "Risultati numerici")
+            Assert.NotEmpty(capitolo.SelectMany(Function(e) e.Descendants(Of W.Drawing)))
             ' Mesh, triangulation, stage and result plots, each placed once.
             Assert.True(doc.MainDocumentPart.ImageParts.Count > 4)
             Assert.Equal(doc.MainDocumentPart.ImageParts.Count, corpo.Descendants(Of W.Drawing).Count)

@@ -719,14 +719,16 @@ Public Class ReportXMLGenerator
             wg.AggiungiTesto(Lr(1627, "Di seguito sono riportati i risultati grafici di tutte le analisi."), True)
             wg.AggiungiTesto("", True)
 
-            For sisma = 0 To Module_Dati.accelerogrammi.Count - 1
+            ' Without accelerograms the loop runs once, at -1: setSisma then selects the no-earthquake
+            ' entry, as the results tab shows a non-seismic analysis, and the titles read 0.
+            For sisma = Math.Min(0, Module_Dati.accelerogrammi.Count - 1) To Module_Dati.accelerogrammi.Count - 1
 
                 ' Each accelerogram starts a fresh page count; its page break comes at the end of
                 ' this loop.
                 disegniPlottati = -1
 
                 wg.AggiungiSegnalibro(3)
-                wg.AggiungiTesto(Lr(10050, "Analisi") & " " & Module_Dati.accelerogrammi(sisma).Nome, sf(54237), 13, False, True, wg.coloreSezione, JustificationValues.Left, True)
+                If sisma >= 0 Then wg.AggiungiTesto(Lr(10050, "Analisi") & " " & Module_Dati.accelerogrammi(sisma).Nome, sf(54237), 13, False, True, wg.coloreSezione, JustificationValues.Left, True)
                 ' Selecting the accelerogram before walking the tree makes every image in this
                 ' pass belong to it. Titles show it one-based, so index 0 appears as 1.
                 fRisultati.setSisma(sisma) ' selezione acceleorgramma
