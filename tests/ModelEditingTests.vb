@@ -195,6 +195,10 @@ Public Class ModelEditingTests
         Assert.Equal(4, carichiDistribuiti.Count)
         Dim q = carichiDistribuiti.Single(Function(c) nodi(c.NodeA).X + nodi(c.NodeB).X = 3)
         Assert.Equal(-35.0, q.qA + q.qB, 3)
+        ' The drawing options confirmed unchanged keep the arrows' factor of the distributed loads.
+        Dim fattore = opzioniDisegno.FattoreCarichiDistribuiti
+        Comando("TAG_OpzioniDisegno", conferma)
+        Assert.Equal(fattore, opzioniDisegno.FattoreCarichiDistribuiti)
 
         Comando("TAG_AggiungiFalda")
         Clic(True, {0, 1.5, 2.5, 1.3, 4, 1.2}, conferma)

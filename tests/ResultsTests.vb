@@ -116,7 +116,10 @@ Public Class ResultsTests
         End Using
     End Sub
 
-    ''' <summary>The displacement table of the numeric results against the solver's table (cm).</summary>
+    ''' <summary>
+    ''' The displacement table of the numeric results against the solver's table (cm), strains as shown, and the tree without
+    ''' the empty nonlinear report.
+    ''' </summary>
     <Fact>
     Public Sub RisultatiNumerici()
         Using mdi As New MdiForm1
@@ -127,6 +130,12 @@ Public Class ResultsTests
                 Dim g = Chiama(f, "GetTabella", Form_RisultatiNumerici.Views.SpostamentiElementiPiani)
                 Dim ultimo = r.NrNoduri + 1
                 Assert.Equal(r.Frm_Displacements_VSFlexGrid1(ultimo, 2), CDbl(g(g.Rows.Count - 1, 2)), 6)
+                ' Strains of order 1E-3 are shown as values, not as 0.00.
+                g = Chiama(f, "GetTabella", Form_RisultatiNumerici.Views.DeformazioneAiPuntiDiGauss)
+                Assert.InRange(CDbl(g.GetDataDisplay(2, 2)) / CDbl(r.Frm_Strains_VSFlexGrid1(2, 2)), 0.99, 1.01)
+                ' The nonlinear report of a linear run holds only empty cells: no leaf.
+                Dim viste = CType(Membro(f, "TreeView1"), TreeView).Nodes.Cast(Of TreeNode).SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)).Select(Function(n) CType(n.Tag, Form_RisultatiNumerici.Views))
+                Assert.DoesNotContain(Form_RisultatiNumerici.Views.RelazioneAnalisiNonLineare, viste)
             End Using
         End Using
     End Sub

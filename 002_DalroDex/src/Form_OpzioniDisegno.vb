@@ -47,7 +47,7 @@ Public Class Form_OpzioniDisegno
             TB_DiametroCerchi.Text = .DimensionePunti.ToString("n2")
             TB_LungFrecce.Text = .LunghezzaFrecce.ToString("n2")
             TB_GrandFrecce.Text = .GrandezzaFrecce.ToString("n2")
-            TB_FattoreCarichiDistribuiti.Text = .FattoreCarichiDistribuiti.ToString("n2")
+            TB_FattoreCarichiDistribuiti.Text = .FattoreCarichiDistribuiti.ToString("g")
             CB_EvidenziaRegioni.Checked = .OD_Regioni
 
             Color_NodiFissi.BackColor = .ColoreNodiFissi

@@ -80,7 +80,8 @@ Public Class Form_RisultatiNumerici
     End Sub
 
     ''' <summary>
-    ''' Whether the array(s) the view reads in AfterSelect exist. As in the plot tree of Form_Risultati, views without
+    ''' Whether the array(s) the view reads in AfterSelect exist (the nonlinear report's also holds a cell that is not empty,
+    ''' which a linear or seismic run's does not). As in the plot tree of Form_Risultati, views without
     ''' results get no leaf, so the report's tables are never the 1x1 notice.
     ''' </summary>
     Private Function HaDati(v As Views) As Boolean
@@ -102,7 +103,7 @@ Public Class Form_RisultatiNumerici
             Case Views.TimeHistorySpostamenti : Return risultati.frm_TimeHistoryNodes_Grids_ind0 IsNot Nothing AndAlso risultati.frm_TimeHistoryNodes_Grids_ind0.Count > 0
             Case Views.DeformazioneAiPuntiDiGauss : Return risultati.Frm_Strains_VSFlexGrid1 IsNot Nothing
             Case Views.DeformazioniMedieAiNodi : Return risultati.Frm_Strains_VSFlexGrid2 IsNot Nothing
-            Case Views.RelazioneAnalisiNonLineare, Views.Grafico : Return risultati.Frm_NonlinearRepot_VSFlexGrid1 IsNot Nothing
+            Case Views.RelazioneAnalisiNonLineare, Views.Grafico : Return risultati.Frm_NonlinearRepot_VSFlexGrid1 IsNot Nothing AndAlso risultati.Frm_NonlinearRepot_VSFlexGrid1.Cast(Of Object).Any(Function(c) CStr(c) <> "")
         End Select
         Return False
     End Function
@@ -822,7 +823,7 @@ Public Class Form_RisultatiNumerici
                     fg(0, 0) = Lr(1136, "Elemento")
                     fg(1, 0) = Lr(1136, "Elemento")
                     For col As Integer = 1 To fg.Cols.Count - 1
-                        fg.Cols(col).Format = "N2"
+                        fg.Cols(col).Format = "E2"
                     Next
                     fg.Rows.Fixed = 2
                     fg.Cols.Fixed = 1
@@ -881,7 +882,7 @@ Public Class Form_RisultatiNumerici
                     fg(0, 0) = Lr(1136, "Elemento")
                     fg(1, 0) = Lr(1136, "Elemento")
                     For col As Integer = 1 To fg.Cols.Count - 1
-                        fg.Cols(col).Format = "N2"
+                        fg.Cols(col).Format = "E2"
                     Next
                     fg.Rows.Fixed = 2
                     fg.Cols.Fixed = 1
