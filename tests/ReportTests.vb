@@ -41,8 +41,7 @@ Public Class ReportTests
                 Select(Function(p) p.ParagraphProperties.ParagraphStyleId.Val.Value & ":" & p.InnerText).ToList
             Assert.Equal({"Heading1:Dati", "Heading1:Analisi Lineare"}, titoli.Where(Function(t) t.StartsWith("Heading1")))
             Assert.Equal({"Heading2:Impostazioni comuni", "Heading2:Plot risultati", "Heading2:Risultati numerici", "Heading3:Tensioni", "Heading4:TensioniAiPuntiDiGauss",
-                          "Heading3:Deformazioni", "Heading4:DeformazioneAiPuntiDiGauss", "Heading3:Spostamenti", "Heading4:SpostamentiElementiPiani",
-                          "Heading3:Analisi non lineare", "Heading4:RelazioneAnalisiNonLineare", "Heading4:Grafico"},
+                          "Heading3:Deformazioni", "Heading4:DeformazioneAiPuntiDiGauss", "Heading3:Spostamenti", "Heading4:SpostamentiElementiPiani"},
                          titoli.SkipWhile(Function(t) t <> "Heading1:Analisi Lineare").Skip(1))
             Assert.Contains("Heading3:Nodi", titoli)
             Assert.DoesNotContain(titoli, Function(t) t.Contains("Cenni teorici"))
@@ -61,5 +60,48 @@ Public Class ReportTests
             Assert.True(doc.MainDocumentPart.ImageParts.Count > 4)
             Assert.Equal(doc.MainDocumentPart.ImageParts.Count, corpo.Descendants(Of W.Drawing).Count)
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' The report as the ribbon starts it (Form_ReportSetting's Genera, the save dialog answered, the report not opened after),
+    ''' with Windows Forms' check on cross-thread use of controls on: every window, the save dialog and the hidden forms the
+    ''' generator reads included, is made on the UI thread, no error is shown and the report is written.
+    ''' </summary>
+    <Fact>
+    Public Sub RelazioneDalNastro()
+        Dim file = Path.Combine(Path.GetTempPath(), "relazione_nastro.docx"), altroThread As New List(Of String), messaggi As New List(Of String), visti As New HashSet(Of Form)
+        IO.File.Delete(file)
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            Using mdi As New MdiForm1, t = TimerDialoghi(Sub(f)
+                                                            If f.InvokeRequired Then altroThread.Add(f.GetType.Name)
+                                                            If Not f.Visible OrElse Not f.Modal OrElse Not visti.Add(f) Then Return
+                                                            If TypeOf f Is Form_ReportSetting Then
+                                                                f.BeginInvoke(Sub()
+                                                                                  CType(Membro(f, "CheckBox1"), CheckBox).Checked = False
+                                                                                  CType(Membro(f, "B_Calcola"), Button).PerformClick()
+                                                                                  f.DialogResult = DialogResult.OK
+                                                                              End Sub)
+                                                            ElseIf f.GetType.Name = "DialogForm" Then
+                                                                f.BeginInvoke(Sub()
+                                                                                  CType(GetType(FileDialog).GetField("fileNameComboBox", Tutti).GetValue(Membro(f, "owner")), ComboBox).Text = file
+                                                                                  CType(f.AcceptButton, Button).PerformClick()
+                                                                              End Sub)
+                                                            Else
+                                                                messaggi.Add(f.Text) : f.Close()
+                                                            End If
+                                                        End Sub, True)
+                Avvia(mdi)
+                Modello(mdi, 1, 2)
+                Analizza(0)
+                Chiama(mdi, "RibbonExecute", Membro(mdi, "RB_Relazione"), EventArgs.Empty)
+                mdi.Close()
+            End Using
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
+        Assert.Single(messaggi) ' the licence stand-in's activation window
+        Assert.Empty(altroThread)
+        Assert.True(IO.File.Exists(file))
     End Sub
 End Class

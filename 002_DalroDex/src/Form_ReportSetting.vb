@@ -194,9 +194,10 @@ Public Class Form_ReportSetting
         Dim sbraIt As String = Nothing
         Dim sbraEN As ReportXMLGenerator
         Dim Errore As Exception
-        ' The save dialog and the report generation both run on this thread. Any exception is kept
-        ' in Errore and reported on the UI thread once the loop ends.
-        threadGenerazione = New Threading.Thread(Sub()
+        ' The save dialog and the report generation both run on the UI thread, invoked from this one:
+        ' Mono's Windows Forms is not safe for controls made or used elsewhere. Any exception is kept
+        ' in Errore and reported once the loop ends.
+        threadGenerazione = New Threading.Thread(Sub() Invoke(Sub()
                                                      Try
                                                          Using sfd As New SaveFileDialog
                                                              sfd.Filter = Lr(1530) & "|*.docx"
@@ -222,10 +223,9 @@ Public Class Form_ReportSetting
                                                      Catch ex As Exception
                                                          Errore = ex
                                                      End Try
-                                                 End Sub)
+                                                 End Sub))
         threadGenerazione.IsBackground = True
-        ' The worker shows a SaveFileDialog, which needs an STA thread. IsBackground lets the
-        ' process exit even if generation is still running.
+        ' IsBackground lets the process exit even if generation is still running.
         threadGenerazione.SetApartmentState(ApartmentState.STA)
         threadGenerazione.Start()
 
