@@ -182,6 +182,24 @@ Public Class ModelEditingTests
         End Using
     End Sub
 
+    ''' <summary>Imposed accelerations and damping boundaries on the base nodes, the left one deleted: the rest share the base.</summary>
+    <Fact>
+    Public Sub EliminazioneAccelerazioniEContorniSmorzanti()
+        Using Modello()
+        accelerazioniAssegnate.AddRange(Enumerable.Range(0, 5).Select(Function(i) New AccelerazioneAssegnata(i, AccelerazioneAssegnata.TipiAccelerazione.Load, AccelerazioneAssegnata.TipiAccelerazione.Free, 0, 0)))
+        contorniSmorzanti.AddRange(Enumerable.Range(0, 5).Select(Function(i) New ContornoSmorzante(i, ContornoSmorzante.TipiContorno.Load, ContornoSmorzante.TipiContorno.Load, ContornoSmorzante.Normali.Verticale, 0, 0)))
+        For Each radio In {"Radio_AccelAssegnate", "Radio_ContorniSmorzanti"}
+            Comando("TAG_SelezionaPolilinea", Sub(f)
+                                                  Ctl(f, radio).Checked = True
+                                                  Ok(f)
+                                              End Sub)
+            Clic(True, {-0.5, -0.5, 0.5, -0.5, 0.5, 0.5, -0.5, 0.5})
+            Comando("TAG_EliminaSelezione")
+        Next
+        Assert.Equal({3.0F, 3.0F}, {accelerazioniAssegnate.Sum(Function(a) a.TributaryLength), contorniSmorzanti.Sum(Function(c) c.TributaryLength)})
+        End Using
+    End Sub
+
     <Fact>
     Public Sub StrumentiSulDisegno()
         Using Modello()

@@ -157,14 +157,14 @@ Public Module Module_Dati
     End Sub
     ''' <summary>
     ''' The parameter is untyped and Option Strict is Off, so the call is late-bound. Each item must
-    ''' expose nodoID and larghezzaTributariaContorno and allow access by index. A mismatch fails at
-    ''' run time, not at compile time. Every nodoID must be a valid index into nodi.
+    ''' expose NodeId and TributaryLength and allow access by index. A mismatch fails at
+    ''' run time, not at compile time. Every NodeId must be a valid index into nodi.
     ''' </summary>
     Private Sub RicalcolaTributaryLength(ByVal datiPartenza)
         Dim x, xp, d, dp As Single
         Dim listaId As New List(Of Integer)
         For Each rw In datiPartenza
-            listaId.Add(rw.nodoID)
+            listaId.Add(rw.NodeId)
         Next
         ' Each node gets half the distance to its nearest neighbour on one side plus half the
         ' distance to its nearest on the other. For nodes at X = 0, 2, 6 with Y = 0 the results
@@ -195,7 +195,7 @@ Public Module Module_Dati
             If dp = Single.MaxValue Then dp = 0
             If x = Single.MaxValue Then x = 0
             ' The index i matches datiPartenza because listaId was filled in enumeration order.
-            datiPartenza(i).larghezzaTributariaContorno = x / 2 + dp / 2
+            datiPartenza(i).TributaryLength = x / 2 + dp / 2
         Next
     End Sub
 End Module
