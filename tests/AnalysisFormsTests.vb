@@ -185,6 +185,8 @@ Public Class AnalysisFormsTests
             Assert.Equal(2, fasi.Count)
             Assert.Single(nodiMonitorizzati)
             Assert.All(accelerazioniAssegnate, Sub(a) Assert.Equal(0F, nodi(a.NodeId).Y))
+            Assert.Equal(20, accelerazioniAssegnate.Sum(Function(a) a.TributaryLength), 3) ' the base's length, shared by its nodes
+            Assert.All(contorniSmorzanti, Sub(c) Assert.True(c.TributaryLength > 0))
             accelerazioniAssegnate(0).FaseInizio = 0
 
             Dim controlli As New List(Of String)

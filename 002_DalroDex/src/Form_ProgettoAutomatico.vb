@@ -332,6 +332,7 @@ Public Class Form_ProgettoAutomatico
         For Each puntoPer1Little In punti1PerimetroLittle
             accelerazioniAssegnate.Add(New AccelerazioneAssegnata(puntoPer1Little, AccelerazioneAssegnata.TipiAccelerazione.Load, AccelerazioneAssegnata.TipiAccelerazione.Free, 1, 1))
         Next
+        RicalcolaTributaryLengthAccelerazioni()
         For Each puntoPer1Little In punti1PerimetroLittle
             spostamentiAssegnati.Add(New SpostamentoAssegnato(puntoPer1Little, True, 0, False, 0, 1, 1))
         Next
@@ -347,6 +348,7 @@ Public Class Form_ProgettoAutomatico
         For Each puntoPer0Little In punti2PerimetroLittle
             contorniSmorzanti.Add(New ContornoSmorzante(puntoPer0Little, ContornoSmorzante.TipiContorno.Load, ContornoSmorzante.TipiContorno.Load, ContornoSmorzante.Normali.Orizzontale, 1, 1))
         Next
+        RicalcolaTributaryLengthContorniSmorzanti()
         ' Gravity flags: every entry of set 0 is switched on and every entry of set 1 is switched
         ' off.
         For i = 0 To carichiGravitazionali(0).Count - 1
