@@ -62,6 +62,19 @@ Public Class AnalysisFormsTests
         End Using
     End Sub
 
+    ''' <summary>The linear analysis: a pressure of 100 on the top right edge settles the block as its nodal forces, 50 at each end, do.</summary>
+    <Fact>
+    Public Sub AnalisiLineareCaricoDistribuito()
+        Using mdi As New MdiForm1, f As New Form_AnalisiLineare
+            Modello(mdi)
+            carichiNodali.AddRange({New CaricoNodale(7, 0, -50, 0, 0), New CaricoNodale(8, 0, -50, 0, 0)})
+            Dim cedimento = Calcola(f).Frm_Displacements_VSFlexGrid1(10, 2)
+            carichiNodali.RemoveRange(1, 2)
+            carichiDistribuiti.Add(New CaricoDistribuito(7, 7, 100, 8, 100, 0, 0))
+            Assert.Equal(cedimento, Calcola(f, "Calcola").Frm_Displacements_VSFlexGrid1(10, 2), 6)
+        End Using
+    End Sub
+
     <Theory>
     <InlineData("Radio_FaseCostruzione", Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction)>
     <InlineData("Radio_AnalisiCapPortante", Solver.TipiAnalisi.NonlinearAnalysis_BearingCapacity)>

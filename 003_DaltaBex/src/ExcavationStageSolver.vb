@@ -332,12 +332,12 @@ Module ExcavationStageSolver
         Dim ElementAreaMB As Double
 
         ' Adds edge loads varying linearly from q1 at NODE1 to q2 at NODE2 to that edge's nodes.
-        ' Only loads active in CurrentStage count, and only on elements whose region is "solido"
-        ' in that stage.
+        ' Only loads active in CurrentStage count, and only on elements whose region equals string
+        ' 24066 of the table in that stage.
         For ElementCounter = 1 To LoadCount
             If ModelData.DistributedLoads(ElementCounter).StageStart <= CurrentStage And ModelData.DistributedLoads(ElementCounter).StageEnd >= CurrentStage Then
                 ActiveElement = ModelData.DistributedLoads(ElementCounter).Name
-                If ModelData.StagedTypes(CurrentStage).Region(ModelData.ElementTypes(ActiveElement).RegionType) = "solido" Then
+                If ModelData.StagedTypes(CurrentStage).Region(ModelData.ElementTypes(ActiveElement).RegionType) = StringTable.GetString(24066) Then
                     ElementFamilyType = SimulationState.[Variant]
                     Select Case ElementFamilyType
                         Case 1

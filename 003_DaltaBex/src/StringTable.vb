@@ -25,7 +25,7 @@ Public NotInheritable Class StringTable
         {24526, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / SimulationState.vb:367
         {23722, 61378}, ' gravity region on: Module_Calcolo.vb:539 / StiffnessAssembler.vb:513
         {23993, 34100}, ' region active: Module_Calcolo.vb:938 / FiniteElementKernels.vb:58
-        {24066, 34100}, ' region active: Module_Calcolo.vb:938 / ElementMath.2.vb:95
+        {24066, 34100}, ' region active: Module_Calcolo.vb:938 / ElementMath.2.vb:95, ExcavationStageSolver.vb:340
         {24094, 34100}, ' region active: Module_Calcolo.vb:938 / FiniteElementKernels.vb:1050
         {24125, 34100}, ' region active: Module_Calcolo.vb:938 / FiniteElementKernels.vb:922
         {22667, 61218}, ' failure criterion Mohr-Coulomb: Module_Calcolo.vb:398 / ElementMath.9.vb:217
