@@ -91,10 +91,10 @@ ErroreSegmenti:
         ' ============ FORZE INTERNE ===============
 
         For ij2 = 1 To UBound(G_StageConstruction)
-            ' The stage number is matched against the exact caption text "Stage n". If nothing
+            ' The stage number is matched against the caption text sf(22868) & n. If nothing
             ' matches, LoadCase_Stage stays 0, and only elements with Stage ≤ 0 pass the filters
             ' below.
-            If testoFase = "Stage " & ij2 Then LoadCase_Stage = ij2
+            If testoFase = sf(22868) & ij2 Then LoadCase_Stage = ij2
         Next ij2
 
         '   --------momento----------
@@ -847,7 +847,7 @@ ErroreSegmenti:
         End If
 
         On Error Resume Next
-        ' lung_oriz is one maximum |N| taken over active liners, nail segments, Element_2D_Anchor
+        ' lung_oriz is one maximum |N| taken over active liners, nail segments, sf(5186)
         ' anchors and geogrids together. All axial diagrams therefore share a single scale and can
         ' be compared directly. It is computed even when the axial plot is off.
         lung_oriz = 0
@@ -879,10 +879,10 @@ ErroreSegmenti:
 
         For jf = 1 To nBoltEl
 
-            ' Only elements whose ModelType is exactly Element_2D_Anchor contribute to the shared
+            ' Only elements whose ModelType is exactly sf(5186) contribute to the shared
             ' axial scale. Other bolt element types are ignored here and in the anchor blocks
             ' below.
-            If G_BoltElements(jf).Stage <= LoadCase_Stage And G_BoltElements(jf).ModelType = "Element_2D_Anchor" Then
+            If G_BoltElements(jf).Stage <= LoadCase_Stage And G_BoltElements(jf).ModelType = sf(5186) Then
                 On Error Resume Next
                 Qm = ValR(risultati.RisultatiCore.Frm_GaussSTresses_VSFlexGrid6(jf + 1, 1 + contatorel))
                 If lung_oriz < Math.Abs(Qm) Then lung_oriz = Math.Abs(Qm)
@@ -1251,7 +1251,7 @@ ErroreSegmenti:
             contatorel = 2 * LoadCase_Stage - 2
             On Error Resume Next
             For jf = 1 To nBoltEl
-                If G_BoltElements(jf).Stage <= LoadCase_Stage And G_BoltElements(jf).ModelType = "Element_2D_Anchor" Then
+                If G_BoltElements(jf).Stage <= LoadCase_Stage And G_BoltElements(jf).ModelType = sf(5186) Then
                     MI = 0
 
                     Qm = ValR(risultati.RisultatiCore.Frm_GaussSTresses_VSFlexGrid6(jf + 1, 1 + contatorel))
@@ -1293,10 +1293,10 @@ ErroreSegmenti:
             On Error Resume Next
             For jf = 1 To nBoltEl
                 If G_BoltElements(jf).Stage <= LoadCase_Stage Then
-                    If G_BoltElements(jf).ModelType = "Element_2D_Anchor" Then
+                    If G_BoltElements(jf).ModelType = sf(5186) Then
 
                         ' The grid row comes from it0, which counts only the stage-active
-                        ' Element_2D_Anchor elements reached so far. Row it0 + 1 therefore belongs
+                        ' sf(5186) elements reached so far. Row it0 + 1 therefore belongs
                         ' to the it0-th drawn anchor, not to index jf.
                         it0 = it0 + 1
                         MI = 0

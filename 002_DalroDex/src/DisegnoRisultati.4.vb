@@ -64,9 +64,9 @@ Partial Public Class DisegnoRisultati
 
         On Error Resume Next
         For intSTage = 1 To UBound(G_StageConstruction)
-            ' The stage is found only by an exact match of the caption text "Fase/Stage # n". Any
+            ' The stage is found only by an exact match of the caption text sf(22868) & n. Any
             ' other format of testoFase leaves Gp at 0 and ByTypeSL_K empty.
-            If testoFase1 = "Fase/Stage # " & intSTage Then
+            If testoFase1 = sf(22868) & intSTage Then
 
                 Gp = intSTage
                 intK = 0
@@ -497,7 +497,7 @@ Partial Public Class DisegnoRisultati
         On Error Resume Next
         For intSTage = 1 To UBound(G_StageConstruction)
 
-            If testoFase2 = "Fase/Stage # " & intSTage Then
+            If testoFase2 = sf(22868) & intSTage Then
 
                 intK = 0
                 For Li = 1 To NoRegions
@@ -614,7 +614,7 @@ Partial Public Class DisegnoRisultati
         On Error Resume Next
         ' If no stage caption matches, G_Stage stays 0.
         For intSTage = 1 To UBound(G_StageConstruction)
-            If testoFase2 = "Fase/Stage # " & intSTage Then
+            If testoFase2 = sf(22868) & intSTage Then
                 G_Stage = intSTage
                 Exit For
 

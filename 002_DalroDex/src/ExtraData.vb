@@ -17,7 +17,7 @@ Namespace Global.ExtraData
             {12845, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.5.vb:43
             {13656, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.6.vb:72
             {61104, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.7.vb:262
-            {5186, 38135}, ' anchored bolt: Module_Calcolo.vb:726 / DisegnoRisultati.3.vb:506
+            {5186, 38135}, ' anchored bolt: Module_Calcolo.vb:726 / DisegnoRisultati.3.vb:506, DisegnoRisultati.2.vb:885,1254,1296
             {7414, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.3.vb:118
             {3409, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.3.vb:615
             {5918, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.3.vb:301

@@ -276,7 +276,7 @@ Module StiffnessAssembler
             ' the fill loop and again when scattering, so the running count points to the same row
             ' of SimulationState.Matrix in all three passes. Changing one filter without the
             ' others mismatches rows.
-            If ModelData.BoltElementTypes(j).ModelType = "PL" And ModelData.BoltElementTypes(j).Stage <= CurrentStage Then
+            If ModelData.BoltElementTypes(j).ModelType = StringTable.a(22963) And ModelData.BoltElementTypes(j).Stage <= CurrentStage Then
                 NumPiastre += 1
             End If
         Next j
@@ -297,7 +297,7 @@ Module StiffnessAssembler
         NumPiastre = 0
         For j = 1 To UBound(ModelData.BoltElementTypes)
 
-            If ModelData.BoltElementTypes(j).ModelType = "PL" And ModelData.BoltElementTypes(j).Stage <= CurrentStage Then
+            If ModelData.BoltElementTypes(j).ModelType = StringTable.a(22963) And ModelData.BoltElementTypes(j).Stage <= CurrentStage Then
 
                 NumPiastre += 1
 
@@ -570,7 +570,7 @@ Module StiffnessAssembler
         If Not FlagReissnerMindlin Then
             NumPiastreAttive = 0
             For j = 1 To UBound(ModelData.BoltElementTypes)
-                If ModelData.BoltElementTypes(j).ModelType = "PL" And ModelData.BoltElementTypes(j).Stage <= CurrentStage Then
+                If ModelData.BoltElementTypes(j).ModelType = StringTable.a(22963) And ModelData.BoltElementTypes(j).Stage <= CurrentStage Then
                     NumPiastreAttive += 1
                     ' Every variant builds T with ElementGeometry.ComputeProperties. T is reused from
                     ' plate to plate.
