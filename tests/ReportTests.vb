@@ -84,7 +84,7 @@ Public Class ReportTests
                                                                               End Sub)
                                                             ElseIf f.GetType.Name = "DialogForm" Then
                                                                 f.BeginInvoke(Sub()
-                                                                                  CType(GetType(FileDialog).GetField("fileNameComboBox", Tutti).GetValue(Membro(f, "owner")), ComboBox).Text = file
+                                                                                  Chiama(Membro(f, "owner"), "SetFileAndDirectory", file) ' folder and name, whatever folder the dialog last showed
                                                                                   CType(f.AcceptButton, Button).PerformClick()
                                                                               End Sub)
                                                             Else
