@@ -2,7 +2,6 @@
 ' DalroDex.DalroDexUpdater and for the toast GeostruNotification, written from their callers in DalroDex
 ' (UpdaterFlow, Form_UpdateProgress, Module_Utility), not from the library. There is no update server: the
 ' licence stand-in finds no update, no version is newer, and there is nothing to download or hand over.
-Imports System.IO
 Imports System.Threading
 Imports System.Threading.Tasks
 Imports Geostru.Updater
@@ -36,7 +35,6 @@ Namespace DalroDex
 
     Public Class DalroDexUpdater
         Public ReadOnly Property CurrentVersion As String
-        Private Shared ReadOnly Staging As String = Path.Combine(Path.GetTempPath(), "DalroDexUpdate")
 
         Public Sub New(baseUrl As String, versione As String, installDir As String)
             CurrentVersion = ThreeSegmentOf(versione)
@@ -50,12 +48,8 @@ Namespace DalroDex
             Return AppDomain.CurrentDomain.BaseDirectory
         End Function
 
-        ''' <summary>Removes what an earlier update left in the staging folder.</summary>
+        ''' <summary>No update is ever staged, so no earlier one left anything to remove.</summary>
         Public Shared Sub CleanupPreviousBackups()
-            Try
-                If Directory.Exists(Staging) Then Directory.Delete(Staging, True)
-            Catch
-            End Try
         End Sub
 
         ''' <summary>"1.2.3.4" gives "1.2.3"; missing or non-numeric parts count as 0.</summary>
