@@ -109,6 +109,36 @@ Public Class MeshEditorTests
         End Using
     End Sub
 
+    ''' <summary>The cut from vertex a of the upper region to b on one of its edges: returns the pieces' areas.</summary>
+    Private Shared Function DividiDalVertice(a As PointF, b As PointF) As Double()
+        Using mdi As New MdiForm1
+            Assert.Equal(0, GeneraBlocco(mdi, Sub(f)
+                                                  Membro(f, "RB_ZoomAll").PerformClick()
+                                                  Membro(f, "RTB_DividiPoligono").PerformClick()
+                                                  Chiama(f, "Clic", a)
+                                                  Chiama(f, "Clic", b)
+                                              End Sub))
+            Assert.Equal(80, elementiPiani.Sum(Function(e) Area(e)), 3)
+            ' Each piece's area by the shoelace rule over its points.
+            Return mesh.Regioni.Skip(1).Select(Function(r)
+                                                   Dim p = r.IDPoints.Select(Function(k) mesh.Punti(k)).ToArray
+                                                   Return Math.Abs(p.Select(Function(q, i) CDbl(q.X) * p((i + 1) Mod p.Length).Y - CDbl(p((i + 1) Mod p.Length).X) * q.Y).Sum()) / 2
+                                               End Function).ToArray
+        End Using
+    End Function
+
+    ''' <summary>Vertex (10;5), whose point id is the top edge's position, to the top edge's middle.</summary>
+    <Fact>
+    Public Sub DividiDalVerticeConIdUgualeAllaPosizioneDelLato()
+        Assert.Equal({22.5, 7.5}, DividiDalVertice(New PointF(10, 5), New PointF(5, 8)))
+    End Sub
+
+    ''' <summary>Vertex (10;5) to the middle of the closing edge (0;8)-(0;5).</summary>
+    <Fact>
+    Public Sub DividiDalVerticeAlLatoDiChiusura()
+        Assert.Equal({7.5, 22.5}, DividiDalVertice(New PointF(10, 5), New PointF(0, 6.5F)))
+    End Sub
+
     ''' <summary>An edit that leaves the first empty row empty adds no point.</summary>
     <Fact>
     Public Sub RigaVuotaNonAggiungePunti()

@@ -472,26 +472,28 @@ Fine:
     ''' Punti.Count - 1.
     ''' </summary>
     Private Function DivisioneVerticeEPunto(indice1 As Integer, pprec2 As Integer, pseg2 As Integer, Proj2 As PointF, r As Regione, lista1 As List(Of Integer), lista2 As List(Of Integer)) As Boolean
-        If indice1 = pprec2 OrElse indice1 = pseg2 Then Return False
+        Dim k As Integer = Array.IndexOf(r.IDPoints, indice1)
+        If k = pprec2 OrElse k = pseg2 Then Return False
         Punti.Add(Proj2)
         ' Which piece wraps past position 0 depends on whether the vertex comes before or after
         ' the edge. With IDPoints {10,11,12,13,14}, vertex 11 and new point 20 on edge 3-4, lista1
         ' is {10,11,20,14} and lista2 {11,12,13,20}.
-        If Array.IndexOf(r.IDPoints, indice1) < pprec2 Then
-            Dim k As Integer = Array.IndexOf(r.IDPoints, indice1)
+        If k < pprec2 Then
             For i As Integer = 0 To k
                 lista1.Add(r.IDPoints(i))
             Next
             lista1.Add(Punti.Count - 1)
-            For i As Integer = pseg2 To r.IDPoints.Count - 1
-                lista1.Add(r.IDPoints(i))
-            Next
+            ' On the closing edge pseg2 is 0: nothing follows the new point.
+            If pseg2 <> 0 Then
+                For i As Integer = pseg2 To r.IDPoints.Count - 1
+                    lista1.Add(r.IDPoints(i))
+                Next
+            End If
             For i As Integer = k To pprec2
                 lista2.Add(r.IDPoints(i))
             Next
             lista2.Add(Punti.Count - 1)
         Else
-            Dim k As Integer = Array.IndexOf(r.IDPoints, indice1)
             For i As Integer = 0 To pprec2
                 lista1.Add(r.IDPoints(i))
             Next
