@@ -97,6 +97,53 @@ Public Class AnalysisFormsTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The staged analysis of the nonlinear window on a 10 x 10 block (Modello) whose upper half is region 1 and, with
+    ''' scavo, its part right of x 5 region 2; supports in every stage, each stage's region states and gravity flags as
+    ''' given, no load. Returns the displacements (rows node + 1, x and y in cm for each stage).
+    ''' </summary>
+    Private Function Costruzione(stati As StatoRegione()(), gravita As Boolean()(), scavo As Boolean) As Double(,)
+        Using mdi As New MdiForm1
+            Modello(mdi, 10, 10)
+            carichiNodali.Clear() : fasi.Clear() : carichiGravitazionali.Clear() : stagedAnalysis.Clear()
+            For k = 100 To 199
+                Dim e = elementiPiani(k)
+                elementiPiani(k) = New ElementoPiano(e.IdNodes(0), e.IdNodes(1), e.IdNodes(2), 0, If(scavo AndAlso k Mod 20 >= 10, 2, 1))
+            Next
+            mesh.Regioni.AddRange({mesh.Regioni(0), mesh.Regioni(0)})
+            For j = 0 To stati.Length - 1
+                fasi.Add(New Fase(stati(j))) : carichiGravitazionali.Add(gravita(j)) : stagedAnalysis.Add(True)
+            Next
+            nodiFissi.ForEach(Sub(n) n.FaseFine = fasi.Count - 1)
+            Using f As New Form_AnalisiNonLineare
+                Membro(f, "Radio_FaseCostruzione").Checked = True
+                Dim u = Calcola(f, "Calcola").Frm_Displacements_VSFlexGrid1
+                Chiama(mdi, "NuovoProgetto", True, False) ' one stage again for the next test's window, made before its model
+                Return u
+            End Using
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The upper layer Inattiva in stage 1 and Attiva, with its weight, in stage 2: its top (5;10) stays out of stage 1
+    ''' and then settles, as in 1D, three times the lower layer's own settlement at the contact (5;5).
+    ''' </summary>
+    <Fact>
+    Public Sub FasiStratoCostruitoNellaSecondaFase()
+        Dim u = Costruzione({New StatoRegione() {StatoRegione.Attiva, StatoRegione.Inattiva, StatoRegione.Inattiva}, New StatoRegione() {StatoRegione.Attiva, StatoRegione.Attiva, StatoRegione.Attiva}},
+                     {New Boolean() {True, False, False}, New Boolean() {False, True, True}}, False)
+        Assert.Equal(0.0, u(116, 2))
+        Assert.Equal(3 * u(61, 2), u(116, 4), 2)
+    End Sub
+
+    ''' <summary>The upper right part Scavata in stage 2: the bottom of the excavation (10;5) heaves, in 1D by 2/3 of its settlement.</summary>
+    <Fact>
+    Public Sub FasiScavoSollevaIlFondo()
+        Dim u = Costruzione({New StatoRegione() {StatoRegione.Attiva, StatoRegione.Attiva, StatoRegione.Attiva}, New StatoRegione() {StatoRegione.Attiva, StatoRegione.Attiva, StatoRegione.Scavata}},
+                     {New Boolean() {True, True, True}, New Boolean() {False, False, False}}, True)
+        Assert.InRange((u(66, 4) - u(66, 2)) / -u(66, 2), 0.5, 0.7)
+    End Sub
+
     <Theory>
     <InlineData("RB_AnalisiFlussoStazionario", Solver.TipiAnalisi.SteadyStateAnalisys_4, 1.5)>
     <InlineData("RB_GWT", Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT, -12.5)>

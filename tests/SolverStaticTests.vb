@@ -85,8 +85,7 @@ Public Class SolverStaticTests
             For e = 13 To 16
                 m.Elementi(e).RegionType = 2
             Next
-            ' The inactive region's code is the literal the solver tests (ExcavationStageSolver.BuildLocalNumbering).
-            m.Fasi(2).Region(2) = "virtuale"
+            m.Fasi(2).Region(2) = StringTable.a(34092)
             m.Gravita(2).Region(1) = StringTable.a(61401)
             m.Gravita(2).Region(2) = StringTable.a(61401)
             m.Carico(m.Nodo(0, 2), 0, -50, 2)

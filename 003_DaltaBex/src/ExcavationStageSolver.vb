@@ -3,7 +3,7 @@ Imports DaltaBex.Strutture
 Module ExcavationStageSolver
 
     ''' <summary>
-    ''' For CurrentStage, drops elements in regions marked "virtuale" or "virtual". It then numbers
+    ''' For CurrentStage, drops elements in regions marked 34092 (Inattiva, Module_Calcolo). It then numbers
     ''' the remaining nodes and elements consecutively and writes the maps into NodeNums and
     ''' LocalElements.
     ''' </summary>
@@ -69,7 +69,7 @@ Module ExcavationStageSolver
             If OuterIndex = CurrentStage Then
                 ExcludedRegionCount = 0
                 For InnerIndex = 1 To SimulationState.NodeCount
-                    If ModelData.StagedTypes(OuterIndex).Region(InnerIndex) = "virtuale" Or ModelData.StagedTypes(OuterIndex).Region(InnerIndex) = "virtual" Then
+                    If ModelData.StagedTypes(OuterIndex).Region(InnerIndex) = StringTable.GetString(34092) Then
                         ExcludedRegionCount = ExcludedRegionCount + 1
                         ReDim Preserve ExcludedRegions(ExcludedRegionCount)
                         ExcludedRegions(ExcludedRegionCount) = InnerIndex
@@ -507,7 +507,7 @@ Module ExcavationStageSolver
     End Sub
 
     ''' <summary>
-    ''' Releases the forces carried by elements whose region is "roccia scavata" in this stage. Each
+    ''' Releases the forces carried by elements whose region is 34266 (Scavata, Module_Calcolo) in this stage. Each
     ''' such element's nodal forces, from its Gauss-point stresses and density, are added at its
     ''' nodes.
     ''' </summary>
@@ -546,7 +546,7 @@ Module ExcavationStageSolver
         ' A node shared by several excavated elements appears once per element in RemovedLoads, so
         ' its contributions add up.
         For ElementCounter = 1 To SimulationState.Dimension
-            If ModelData.StagedTypes(CurrentStage).Region(ModelData.ElementTypes(ElementCounter).RegionType) = "roccia scavata" Then
+            If ModelData.StagedTypes(CurrentStage).Region(ModelData.ElementTypes(ElementCounter).RegionType) = StringTable.GetString(34266) Then
                 For LocalNode = 1 To NodesPerElement
                     NodeCoordinates(LocalNode, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ElementCounter).Nodes(LocalNode)).x
                     NodeCoordinates(LocalNode, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ElementCounter).Nodes(LocalNode)).Y
