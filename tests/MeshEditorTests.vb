@@ -105,6 +105,7 @@ Public Class MeshEditorTests
                                                   Chiama(f, "Clic", New PointF(4, 8))
                                               End Sub))
             Assert.Equal({3, 6, 7, 5}, mesh.Regioni(0).IDPoints)
+            Assert.Equal({1, 1, 0}, mesh.Regioni.Select(Function(r) r.IDMaterial)) ' the lower region, given the cut's point, keeps its material
             Assert.Equal(80, elementiPiani.Sum(Function(e) Area(e)), 3)
         End Using
     End Sub

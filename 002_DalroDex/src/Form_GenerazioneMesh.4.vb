@@ -414,7 +414,7 @@ Fine:
                                 End If
 
                                 lista.Insert(i, Punti.IndexOf(Proiezione1))
-                                Dim tmp As New Regione(lista.ToArray, r.IDMaterial, r.IsHole)
+                                Dim tmp As New Regione(lista.ToArray, a.IDMaterial, a.IsHole)
                                 ListRegToAdd.Add(tmp)
                             End If
 
@@ -428,7 +428,7 @@ Fine:
                                 End If
 
                                 lista.Insert(i, Punti.IndexOf(Proiezione2))
-                                Dim tmp As New Regione(lista.ToArray, r.IDMaterial, r.IsHole)
+                                Dim tmp As New Regione(lista.ToArray, a.IDMaterial, a.IsHole)
                                 ListRegToAdd.Add(tmp)
                             End If
                         End If
