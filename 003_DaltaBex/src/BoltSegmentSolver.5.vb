@@ -2,7 +2,7 @@ Partial Module BoltSegmentSolver
     ''' <summary>
     ''' For every active anchor, interpolates values at its two ends inside their host soil elements
     ''' and passes the results on. flag = 1 goes to AssembleFrameElement and any other flag to
-    ''' ComputeElementEndForces. An anchor is active when ModelType is "Slas" and Stage is at most
+    ''' ComputeElementEndForces. An anchor is active when ModelType is StringTable.a(22963) and Stage is at most
     ''' serv. SimulationState.[Variant] selects the element shape functions: 1 three-node
     ''' triangle, 2 six-node triangle, 3 four-node quadrilateral, 4 eight-node quadrilateral. Any
     ''' other value matches no case and nothing is passed on.
@@ -36,7 +36,7 @@ Partial Module BoltSegmentSolver
                 Case 1
                     ' And evaluates both sides. Stage <= serv keeps an anchor active in every
                     ' stage from its installation stage on.
-                    If ModelData.BoltElementTypes(Last).ModelType = "Slas" And ModelData.BoltElementTypes(Last).Stage <= serv Then
+                    If ModelData.BoltElementTypes(Last).ModelType = StringTable.a(22963) And ModelData.BoltElementTypes(Last).Stage <= serv Then
                         ReDim X(12, 1)
                         ReDim A(4, 12)
                         ReDim V(4, 1)
@@ -167,7 +167,7 @@ Partial Module BoltSegmentSolver
                         End If
                     End If
                 Case 2
-                    If ModelData.BoltElementTypes(Last).ModelType = "Slas" And ModelData.BoltElementTypes(Last).Stage <= serv Then
+                    If ModelData.BoltElementTypes(Last).ModelType = StringTable.a(22963) And ModelData.BoltElementTypes(Last).Stage <= serv Then
                         ' Six nodes per element give 12 entries per element and 24 for the pair.
                         ReDim X(24, 1)
                         ReDim A(4, 24)
@@ -309,7 +309,7 @@ Partial Module BoltSegmentSolver
                         End If
                     End If
                 Case 3
-                    If ModelData.BoltElementTypes(Last).ModelType = "Slas" And ModelData.BoltElementTypes(Last).Stage <= serv Then
+                    If ModelData.BoltElementTypes(Last).ModelType = StringTable.a(22963) And ModelData.BoltElementTypes(Last).Stage <= serv Then
                         ' Four nodes per element give 8 entries per element and 16 for the pair.
                         ReDim X(16, 1)
                         ReDim A(4, 16)
@@ -482,7 +482,7 @@ Partial Module BoltSegmentSolver
                         End If
                     End If
                 Case 4
-                    If ModelData.BoltElementTypes(Last).ModelType = "Slas" And ModelData.BoltElementTypes(Last).Stage <= serv Then
+                    If ModelData.BoltElementTypes(Last).ModelType = StringTable.a(22963) And ModelData.BoltElementTypes(Last).Stage <= serv Then
                         ' Eight nodes per element give 16 entries per element and 32 for the pair.
                         ReDim X(32, 1)
                         ReDim A(4, 32)

@@ -34,7 +34,7 @@ Public NotInheritable Class StringTable
         {24283, 61218}, ' failure criterion Mohr-Coulomb: Module_Calcolo.vb:398 / NonlinearSolver.vb:636
         {22637, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / ElementMath.8.vb:43
         {22847, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / AnalysisRunner.vb:1062
-        {22963, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / StructuralSolver.vb:353, StiffnessAssembler.vb:279,300,573
+        {22963, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / StructuralSolver.vb:353, StiffnessAssembler.vb:279,300,573, BoltSegmentSolver.5.vb:39,170,312,485
         {22978, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / ElementMath.3.vb:386
         {23408, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / ElementMath.9.vb:316
         {24036, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / AnalysisRunner.vb:132
