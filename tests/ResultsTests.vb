@@ -98,6 +98,25 @@ Public Class ResultsTests
         End Using
     End Sub
 
+    ''' <summary>A nail set in stage 2 of two is drawn over the results of stage 2, not of stage 1.</summary>
+    <Fact>
+    Public Sub ChiodoPerFase()
+        Using mdi As New MdiForm1
+            Modello(mdi, 2, 4)
+            fasi.Add(New Fase({StatoRegione.Attiva})) : stagedAnalysis.Add(True) : carichiGravitazionali.Add(New Boolean() {True})
+            chiodi.Add(New Chiodo(12, New PointF(0.75, 3.5), 0, New PointF(0.75, 0.5), 0, Chiodo.Modelli.FullyBounded, Comportamenti.Lineare, 1))
+            Analizza(1)
+            Using f = ApriPlot(mdi, DisegnoRisultati.EPLOTRESULT_TYPE.ID_PLOTRESULT_DISPy)
+                Dim canvas As Geostru.xDirectCad.Canvas = Membro(f, "Canvas1")
+                Dim disegnato = Function(fase As Integer)
+                                    f.SetFase(fase) : Chiama(f, "Redraw", False)
+                                    Return canvas.ActiveDocument.GetObjectList().OfType(Of Geostru.xDirectCad.GeoStruCad.Objects.GCadLine).Any(Function(l) l.X1 = 0.75 AndAlso l.Y1 = 3.5)
+                                End Function
+                Assert.Equal({False, True}, {disegnato(0), disegnato(1)})
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>The results tab closed by its X leaves the drawing tab alone (the one tab the analyses want), and opens again.</summary>
     <Fact>
     Public Sub ChiudiRisultati()

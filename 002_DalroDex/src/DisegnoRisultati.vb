@@ -136,8 +136,8 @@ Partial Public Class DisegnoRisultati
         ' Stored in the field so the seismic drawing routines use the earthquake chosen for this
         ' call.
         Me.SismaSelezionato = sismaSelezionato
-        ' This replaces the phase text on every call; ViewLinerElements compares it with each
-        ' stage label to choose the visible stage.
+        ' This replaces the phase text on every call; the liner, bolt and geosynthetic overlays
+        ' compare it with each stage label to choose the visible stage.
         testoFase = df.sf(22868) & fase.ToString  ' solo fase
 
         Dim captiontext As String = ""
@@ -358,7 +358,6 @@ Partial Public Class DisegnoRisultati
         If Forma = 2 Then Moltiplicatore = Scala Else Moltiplicatore = 1000
 
 
-        Dim TestoFase As String = ""
         Dim stop_nodo As Boolean = False
 
         Dim VisibleLinerStage As Short = 0
@@ -463,7 +462,6 @@ Partial Public Class DisegnoRisultati
         Static Str As String
         If Forma = 2 Then Moltiplicatore = Scala Else Moltiplicatore = 1000
 
-        Dim TestoFase As String = ""
         Dim stop_nodo As Boolean = False
 
         Dim VisibleLinerStage As Short = 0
@@ -555,8 +553,7 @@ Partial Public Class DisegnoRisultati
         If Forma = 2 Then Moltiplicatore = Scala Else Moltiplicatore = 1000
 
 
-        ' Liners take the phase text set by Disegna. The geosynthetic and bolt routines use a
-        ' local empty string instead, so their stage filter stays at 0.
+        ' Liners take the phase text set by Disegna.
         Dim TestoFase As String = Me.testoFase
 
 
