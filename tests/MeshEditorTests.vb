@@ -97,21 +97,13 @@ Public Class MeshEditorTests
     ''' <summary>A cut from the upper region's bottom side (x 4) to its top side keeps its last vertex: full area.</summary>
     <Fact>
     Public Sub DividiPoligonoTieneTuttiIVertici()
-        Using mdi As New MdiForm1
-            Assert.Equal(0, GeneraBlocco(mdi, Sub(f)
-                                                  Membro(f, "RB_ZoomAll").PerformClick()
-                                                  Membro(f, "RTB_DividiPoligono").PerformClick()
-                                                  Chiama(f, "Clic", New PointF(4, 5))
-                                                  Chiama(f, "Clic", New PointF(4, 8))
-                                              End Sub))
-            Assert.Equal({3, 6, 7, 5}, mesh.Regioni(0).IDPoints)
-            Assert.Equal({1, 1, 0}, mesh.Regioni.Select(Function(r) r.IDMaterial)) ' the lower region, given the cut's point, keeps its material
-            Assert.Equal(80, elementiPiani.Sum(Function(e) Area(e)), 3)
-        End Using
+        Dividi(New PointF(4, 5), New PointF(4, 8))
+        Assert.Equal({3, 6, 7, 5}, mesh.Regioni(0).IDPoints)
+        Assert.Equal({1, 1, 0}, mesh.Regioni.Select(Function(r) r.IDMaterial)) ' the lower region, given the cut's point, keeps its material
     End Sub
 
-    ''' <summary>The cut from vertex a of the upper region to b on one of its edges: returns the pieces' areas.</summary>
-    Private Shared Function DividiDalVertice(a As PointF, b As PointF) As Double()
+    ''' <summary>The cut from a to b on the upper region's sides, then Genera (full area): returns the areas of the regions after the first.</summary>
+    Private Shared Function Dividi(a As PointF, b As PointF) As Double()
         Using mdi As New MdiForm1
             Assert.Equal(0, GeneraBlocco(mdi, Sub(f)
                                                   Membro(f, "RB_ZoomAll").PerformClick()
@@ -131,13 +123,13 @@ Public Class MeshEditorTests
     ''' <summary>Vertex (10;5), whose point id is the top edge's position, to the top edge's middle.</summary>
     <Fact>
     Public Sub DividiDalVerticeConIdUgualeAllaPosizioneDelLato()
-        Assert.Equal({22.5, 7.5}, DividiDalVertice(New PointF(10, 5), New PointF(5, 8)))
+        Assert.Equal({22.5, 7.5}, Dividi(New PointF(10, 5), New PointF(5, 8)))
     End Sub
 
     ''' <summary>Vertex (10;5) to the middle of the closing edge (0;8)-(0;5).</summary>
     <Fact>
     Public Sub DividiDalVerticeAlLatoDiChiusura()
-        Assert.Equal({7.5, 22.5}, DividiDalVertice(New PointF(10, 5), New PointF(0, 6.5F)))
+        Assert.Equal({7.5, 22.5}, Dividi(New PointF(10, 5), New PointF(0, 6.5F)))
     End Sub
 
     ''' <summary>An edit that leaves the first empty row empty adds no point.</summary>
