@@ -144,17 +144,25 @@ Public Class AnalysisFormsTests
         Assert.InRange((u(66, 4) - u(66, 2)) / -u(66, 2), 0.5, 0.7)
     End Sub
 
-    ''' <summary>An anchored nail set in stage 1 of a staged analysis: its force comes back (row nail + 1, two columns a stage).</summary>
-    <Fact>
-    Public Sub ChiodoAncorato()
+    ''' <summary>
+    ''' An anchored nail set in stage 1 of a staged analysis, with each stiffness update: its force comes back (row nail + 1,
+    ''' two columns a stage), the same in the window's ten load steps as in one.
+    ''' </summary>
+    <Theory>
+    <InlineData("Radio_RigidTangente")>
+    <InlineData("Radio_MetodoDefViscoplastica")>
+    Public Sub ChiodoAncorato(metodo As String)
         Using mdi As New MdiForm1
             Modello(mdi, 2, 4)
             chiodi.Add(New Chiodo(12, New PointF(0.75, 3.5), 0, New PointF(0.75, 0.5), 0, Chiodo.Modelli.Anchored, Comportamenti.Lineare, 0))
             Using f As New Form_AnalisiNonLineare
                 Membro(f, "Radio_FaseCostruzione").Checked = True
+                Membro(f, metodo).Checked = True
                 Dim forze = Calcola(f, "Calcola").Frm_GaussSTresses_VSFlexGrid6
                 Assert.NotNull(forze)
                 Assert.True(CDbl(forze(2, 1)) < 0) ' the bar shortens with the loaded block
+                Membro(f, "TB_IncrCarico").Text = "1"
+                Assert.Equal(CDbl(forze(2, 1)), CDbl(Calcola(f, "Calcola").Frm_GaussSTresses_VSFlexGrid6(2, 1)), 6)
             End Using
         End Using
     End Sub

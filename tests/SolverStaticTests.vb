@@ -1,6 +1,7 @@
 Imports System.Threading
 Imports DaltaBex
 Imports DaltaBex.Strutture
+Imports ExtraData
 
 ''' <summary>
 ''' The static analyses of Solver.Calcola other than the linear one, each on a small SolverModello built as
@@ -68,6 +69,39 @@ Public Class SolverStaticTests
             Assert.InRange(UltimoConvergente(t, m.MaxNumberOfIterationsStep) / (3.83 * C / (Gamma * Hc)), 0.75, 1.25)
         Next
     End Sub
+    ''' <summary>
+    ''' A six-node column 1 x 4 m, sides on rollers, under its own weight with the window's default failure criterion
+    ''' (EquivalentElastic, which adds no internal force): the top settles gamma H^2 / (2 M), M = E (1 - nu) / ((1 + nu)
+    ''' (1 - 2 nu)) the oedometric modulus, which six-node triangles give exactly, with each stiffness update; so does the
+    ''' strength reduction's tangent update (NonlinearSolver) on a Mohr-Coulomb column too strong to yield.
+    ''' </summary>
+    <Fact>
+    Public Sub ColonnaSeiNodiSottoPesoProprio()
+        Const E As Double = 10000, Nu As Double = 0.3, Gamma As Double = 20, H As Double = 4
+        Dim cedimento = -Gamma * H ^ 2 / (2 * E * (1 - Nu) / ((1 + Nu) * (1 - 2 * Nu))) * 100
+        For Each rigidezza In {1S, 2S}
+            Dim m As New SolverModello(1, 4, 1, H, 1, True) With {.selfWeight = rigidezza}
+            m.Materiale(E, Nu, Gamma, ClassDefaultValues.sf(61195))
+            Assert.Equal(cedimento, Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction).Frm_Displacements_VSFlexGrid1(m.Nodo(0, 4) + 1, 2), 4)
+        Next
+        Dim fs As New SolverModello(1, 4, 1, H, 1, True) With {.If_SafetyFactor_SetPhi = True, .initialSafetyFactor = 1, .MaxNumberOfLoadSteps = 3}
+        fs.Materiale(E, Nu, Gamma, StringTable.a(24237), c:=100, phi:=30)
+        Assert.Equal(cedimento, Esegui(fs, Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability).Frm_Displacements_VSFlexGrid1(fs.Nodo(0, 4) + 1, 2), 4)
+    End Sub
+
+    ''' <summary>
+    ''' The viscoplastic update (selfWeight 2) on the same column keeps strains in the strain table: at a point of the
+    ''' first element eps_y = sigma_y / M, eps_x nil (rows element + 1, columns as in the stress table).
+    ''' </summary>
+    <Fact>
+    Public Sub DeformazioniViscoplastiche()
+        Dim m As New SolverModello(1, 4, 1, 4, 1, True) With {.selfWeight = 2}
+        m.Materiale(10000, 0.3, 20, ClassDefaultValues.sf(61195))
+        Dim r = Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction)
+        Assert.Equal(CDbl(r.Frm_GaussSTresses_VSFlexGrid1(2, 2)) / (10000 * 0.7 / (1.3 * 0.4)), CDbl(r.Frm_Strains_VSFlexGrid1(2, 2)), 9)
+        Assert.Equal(0, CDbl(r.Frm_Strains_VSFlexGrid1(2, 1)), 9)
+    End Sub
+
     ''' <summary>
     ''' A 4 x 2 m block in two layers; in stage 2 the upper right quarter (region 2) is taken out, a load goes on the
     ''' top left corner and a nail (yielding), a geosynthetic and a liner enter, each stage in one load step. Stage 1 is

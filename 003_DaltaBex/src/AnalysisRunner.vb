@@ -31,6 +31,7 @@ Module AnalysisRunner
         Dim linerValues(,) As Double
         Dim linerDisp(,) As Double
         Dim stepDisp() As Double
+        Dim stageDisp() As Double
         Dim kdiag() As Integer
         Dim steering(,) As Integer
         Dim geoForces(,) As Double
@@ -236,6 +237,7 @@ Module AnalysisRunner
             ReDim dispIncrement(neq)
             ReDim externalLoads(neq)
             ReDim stepDisp(neq)
+            ReDim stageDisp(neq)
 
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(maxIterations)
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
@@ -398,6 +400,7 @@ Module AnalysisRunner
                     End If
                 Loop While converged = 0 And Not (iteration = maxIterations)
 
+                FiniteElementKernels.SumVectorsSkipNaN(stageDisp, stepDisp, stageDisp, neq)
                 ElementMath.AccumulateFlows(totalDisp, stepDisp, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, stage, linerDisp, linerForces)
                 ' With IsPaused, displacements from stage 1 are dropped after every step, so the
                 ' totals of later stages start from zero at the end of stage 1.
@@ -442,13 +445,13 @@ Module AnalysisRunner
             ' stage's copy when forming internal forces, so this must run before the next stage
             ' starts. Every element up to Dimension is copied, not only the active ones.
             CopyLayerState(stresses, stageStresses, nip, SimulationState.Dimension, stage)
-            ElementMath.CopyMappedValues(increments, linerValues, stepDisp, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
+            ElementMath.CopyMappedValues(increments, linerValues, stageDisp, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
             ElementMath.FillIndexTable(SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, totalDisp, stage)
             SimulationState.Stage = 1
             BoltSegmentSolver.BuildElementMatrices(stage, increments, segDisp, SimulationState.Stage, Nothing)
             BoltSegmentSolver.AssembleElementMatrices(stage, increments, boltDisp, SimulationState.Stage, Nothing)
-            BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes), totalDisp, stage, linerDisp, linerForces, stepDisp, linerResults)
-            BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes), totalDisp, stage, stepDisp, geoDisp)
+            BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes), totalDisp, stage, linerDisp, linerForces, stageDisp, linerResults)
+            BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes), totalDisp, stage, stageDisp, geoDisp)
             ElementMath.WriteElementStresses(SimulationState.[Variant], nels, nip, stresses, oldStresses, stage)
             ElementAssembler.AssembleElements(SimulationState.Rank, SimulationState.Dimension, stage, 0)
             If Not proceed Then Exit For
@@ -958,7 +961,7 @@ Module AnalysisRunner
                 If ResultBuffers.Width = 1 Then
                     FiniteElementKernels.ScaleMatrixEntries(btdb, factor, ndof, ndof)
                     FiniteElementKernels.AddMatrices(km, btdb, ndof, ndof)
-                    StiffnessAssembler.ScatterElementVector(kv, km, steering, kdiag, ndof, iel)
+                    StiffnessAssembler.ScatterElementVector(kv, btdb, steering, kdiag, ndof, iel)
                 End If
 
                 ' In Visual Basic And binds tighter than Or, so this reads as the criterion from

@@ -316,16 +316,16 @@ Partial Module ElementMath
                 End If
 
                 ' Under the same condition as the rebuilds above, the stored arrays Se and Ss for
-                ' this point are overwritten with the rebuilt stresses.
+                ' this point are overwritten with the rebuilt stresses and the strains.
                 If ElemCountBar = 1 Or ElemCountBeam = ElemCountArch Then
                     Se(1, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(1)
                     Se(2, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(2)
                     Se(3, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(3)
                     Se(4, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(4)
-                    Ss(1, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(1)
-                    Ss(2, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(2)
-                    Ss(3, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(3)
-                    Ss(4, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Stresses(4)
+                    Ss(1, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Strains(1)
+                    Ss(2, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Strains(2)
+                    Ss(3, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Strains(3)
+                    Ss(4, ModelData.LocalElements(ElemCount).GlobalName, Ni) = Strains(4)
                 End If
 
             Next Ni 'Ni loop for numerical integration

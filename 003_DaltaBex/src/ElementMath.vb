@@ -119,6 +119,7 @@ e_u:
         Dim Spost_J() As Integer
         Dim residual() As Double
         Dim increment() As Double
+        Dim stageIncrement() As Double
         Dim stressIncrement(,,) As Double
         Dim stiffness() As Double
         Dim columnHeights() As Integer
@@ -296,6 +297,7 @@ e_u:
             ReDim residual(dofCount)
             ReDim initialLoads(dofCount)
             ReDim increment(dofCount)
+            ReDim stageIncrement(dofCount)
             ReDim previousIncrement(dofCount)
             FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(N_iter_max)
             FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
@@ -421,6 +423,7 @@ e_u:
                     End If
                 Loop Until converged = 1 Or iteration = N_iter_max
 
+                FiniteElementKernels.SumVectorsSkipNaN(stageIncrement, increment, stageIncrement, dofCount)
                 AccumulateFlows(nodalTotals, increment, SimulationState.CellCount, Spost_N, Spost_J, stageIndex, linerDisp, linerLoads)
                 ' With IsPaused, totals from stage 1 are discarded, so later stages start from
                 ' zero.
@@ -457,14 +460,13 @@ e_u:
                 End If
             Next stepIndex
 
-            ' End-of-stage results read the last increment, as the iterations do.
-            CopyMappedValues(nodalValues, linerResults, increment, SimulationState.CellCount, Spost_N, Spost_J, stageIndex)
+            CopyMappedValues(nodalValues, linerResults, stageIncrement, SimulationState.CellCount, Spost_N, Spost_J, stageIndex)
             FillIndexTable(SimulationState.CellCount, Spost_N, Spost_J, nodalTotals, stageIndex)
             SimulationState.Stage = 1
             BoltSegmentSolver.BuildElementMatrices(stageIndex, nodalValues, segmentForces, SimulationState.Stage, Nothing)
             BoltSegmentSolver.AssembleElementMatrices(stageIndex, nodalValues, boltForces, SimulationState.Stage, Nothing)
-            BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes, 1), nodalTotals, stageIndex, linerDisp, linerLoads, increment, linerForces)
-            BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes, 1), nodalTotals, stageIndex, increment, geoForces)
+            BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes, 1), nodalTotals, stageIndex, linerDisp, linerLoads, stageIncrement, linerForces)
+            BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes, 1), nodalTotals, stageIndex, stageIncrement, geoForces)
             WriteElementStresses(SimulationState.[Variant], activeElementCount, gaussPoints, stressState, stressPrev, stageIndex)
             ElementAssembler.AssembleElements(SimulationState.Rank, SimulationState.Dimension, stageIndex, 0)
             If Not continueStages Then Exit For
