@@ -90,8 +90,8 @@ Public Class SolverStaticTests
     End Sub
 
     ''' <summary>
-    ''' The viscoplastic update (selfWeight 2) on the same column keeps strains in the strain table: at a point of the
-    ''' first element eps_y = sigma_y / M, eps_x nil (rows element + 1, columns as in the stress table).
+    ''' The viscoplastic update (selfWeight 2) on the same column keeps strains in the strain table: at the first point of
+    ''' the first element (row 2, columns as in the stress table) eps_y = sigma_y / M, eps_x nil.
     ''' </summary>
     <Fact>
     Public Sub DeformazioniViscoplastiche()
