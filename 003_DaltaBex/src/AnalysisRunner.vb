@@ -961,7 +961,6 @@ Module AnalysisRunner
                 If ResultBuffers.Width = 1 Then
                     FiniteElementKernels.ScaleMatrixEntries(btdb, factor, ndof, ndof)
                     FiniteElementKernels.AddMatrices(km, btdb, ndof, ndof)
-                    StiffnessAssembler.ScatterElementVector(kv, btdb, steering, kdiag, ndof, iel)
                 End If
 
                 ' In Visual Basic And binds tighter than Or, so this reads as the criterion from
@@ -1053,7 +1052,7 @@ Module AnalysisRunner
             If ResultBuffers.Width = 1 Then
                 BoltSegmentSolver.AssembleGlobal(ModelData.LocalElements(iel).GlobalName, kb, stage)
                 StiffnessAssembler.AddMatrixBlock(ndof, km, kb)
-                StiffnessAssembler.ScatterElementVector(kv, kb, steering, kdiag, ndof, iel)
+                StiffnessAssembler.ScatterElementVector(kv, km, steering, kdiag, ndof, iel)
             End If
         Next
 

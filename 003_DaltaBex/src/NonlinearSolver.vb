@@ -723,7 +723,6 @@ Module NonlinearSolver
                 If ResultBuffers.Width = 1 Then
                     FiniteElementKernels.ScaleMatrixEntries(KLocal, WeightFactor, NDof, NDof)
                     FiniteElementKernels.AddMatrices(ElementStiffness, KLocal, NDof, NDof)
-                    StiffnessAssembler.ScatterElementVector(StiffnessProfile, KLocal, ElementDofs, ColumnHeights, NDof, iel)
                 End If
                 ' The corrected stress is written back, so Stresses accumulates across iterations.
                 ' Each DeltaDisp is a correction on top of the previous state.
@@ -781,7 +780,7 @@ Module NonlinearSolver
             If ResultBuffers.Width = 1 Then
                 BoltSegmentSolver.AssembleGlobal(ModelData.LocalElements(iel).GlobalName, SegmentStiffness, CurrentStage)
                 StiffnessAssembler.AddMatrixBlock(NDof, ElementStiffness, SegmentStiffness)
-                StiffnessAssembler.ScatterElementVector(StiffnessProfile, SegmentStiffness, ElementDofs, ColumnHeights, NDof, iel)
+                StiffnessAssembler.ScatterElementVector(StiffnessProfile, ElementStiffness, ElementDofs, ColumnHeights, NDof, iel)
             End If
         Next iel
 
