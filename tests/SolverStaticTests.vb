@@ -104,7 +104,8 @@ Public Class SolverStaticTests
 
     ''' <summary>
     ''' A 4 x 2 m block in two layers; in stage 2 the upper right quarter (region 2) is taken out, a load goes on the
-    ''' top left corner and a nail (yielding), a geosynthetic and a liner enter, each stage in one load step. Stage 1 is
+    ''' top left corner and a nail (yielding), a geosynthetic and a liner enter, each stage in one load step and in the
+    ''' window's ten. Stage 1 is
     ''' geostatic (sigma_y = -gamma depth, as a layer mean); the excavated elements carry no stress in stage 2; the nail
     ''' is cut into one segment per host triangle, together as long as the nail, none over its yield force; the geosynthetic, absent in stage 1,
     ''' carries N = EA (u2 - u1) / L from its end nodes' horizontal displacements in stage 2 (cm in the tables).
@@ -112,8 +113,8 @@ Public Class SolverStaticTests
     <Fact>
     Public Sub FasiCostruttiveConScavoChiodoGeosinteticoRivestimento()
         Const Gamma As Double = 20, EA As Double = 200000, Fy As Double = 10
-        For Each rigidezza In {1S, 2S}
-            Dim m As New SolverModello(4, 2, 4, 2, 2) With {.selfWeight = rigidezza, .StrainIncrement = 1}
+        For Each caso As (rigidezza As Short, passi As Integer) In {(1S, 1), (2S, 1), (1S, 10), (2S, 10)}
+            Dim m As New SolverModello(4, 2, 4, 2, 2) With {.selfWeight = caso.rigidezza, .StrainIncrement = caso.passi}
             m.Materiale(10000, 0.3, Gamma, StringTable.a(24237), c:=50, phi:=30)
             m.Regioni = 2
             For e = 13 To 16

@@ -32,6 +32,7 @@ Module AnalysisRunner
         Dim linerDisp(,) As Double
         Dim stepDisp() As Double
         Dim stageDisp() As Double
+        Dim stageDispSoFar() As Double
         Dim kdiag() As Integer
         Dim steering(,) As Integer
         Dim geoForces(,) As Double
@@ -238,6 +239,7 @@ Module AnalysisRunner
             ReDim externalLoads(neq)
             ReDim stepDisp(neq)
             ReDim stageDisp(neq)
+            ReDim stageDispSoFar(neq)
 
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(maxIterations)
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
@@ -362,10 +364,12 @@ Module AnalysisRunner
                         limit = dispIncrement.Count() - 1
                     End If
                     FiniteElementKernels.SumVectorsSkipNaN(stepDisp, dispIncrement, stepDisp, limit)
-                    ElementMath.CopyMappedValues(increments, linerValues, stepDisp, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
+                    ' The yield checks see the stage's increment so far, as the end of the stage writes it.
+                    FiniteElementKernels.SumVectorsSkipNaN(stageDisp, stepDisp, stageDispSoFar, neq)
+                    ElementMath.CopyMappedValues(increments, linerValues, stageDispSoFar, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
                     BoltSegmentSolver.BuildElementMatrices(stage, increments, segDisp, SimulationState.Stage, segForces)
                     BoltSegmentSolver.AssembleElementMatrices(stage, increments, boltDisp, SimulationState.Stage, boltForces)
-                    BoltSegmentSolver.ComputeStageEndForces(UBound(ModelData.GeosyntheticElementTypes), stage, stepDisp, geoDisp, geoForces)
+                    BoltSegmentSolver.ComputeStageEndForces(UBound(ModelData.GeosyntheticElementTypes), stage, stageDispSoFar, geoDisp, geoForces)
 
                     ProcessElements(kv, kdiag, dispIncrement, nels, steering, stresses, converged, iteration, maxIterations, internalForces, stageStresses, stage, plasticMultipliers, residual, externalLoads, strainState, segForces, boltForces, geoForces)
 

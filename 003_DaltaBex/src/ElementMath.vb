@@ -120,6 +120,7 @@ e_u:
         Dim residual() As Double
         Dim increment() As Double
         Dim stageIncrement() As Double
+        Dim stageIncrementSoFar() As Double
         Dim stressIncrement(,,) As Double
         Dim stiffness() As Double
         Dim columnHeights() As Integer
@@ -298,6 +299,7 @@ e_u:
             ReDim initialLoads(dofCount)
             ReDim increment(dofCount)
             ReDim stageIncrement(dofCount)
+            ReDim stageIncrementSoFar(dofCount)
             ReDim previousIncrement(dofCount)
             FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(N_iter_max)
             FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
@@ -410,10 +412,12 @@ e_u:
                     SimulationState.Stage = 2
                     ' During iterations Stage is 2 and the previous-force arrays are passed. At
                     ' stage end Stage is 1 and Nothing is passed instead.
-                    CopyMappedValues(nodalValues, linerResults, increment, SimulationState.CellCount, Spost_N, Spost_J, stageIndex)
+                    ' The yield checks see the stage's increment so far, as the end of the stage writes it.
+                    FiniteElementKernels.SumVectorsSkipNaN(stageIncrement, increment, stageIncrementSoFar, dofCount)
+                    CopyMappedValues(nodalValues, linerResults, stageIncrementSoFar, SimulationState.CellCount, Spost_N, Spost_J, stageIndex)
                     BoltSegmentSolver.BuildElementMatrices(stageIndex, nodalValues, segmentForces, SimulationState.Stage, segmentForcesPrev)
                     BoltSegmentSolver.AssembleElementMatrices(stageIndex, nodalValues, boltForces, SimulationState.Stage, boltForcesPrev)
-                    BoltSegmentSolver.ComputeStageEndForces(UBound(ModelData.GeosyntheticElementTypes, 1), stageIndex, increment, geoForces, geoForcesPrev)
+                    BoltSegmentSolver.ComputeStageEndForces(UBound(ModelData.GeosyntheticElementTypes, 1), stageIndex, stageIncrementSoFar, geoForces, geoForcesPrev)
                     ComputeStageForces(stageIndex, increment, activeElementCount, elementDofs, stressState, stressPrev, converged, iteration, N_iter_max, residual, stressIncrement, plasticState, segmentForcesPrev, boltForcesPrev, geoForcesPrev)
                     ' Exit For leaves the step loop, not just the Do loop, so with YScale 2 stage
                     ' 1 ends after its first iteration and skips AccumulateFlows and the table
