@@ -103,7 +103,7 @@ Partial Friend Class Triangulator
                             leftSlope = (xB - xA) / (yB - yA)
                         ElseIf xB = leftX Then
                             slope = (xB - xA) / (yB - yA)
-                            If slope = leftSlope Then
+                            If slope > leftSlope Then
                                 leftEdge = current
                                 leftY = yB
                                 leftSlope = slope
