@@ -246,8 +246,8 @@ Partial Friend Class Triangulator
 
         ' One column per triangle. nextLink is one past the last triangle index and is passed as
         ' every triangle's outer link.
-        ReDim links(3, leftCount + rightCount)
-        Dim nextLink As Integer = leftCount + rightCount + 1
+        ReDim links(3, leftCount + rightCount - If(checkSides, 0, 2))
+        Dim nextLink As Integer = links.GetLength(1)
         Dim linkIndex As Integer = 0
 
         If checkSides Then
