@@ -339,7 +339,7 @@ Partial Friend Class Triangulator
                     location = -2
                     Return
                 End If
-            ElseIf w2 <= -_tolerance Then
+            ElseIf w2 < -_tolerance Then
                 neighbour = neighbours(3, triangle)
                 If neighbour <= 0 Then
                     location = -3
