@@ -44,7 +44,7 @@ Public Class Accelerogramma
         Dim Num_sottopassi As Integer
         Dim Acc_time As Single
         Dim acc_Fase_time As Single
-        If PasIntegrare > 0 Then Num_sottopassi = CInt((T(UBound(T)) - T(1)) / PasIntegrare + 1)
+        If PasIntegrare > 0 Then Num_sottopassi = CInt((T(UBound(T)) - T(0)) / PasIntegrare)
         ' The arrays hold Num_sottopassi + 1 entries. Index 0 is copied from the first input
         ' sample.
         ReDim GroundAcceleration(Num_sottopassi)
