@@ -108,6 +108,8 @@ Public Class ClosableTabControl
             ' Pages whose caption is blank are never removed here.
             If p IsNot Nothing AndAlso Not String.IsNullOrEmpty(p.Text.Trim()) Then
                 TabPages.Remove(p)
+                p.Controls.Remove(form)
+                p.Dispose()
             End If
         Else
             FormShowed(sender, e)
