@@ -233,11 +233,16 @@ L0:
             CoordinatePrisma = New Object() {xx4, yy4}
 
             ' For element types 3 and 4, the fourth node reads the stage grid directly, with no
-            ' size test and whether or not spostamentiCustom is given.
+            ' size test, unless spostamentiCustom is given.
             If ElementType = 3 Or ElementType = 4 Then
 
-                x2 = ValR(frm_Displacements_VSFlexGrid1(G_Elements(i).Nodes(4) + 1, 1 + Co_Ro)) * 0.01R
-                y2 = ValR(frm_Displacements_VSFlexGrid1(G_Elements(i).Nodes(4) + 1, 2 + Co_Ro)) * 0.01R
+                If spostamentiCustom Is Nothing = True Then
+                    x2 = ValR(frm_Displacements_VSFlexGrid1(G_Elements(i).Nodes(4) + 1, 1 + Co_Ro)) * 0.01R
+                    y2 = ValR(frm_Displacements_VSFlexGrid1(G_Elements(i).Nodes(4) + 1, 2 + Co_Ro)) * 0.01R
+                Else
+                    x2 = spostamentiCustom(G_Elements(i).Nodes(4)).X * 0.01R
+                    y2 = spostamentiCustom(G_Elements(i).Nodes(4)).Y * 0.01R
+                End If
 
                 x3 = G_Nodes(G_Elements(i).Nodes(4)).x * 1000.0R + (x2 * FactorDeformata)
                 y3 = G_Nodes(G_Elements(i).Nodes(4)).Y * 1000.0R + (y2 * FactorDeformata)
