@@ -33,19 +33,20 @@ Partial Public Class DisegnoRisultati
                     s = Hex(ColorTranslator.ToOle(colore3))
             End Select
             ' Hex drops leading zeros, so the string length shows how many low bytes of the OLE
-            ' colour are non-zero. The two rightmost digits are always the red byte. A colour
-            ' giving an odd length matches no branch and keeps zero in all three channels.
+            ' colour are non-zero. The two rightmost digits are always the red byte. An odd
+            ' length is first padded with a leading zero.
+            If Len(s) Mod 2 = 1 Then s = "0" & s
             If Len(s) = 2 Then
                 Gc(n + 1) = 0
                 Bc(n + 1) = 0
                 Rc(n + 1) = HextoDecimal(s)
             ElseIf Len(s) = 4 Then
-                Gc(n + 1) = 0
-                Bc(n + 1) = HextoDecimal(Left(s, 2))
+                Gc(n + 1) = HextoDecimal(Left(s, 2))
+                Bc(n + 1) = 0
                 Rc(n + 1) = HextoDecimal(Right(s, 2))
             ElseIf Len(s) = 6 Then
-                Gc(n + 1) = HextoDecimal(Left(s, 2))
-                Bc(n + 1) = HextoDecimal(Mid(s, 3, 2))
+                Gc(n + 1) = HextoDecimal(Mid(s, 3, 2))
+                Bc(n + 1) = HextoDecimal(Left(s, 2))
                 Rc(n + 1) = HextoDecimal(Right(s, 2))
             End If
 
@@ -633,7 +634,7 @@ L1:
         If zLbl(l).lblW > 0 And Not zLbl(l).OK Then
             Dim i As Integer
             For i = 1 To NLiv
-                If i <> l And zLbl(i).X1 < x + zLbl(l).lblW And x < zLbl(i).x2 And zLbl(i).Y1 < Y And Y - zLbl(l).LblH < zLbl(i).y2 Then
+                If i <> l And zLbl(i).OK And zLbl(i).X1 < x + zLbl(l).lblW And x < zLbl(i).x2 And zLbl(i).Y1 < Y And Y - zLbl(l).LblH < zLbl(i).y2 Then
                     Exit Sub
                 End If
             Next
