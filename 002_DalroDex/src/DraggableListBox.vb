@@ -67,7 +67,7 @@ Public Class DraggableListBox
             indexUnderMouse = index
             Refresh()
         End If
-        If index = -1 Then
+        If index = -1 OrElse Not isDragging Then
             e.Effect = DragDropEffects.None
         Else
             e.Effect = DragDropEffects.Move
