@@ -112,7 +112,7 @@ Public Class ElementoPiano
         ' This is the sign of the cross product of p1→p2 and p2→p3. Example: (0,0),(1,0),(1,1)
         ' gives 0·0 − 1·1 = −1, so the result is 2; in a y-up frame that turn is
         ' counter-clockwise.
-        Dim val As Integer = CInt((p2.Y - p1.Y) * (p3.X - p2.X) - (p2.X - p1.X) * (p3.Y - p2.Y))
+        Dim val As Single = (p2.Y - p1.Y) * (p3.X - p2.X) - (p2.X - p1.X) * (p3.Y - p2.Y)
 
         If val = 0 Then Return 0 ' Collineari
         If val > 0 Then Return 1 ' Orario
