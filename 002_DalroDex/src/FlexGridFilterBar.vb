@@ -118,6 +118,7 @@ Public Class FlexGridFilterBar
     ''' </summary>
     Private Sub Cerca()
         If Grid Is Nothing Then Return
+        If Colonna.SelectedIndex < 0 Then Return
         ' Turning filtering off everywhere leaves the selected column as the only one that takes a
         ' condition.
         For i = 0 To Grid.Cols.Count - 1
@@ -147,7 +148,7 @@ Public Class FlexGridFilterBar
             Next
             ' Rebuilding resets to the first column and clears the text, so a change in column
             ' count drops the current search.
-            Colonna.SelectedIndex = 0
+            If Colonna.Items.Count > 0 Then Colonna.SelectedIndex = 0
             TestoDaCercare.Text = ""
             RicercaSospesa = False
             Cerca()
