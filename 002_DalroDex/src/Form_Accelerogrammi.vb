@@ -218,25 +218,30 @@ Public Class Form_Accelerogrammi
     End Sub
 
     ''' <summary>
-    ''' Rebuilds the record order from the list text. Items that match no Nome are left out.
+    ''' Rebuilds the record order from the list text. Items that match no Nome, with or without
+    ''' extension, are left out. Each record is taken at most once.
     ''' </summary>
     Private Sub ListBox1_Dragged(ByVal sender As Object, ByVal e As EventArgs) Handles DraggableListBox1.Dragged
         Dim accelerogrammiNew As New List(Of Accelerogramma)
+        Dim rimanenti As New List(Of Accelerogramma)(accelerogrammi)
 
         For i = 0 To DraggableListBox1.Items.Count - 1
-            Dim accelerogramma = cercaAccelerogramma(DraggableListBox1.Items(i).ToString, accelerogrammi)
-            If accelerogramma IsNot Nothing Then accelerogrammiNew.Add(accelerogramma)
+            Dim accelerogramma = cercaAccelerogramma(DraggableListBox1.Items(i).ToString, rimanenti)
+            If accelerogramma IsNot Nothing Then
+                accelerogrammiNew.Add(accelerogramma)
+                rimanenti.Remove(accelerogramma)
+            End If
         Next
         accelerogrammi.Clear()
         accelerogrammi.AddRange(accelerogrammiNew)
         If DraggableListBox1.SelectedIndex > -1 Then
-            DisegnaChart(cercaAccelerogramma(DraggableListBox1.SelectedItem.ToString, accelerogrammi), DraggableListBox1.SelectedIndex)
+            DisegnaChart(accelerogrammi(DraggableListBox1.SelectedIndex), DraggableListBox1.SelectedIndex)
         End If
     End Sub
 
     Private Function cercaAccelerogramma(ByVal nome As String, ByVal accelerogrammi As List(Of Accelerogramma)) As Accelerogramma
         For Each accelerogramma In accelerogrammi
-            If accelerogramma.Nome = nome Then
+            If accelerogramma.Nome = nome OrElse IO.Path.GetFileNameWithoutExtension(accelerogramma.Nome) = nome Then
                 Return accelerogramma
             End If
         Next
