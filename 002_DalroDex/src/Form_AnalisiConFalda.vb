@@ -194,6 +194,7 @@ Public Class Form_AnalisiConFalda
         If threadCalcolo IsNot Nothing AndAlso threadCalcolo.IsAlive Then
             ' The flag is set before Cancel so that the exception the solver raises on
             ' cancellation is already marked as manual when Calcola checks it.
+            If interruzioneManuale Then Return True
             interruzioneManuale = True
             cts.Cancel()
             MessageBox.Show(Lr(1216, df.sf(4735)), Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -208,7 +209,7 @@ Public Class Form_AnalisiConFalda
 
         If InterrompiCalcolo() Then
             Me.DialogResult = Windows.Forms.DialogResult.None
-            Me.Close()
+            e.Cancel = True
         End If
 
     End Sub
