@@ -262,6 +262,7 @@ Imports DaltaBex
 	''' <returns>True se è stato effettuato l'interruzione del calcolo, False altrimenti.</returns>
 	Private Function InterrompiCalcolo() As Boolean
 		If threadCalcolo IsNot Nothing AndAlso threadCalcolo.IsAlive Then
+			If interruzioneManuale Then Return True
 			interruzioneManuale = True
 			' Only signals the token; the worker ends when the solver observes it.
 			cts.Cancel()
@@ -275,7 +276,6 @@ Imports DaltaBex
 		' If a calculation was running, it is cancelled and the form closes with a Cancel result.
 		If InterrompiCalcolo() Then
 			DialogResult = DialogResult.Cancel
-			Close()
 		End If
 	End Sub
 
