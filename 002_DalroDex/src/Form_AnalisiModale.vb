@@ -496,10 +496,13 @@ Public Class Form_AnalisiModale
 
     Private Sub B_Calcola_Click(sender As Object, e As EventArgs) Handles B_Calcola.Click
         ' This branch runs re-entrantly from the DoEvents loop in Calcola, which is still lower on
-        ' the stack. Join blocks the UI until the solver stops after seeing the cancelled token.
+        ' the stack. The wait keeps pumping messages until the solver stops after seeing the
+        ' cancelled token.
         If threadCalcolo IsNot Nothing AndAlso threadCalcolo.IsAlive Then
             InterrompiCalcolo()
-            threadCalcolo.Join()
+            Do While threadCalcolo.IsAlive
+                Application.DoEvents()
+            Loop
 
         ElseIf Not MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
             ' The calculation proceeds only when this check returns True.
@@ -640,6 +643,7 @@ Public Class Form_AnalisiModale
     ''' </summary>
     Private Function InterrompiCalcolo() As Boolean
         If threadCalcolo IsNot Nothing AndAlso threadCalcolo.IsAlive Then
+            If interruzioneManuale Then Return True
             interruzioneManuale = True
             cts.Cancel()
             MessageBox.Show(Lr(1216, "Calcolo interrotto"), Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -650,8 +654,7 @@ Public Class Form_AnalisiModale
 
     Private Sub Form_AnalisiModale_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If InterrompiCalcolo() Then
-            DialogResult = DialogResult.Cancel
-            Me.Close()
+            e.Cancel = True
         End If
     End Sub
 
