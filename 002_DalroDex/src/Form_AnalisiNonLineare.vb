@@ -371,6 +371,7 @@ Partial Public Class Form_AnalisiNonLineare
         ' This only requests cancellation. The worker ends when the solver observes the token, and
         ' then the loop in Calcola finishes the cleanup. Returns True only when a run was active.
         If threadCalcolo IsNot Nothing AndAlso threadCalcolo.IsAlive Then
+            If interruzioneManuale Then Return True
             interruzioneManuale = True ' interruzione fatta dall'utente richiamando la funzione oppure chiudendo il form
             cts.Cancel() ' Richiede l'interruzione
 
@@ -386,7 +387,7 @@ Partial Public Class Form_AnalisiNonLineare
         If InterrompiCalcolo() Then 'se ho premuto il bottone interrompi calcolo, non permetto la chiusura del form, l'annullamento lo gestisco con il thread che terminerà alla fine
 
             DialogResult = DialogResult.None
-            Close()
+            e.Cancel = True
         End If
     End Sub
 
