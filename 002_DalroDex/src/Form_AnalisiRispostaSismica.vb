@@ -145,7 +145,7 @@ Public Class Form_AnalisiRispostaSismica
             ' A stored bedrock index at or past the item count falls back to the first material.
             ' For example, index 5 with 3 materials selects item 0.
             Dim matL As Integer = .MaterialeBedrock
-            If matL >= CB_MaterialeBedrock.Items.Count Then matL = 0
+            If matL >= CB_MaterialeBedrock.Items.Count Then matL = If(CB_MaterialeBedrock.Items.Count = 0, -1, 0)
             CB_MaterialeBedrock.SelectedIndex = matL
             TB_PenalitMassa.Text = .PenalitMassa
 
@@ -523,6 +523,7 @@ Public Class Form_AnalisiRispostaSismica
     ''' </summary>
     Private Function InterrompiCalcolo() As Boolean
         If threadCalcolo IsNot Nothing AndAlso threadCalcolo.IsAlive Then
+            If interruzioneManuale Then Return True
             interruzioneManuale = True
             cts.Cancel()
             ' The message box runs its own message loop, so Invoke calls from the still-running
@@ -537,7 +538,7 @@ Public Class Form_AnalisiRispostaSismica
         ' Closing the form while a run is active first requests cancellation.
         If InterrompiCalcolo() Then
             Me.DialogResult = DialogResult.None
-            Me.Close()
+            e.Cancel = True
         End If
     End Sub
 
