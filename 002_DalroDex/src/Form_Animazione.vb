@@ -35,6 +35,7 @@ Public Class Form_Animazione
         Dim tabella As C1FlexGrid = fnum.GetTabella(Form_RisultatiNumerici.Views.TimeHistorySpostamenti)
         Dim dis As New DisegnoRisultati(fcc.Canvas1, risultati.RisultatiCore, New PictureBox)
         Dim listaPoint As New List(Of PointF)
+        images = New List(Of Bitmap)
         ' Rows below 3 are skipped; each later row is one time step and gives one frame.
         For i As Integer = 3 To tabella.Rows.Count - 1
             fcc.Canvas1.ActiveDocument.SetAsDefaultCad()
@@ -50,7 +51,9 @@ Public Class Form_Animazione
             fcc.Canvas1.ZoomAll()
             images.Add(New Bitmap(fcc.Canvas1.GetBitmapCurrentView(600, 400)))
         Next
+        fnum.Dispose()
         MessageBox.Show(df.sf(50574))
+        If player IsNot Nothing Then player.Ferma()
         player = New VideoPlayer(Me.PictureBox1, 24)
         player.CaricaImmagini(images)
         player.AvviaVideo()
@@ -60,5 +63,6 @@ Public Class Form_Animazione
     Private Sub Form_Animazione_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' The player is Nothing until Button1 has been clicked.
         If player IsNot Nothing Then player.Ferma()
+        fcc.Dispose()
     End Sub
 End Class
