@@ -16,6 +16,9 @@ Public Class Form_Falda
 
         Me.points = points
 
+        CB_FaseA.DropDownStyle = ComboBoxStyle.DropDownList
+        CB_FaseB.DropDownStyle = ComboBoxStyle.DropDownList
+
         With CB_FaseA.Items
             For i = 1 To fasi.Count
                 .Add(String.Format(Lr(1099, ""), i))
