@@ -50,13 +50,20 @@ Partial Public Class Form_ImpostazioniMesh
     Private Sub B_Ok_Click(ByVal sender As System.Object,
                            ByVal e As System.EventArgs) Handles _
         B_Ok.Click
+        Dim numeroElementi As Integer
+        Try
+            numeroElementi = CInt(TB_NAppElementi.Text)
+        Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
+            TB_NAppElementi.Focus()
+            Exit Sub
+        End Try
         ' Index 0 and 1 must match the order of the Items.Add calls in the constructor.
         Me.TipoMesh = DirectCast(If(CB_TipoMesh.SelectedIndex = 0, MeshClass.MeshTypes.Graduato, MeshClass.MeshTypes.Uniforme), MeshClass.MeshTypes)
         Me.TipoElementi = DirectCast(If(CB_TipoElementi.SelectedIndex = 0, MeshClass.ElementTypes.TriangoloCon3Nodi, MeshClass.ElementTypes.TriangoloCon6Nodi), MeshClass.ElementTypes)
         Me.FattoreGradazione = CSng(ValR(TB_FattoreGradazione.Text))
-        ' CInt throws for empty or non-numeric text. The fields above are already overwritten and
-        ' DialogResult stays unset.
-        Me.NumeroElementiApprossimativo = CInt(TB_NAppElementi.Text)
+        ' Empty or non-numeric text was rejected above, before any field was overwritten; the
+        ' dialog stays open with the box focused.
+        Me.NumeroElementiApprossimativo = numeroElementi
         ' Neither button has a DialogResult of its own, so this line is what closes the modal
         ' dialog.
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
