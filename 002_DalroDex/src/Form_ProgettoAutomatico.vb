@@ -151,9 +151,10 @@ Public Class Form_ProgettoAutomatico
     Private Sub MostraCriteriDiRottura()
         Dim regioniPercorsoSelezionato As New HashSet(Of Regione)
         Dim contorno As New List(Of Integer)
-        ' Takes the contour stretch from the second to the third entry of puntiSelezionati, both
-        ' ends included. Example: contour [a,b,c,d,e] with those points at b and d gives [b,c,d].
-        contorno.AddRange(contornoCorrente.GetRange(contornoCorrente.IndexOf(puntiSelezionati.Item(1)), contornoCorrente.IndexOf(puntiSelezionati.Item(2)) - contornoCorrente.IndexOf(puntiSelezionati.Item(1)) + 1))
+        ' Takes the contour stretch from the second to the third sorted corner of puntiSelezionati,
+        ' both ends included. Example: contour [a,b,c,d,e] with those points at b and d gives [b,c,d].
+        Dim puntiOrdinati As Integer() = Get4PuntiOrdinati(puntiSelezionati, meshTMP.Punti)
+        contorno.AddRange(contornoCorrente.GetRange(contornoCorrente.IndexOf(puntiOrdinati(1)), contornoCorrente.IndexOf(puntiOrdinati(2)) - contornoCorrente.IndexOf(puntiOrdinati(1)) + 1))
         ' A region is selected if any of its vertices lies on that stretch.
         For Each regioneCorrente In mesh.Regioni
             For Each pointIndex In contorno
@@ -202,7 +203,7 @@ Public Class Form_ProgettoAutomatico
             current = Nothing
         Next
 
-        fg.AutoSizeRows()
+        fg2.AutoSizeRows()
 
     End Sub
 
@@ -298,6 +299,9 @@ Public Class Form_ProgettoAutomatico
         Dim point3Selezionato As Integer = FindPoint(nodi, meshTMP.Punti(puntiSelezionati(3)).X, meshTMP.Punti(puntiSelezionati(3)).Y, tolleranza)
         'Trovo il contorno del percorso
         Dim contornoCorrente As List(Of Integer) = TrovaContornoAntiorarioTriangolato(New List(Of Integer) From {point0Selezionato, point1Selezionato, point2Selezionato, point3Selezionato})
+        Dim puntiOrdinati As Integer() = Get4PuntiOrdinati(New List(Of Integer) From {point0Selezionato, point1Selezionato, point2Selezionato, point3Selezionato}, nodi)
+        point1Selezionato = puntiOrdinati(1)
+        point2Selezionato = puntiOrdinati(2)
         'Divido i punti fissi sui due perimetri(li chiudo)
         Dim punti0PerimetroLittle As New List(Of Integer) From {}
         Dim punti1PerimetroLittle As New List(Of Integer) From {}
@@ -465,7 +469,7 @@ Public Class Form_ProgettoAutomatico
     ''' Returns the first point within tolerance in list order, not the nearest one, or -1 if none.
     ''' </summary>
     Friend Shared Function FindPoint(ByRef punti As List(Of PointF), ByRef x As Single, ByRef Y As Single, tolleranza As Single) As Integer
-        For i As Short = 0 To punti.Count - 1
+        For i As Integer = 0 To punti.Count - 1
             Dim ptNodo As PointF = punti(i)
             If Distanza(x, Y, ptNodo.X, ptNodo.Y) < tolleranza Then
                 Return i
@@ -727,11 +731,12 @@ Public Class Form_ProgettoAutomatico
     End Sub
 
     ''' <summary>
-    ''' Clears both the picks and the contour. Next keeps its current state.
+    ''' Clears both the picks and the contour. Next is disabled until four points are valid again.
     ''' </summary>
     Private Sub ButtonReset_Click(sender As Object, e As EventArgs) Handles B_Reset1.Click
         puntiSelezionati.Clear()
         contornoCorrente.Clear()
+        B_Avanti.Enabled = False
         DisegnaMesh(True)
     End Sub
 
