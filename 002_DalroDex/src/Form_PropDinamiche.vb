@@ -85,7 +85,7 @@ Public Class Form_PropDinamiche
         sDampingRatio.Color = Color.FromArgb(100, Color.Blue)
 
         Chart1.ChartAreas(0).AxisY.Title = "G/Gmax"
-        Chart1.ChartAreas(0).AxisX.Title = "DampingRatio"
+        Chart1.ChartAreas(0).AxisX.Title = "Effective Shear Strain"
         ' A logarithmic axis rejects zero or negative X values.
         Chart1.ChartAreas(0).AxisX.IsLogarithmic = True
         Chart1.ChartAreas(0).AxisX.Maximum = maxStrainEff
@@ -98,7 +98,7 @@ Public Class Form_PropDinamiche
 
 
         Chart1.ChartAreas(0).AxisY2.Enabled = DataVisualization.Charting.AxisEnabled.True
-        Chart1.ChartAreas(0).AxisY2.Title = "G/Gmax"
+        Chart1.ChartAreas(0).AxisY2.Title = "Damping Ratio"
         Chart1.ChartAreas(0).AxisY2.MajorGrid.Enabled = False
         ' Damping gets its own right-hand scale, independent of G/Gmax.
         sDampingRatio.YAxisType = DataVisualization.Charting.AxisType.Secondary
