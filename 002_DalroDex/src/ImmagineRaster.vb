@@ -20,9 +20,9 @@ Public Class ImmagineRaster
     End Sub
 
     Public Function GetImage() As Image
-        Using ms As New IO.MemoryStream(ImgData)
-            Return Image.FromStream(ms)
-        End Using
+        ' The stream must stay open for the lifetime of the returned image.
+        Dim ms As New IO.MemoryStream(ImgData)
+        Return Image.FromStream(ms)
     End Function
 
     Friend Sub Ricalibra(distanzaMisurata As Single, distanzaReale As Single)
