@@ -75,8 +75,10 @@ Partial Public Class MdiForm1
                         ' same warning.
                         esistonoMaterialiElementi = True
                         For i As Integer = 0 To elementiSenzaMateriale.Count - 1
+                            Do While materiali.Count <= elementiSenzaMateriale(i)
                             materiali.Add(New Materiale(df.sf(129965), Drawing.Color.Red, 100000, 0.3, 1, 25, 1, 0, 0, 3846.153, 3846.153, 0.02, 240, 240,
                                                     gestoreCurveDecadimento.Curve(0).Name, 100, 15, 36, 20, Materiale.CriteriDiRottura.EquivalentElastic, 0.000001, 0.000001))
+                            Loop
                         Next
                     End If
                     ' The list is reused for beam materials; geosynthetics, linear elements and
@@ -108,7 +110,9 @@ Partial Public Class MdiForm1
                         ' materials were missing.
                         If esistonoMaterialiElementi = False Then MessageBox.Show(Lr(1643, df.sf(129888)), Nothing, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                         For i As Integer = 0 To elementiSenzaMateriale.Count - 1
+                            Do While materialiBeam.Count <= elementiSenzaMateriale(i)
                             materialiBeam.Add(New MaterialeBeam(df.sf(129965), Drawing.Color.Red, 10000000, 0.01, 0.000675, 3846153.8, 0.0033333334, 25, 100, 0.2, 0.02))
+                            Loop
                         Next
                     End If
                     Me.Form_Disegno.Redraw(False)
@@ -367,7 +371,9 @@ Partial Public Class MdiForm1
                     Clipboard.Clear()
                     ' The clipboard image always has a fixed size of 1920 by 1080, whatever the
                     ' size of the window.
-                    Clipboard.SetImage(Cad.GetBitmapCurrentView(1920, 1080))
+                    Using bmpVista = Cad.GetBitmapCurrentView(1920, 1080)
+                        Clipboard.SetImage(bmpVista)
+                    End Using
                     Notify(GetProductName(), Icon, df.sf(129116))
                 End Using
             End If
