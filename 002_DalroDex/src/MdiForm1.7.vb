@@ -402,14 +402,13 @@ Fine:
         For Each fp As String In My.Settings.Recenti
             Dim s As New CancellationTokenSource
             s.CancelAfter(200)
-            ' The existence check runs as a task. A check that faults or is cancelled throws from
-            ' Wait, and that entry is left out.
+            ' The existence check runs as a task. A check that faults, is cancelled or does not
+            ' finish within the wait is left out.
             Dim t = Task(Of Boolean).Run(Function()
                                              Return My.Computer.FileSystem.FileExists(fp)
                                          End Function, s.Token)
             Try
-                t.Wait()
-                If t.Result Then
+                If t.Wait(200) AndAlso t.Result Then
                     ' Grows the array by one slot for each file found.
                     ReDim Preserve l(l.Length)
                     l(l.Length - 1) = fp
@@ -431,7 +430,7 @@ Fine:
         With My.Settings.Recenti
             ' The list is capped at 10 entries; index 0 holds the oldest one, which is dropped to
             ' make room.
-            If .Count = 10 Then
+            If .Count = 10 AndAlso Not .Contains(path) Then
                 .RemoveAt(0)
             End If
             ' An existing entry is moved to the end rather than duplicated, so it becomes the most
