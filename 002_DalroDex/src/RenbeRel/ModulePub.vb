@@ -73,6 +73,9 @@ Module ModulePub
 
                 S1 = LineInput(1)       ' Read line into variable.
                 S = Split(S1, df.sf(80251))
+                If Row > UBound(MyPar, 1) Or UBound(S) > UBound(MyPar, 2) Then
+                    MyPar = GrowPar(MyPar, Math.Max(CInt(Row), UBound(MyPar, 1) * 2), Math.Max(UBound(S), UBound(MyPar, 2)))
+                End If
 
                 With ResFile
 
@@ -110,6 +113,16 @@ Module ModulePub
 
         LoadResourcesFromFile = True
 
+    End Function
+
+    Private Function GrowPar(ByVal Src(,) As String, ByVal Rows As Integer, ByVal Cols As Integer) As String(,)
+        Dim Dst(Rows, Cols) As String
+        For r As Integer = 0 To UBound(Src, 1)
+            For c As Integer = 0 To UBound(Src, 2)
+                Dst(r, c) = Src(r, c)
+            Next c
+        Next r
+        Return Dst
     End Function
 
     Public Function Lr(ID As Integer, Optional ByRef substring As Object = "") As String
