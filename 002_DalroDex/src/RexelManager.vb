@@ -64,6 +64,7 @@ Public Class RexelManager
                                 If Not dest.StartsWith(baseDir, StringComparison.OrdinalIgnoreCase) Then
                                     Throw New InvalidDataException("Percorso non valido nell'archivio: " & entry.FullName)
                                 End If
+                                Directory.CreateDirectory(Path.GetDirectoryName(dest))
                                 entry.ExtractToFile(dest)
 
                                 ' Apri il file .zip estratto per la lettura
