@@ -151,13 +151,14 @@ Public Class StepProgressBar
             End Using
 
             ' -- disegna il numero di fase al centro
-            Dim sf As New StringFormat() With {
+            Using sf As New StringFormat() With {
             .Alignment = StringAlignment.Center,
             .LineAlignment = StringAlignment.Center
         }
             Using br As New SolidBrush(fg)
                 ' The 1-based label is centred on the circle centre by the StringFormat.
                 g.DrawString((i + 1).ToString(), Font, br, pts(i), sf)
+            End Using
             End Using
         Next
     End Sub
