@@ -94,6 +94,7 @@ Public Class Updater_GenerazioneMesh
                 ' A 20 ms pause gives about 50 passes a second at most.
                 Thread.Sleep(20)
             Catch
+                Thread.Sleep(20)
             End Try
         End While
     End Sub

@@ -1,6 +1,7 @@
 Option Explicit On
 
 Imports System.Threading
+Imports System.Diagnostics
 
 <System.Runtime.Versioning.SupportedOSPlatform("windows")>
 Public Class Updater_Mdi
@@ -23,7 +24,7 @@ Private ciclo As Integer
     Public Sub DoActionUpdate()
         ' The flag is written from other threads. Volatile.Read makes sure the loop sees
         ' StopThread's write instead of a cached value.
-        While Volatile.Read(active)
+        While Volatile.Read(active) AndAlso Volatile.Read(t) Is Thread.CurrentThread
             ' Any exception, including the ThreadInterruptedException that StopThread raises
             ' inside Sleep, ends only the current pass. The loop then re-checks the flag and,
             ' after a stop, exits.
@@ -273,8 +274,13 @@ Private ciclo As Integer
                 Tutorial()
                 ' Sets the pace of the loop and is the point where Interrupt wakes the thread.
                 Thread.Sleep(20)
-            Catch
-
+            Catch ex As ThreadInterruptedException
+            Catch ex As Exception
+                Debug.WriteLine(ex)
+                Try
+                    Thread.Sleep(20)
+                Catch
+                End Try
             End Try
 
         End While
