@@ -364,7 +364,7 @@ Partial Module BoltSegmentSolver
                         C1 = Fi21 * Fi13 + 4 * Fi22 * XI1 - Fi22 * Fi11 - 4 * Y1 * Fi13
                         ' A1 is zero when Fi14 and Fi24 both vanish, as in a parallelogram. The
                         ' equation is then linear in η.
-                        If A1 <> 0 Then
+                        If Math.Abs(A1) >= 0.0000000001 Then
                             ' A negative discriminant makes Math.Sqrt return NaN. Both range tests
                             ' then fail and NaN reaches the weights.
                             Fi2a = (-B1 + Math.Sqrt(Math.Pow(B1, 2) - 4 * A1 * C1)) / (2 * A1)
@@ -374,7 +374,7 @@ Partial Module BoltSegmentSolver
                             ' extrapolated coordinate.
                             If Fi2a >= -1 And Fi2a <= 1 Then Fi2 = Fi2a Else Fi2 = Fi2b
                         Else
-                            ' Reached only when A1 is exactly 0, where the equation reduces to
+                            ' Reached when A1 is zero or negligibly small, where the equation reduces to
                             ' B1·η + C1 = 0. B1 = 0 would give Infinity or NaN.
                             If Math.Abs(A1) < 0.0000000001 Then
                                 Fi2 = -C1 / B1
@@ -411,7 +411,7 @@ Partial Module BoltSegmentSolver
                         A1 = Fi14 * Fi23 - Fi24 * Fi12
                         B1 = Fi21 * Fi14 + Fi13 * Fi23 - Fi12 * Fi22 + 4 * XI2 * Fi24 - Fi11 * Fi24 - 4 * Y2 * Fi14
                         C1 = Fi21 * Fi13 + 4 * Fi22 * XI2 - Fi22 * Fi11 - 4 * Y2 * Fi13
-                        If A1 <> 0 Then
+                        If Math.Abs(A1) >= 0.0000000001 Then
                             Fi2a = (-B1 + Math.Sqrt(Math.Pow(B1, 2) - 4 * A1 * C1)) / (2 * A1)
                             Fi2b = (-B1 - Math.Sqrt(Math.Pow(B1, 2) - 4 * A1 * C1)) / (2 * A1)
                             If Fi2a >= -1 And Fi2a <= 1 Then Fi4 = Fi2a Else Fi4 = Fi2b
@@ -528,7 +528,7 @@ Partial Module BoltSegmentSolver
                         A1 = Fi14 * Fi23 - Fi24 * Fi12
                         B1 = Fi21 * Fi14 + Fi13 * Fi23 - Fi12 * Fi22 + 4 * XI1 * Fi24 - Fi11 * Fi24 - 4 * Y1 * Fi14
                         C1 = Fi21 * Fi13 + 4 * Fi22 * XI1 - Fi22 * Fi11 - 4 * Y1 * Fi13
-                        If A1 <> 0 Then
+                        If Math.Abs(A1) >= 0.0000000001 Then
                             Fi2a = (-B1 + Math.Sqrt(Math.Pow(B1, 2) - 4 * A1 * C1)) / (2 * A1)
                             Fi2b = (-B1 - Math.Sqrt(Math.Pow(B1, 2) - 4 * A1 * C1)) / (2 * A1)
                             If Fi2a >= -1 And Fi2a <= 1 Then Fi2 = Fi2a Else Fi2 = Fi2b
@@ -578,7 +578,7 @@ Partial Module BoltSegmentSolver
                         A1 = Fi14 * Fi23 - Fi24 * Fi12
                         B1 = Fi21 * Fi14 + Fi13 * Fi23 - Fi12 * Fi22 + 4 * XI2 * Fi24 - Fi11 * Fi24 - 4 * Y2 * Fi14
                         C1 = Fi21 * Fi13 + 4 * Fi22 * XI2 - Fi22 * Fi11 - 4 * Y2 * Fi13
-                        If A1 <> 0 Then
+                        If Math.Abs(A1) >= 0.0000000001 Then
                             Fi2a = (-B1 + Math.Sqrt(Math.Pow(B1, 2) - 4 * A1 * C1)) / (2 * A1)
                             Fi2b = (-B1 - Math.Sqrt(Math.Pow(B1, 2) - 4 * A1 * C1)) / (2 * A1)
                             If Fi2a >= -1 And Fi2a <= 1 Then Fi4 = Fi2a Else Fi4 = Fi2b
