@@ -276,8 +276,13 @@ Partial Friend Module BoltSegmentSolver
 
                     Dim D As Double = Pow(a1, 2) - 4 * a2 * a0
 
-                    root1 = (-a1 + Sqrt(D)) / (2 * a2)
-                    root2 = (-a1 - Sqrt(D)) / (2 * a2)
+                    If a1 > 0 Then
+                        root1 = 2 * a0 / (-a1 - Sqrt(D))
+                        root2 = (-a1 - Sqrt(D)) / (2 * a2)
+                    Else
+                        root1 = (-a1 + Sqrt(D)) / (2 * a2)
+                        root2 = 2 * a0 / (-a1 + Sqrt(D))
+                    End If
 
                     Dim counter As Integer
                     ' root1 is kept when it lies in [-1, 1], ends included. Otherwise root2 is
@@ -300,10 +305,15 @@ Partial Friend Module BoltSegmentSolver
                     EtaAtt = -a0 / a1
                 End If
 
-                ' ξ is taken from the x relation alone. Sigy3 + η·Sigy4 is zero when the ξ
-                ' direction has no x extent, for example a rectangle numbered so that its node 1
-                ' to node 2 edge is vertical. The division then gives Infinity or NaN.
-                CsiAtt = (4 * XMedio1 - (Sigy1 + EtaAtt * Sigy2)) / (Sigy3 + EtaAtt * Sigy4)
+                ' ξ is taken from the x or y relation, whichever has the larger ξ coefficient.
+                ' Sigy3 + η·Sigy4 is zero when the ξ direction has no x extent, for example a
+                ' rectangle numbered so that its node 1 to node 2 edge is vertical; the y relation
+                ' is used then.
+                If Abs(Sigy3 + EtaAtt * Sigy4) >= Abs(Sigx3 + EtaAtt * Sigx4) Then
+                    CsiAtt = (4 * XMedio1 - (Sigy1 + EtaAtt * Sigy2)) / (Sigy3 + EtaAtt * Sigy4)
+                Else
+                    CsiAtt = (4 * YMedio1 - (Sigx1 + EtaAtt * Sigx2)) / (Sigx3 + EtaAtt * Sigx4)
+                End If
 
                 ' 1 / 4 is floating-point division in Visual Basic (0.25); integer division \
                 ' would give 0. At the example point (ξ 0.5, η -0.5) the weights are 0.1875,
@@ -342,8 +352,13 @@ Partial Friend Module BoltSegmentSolver
 
                     Dim D As Double = Pow(a1, 2) - 4 * a2 * a0
 
-                    root1 = (-a1 + Sqrt(D)) / (2 * a2)
-                    root2 = (-a1 - Sqrt(D)) / (2 * a2)
+                    If a1 > 0 Then
+                        root1 = 2 * a0 / (-a1 - Sqrt(D))
+                        root2 = (-a1 - Sqrt(D)) / (2 * a2)
+                    Else
+                        root1 = (-a1 + Sqrt(D)) / (2 * a2)
+                        root2 = 2 * a0 / (-a1 + Sqrt(D))
+                    End If
 
                     Dim counter As Integer
                     If root1 >= -1 And root1 <= 1 Then
@@ -360,7 +375,11 @@ Partial Friend Module BoltSegmentSolver
                     EtaAttBis = -a0 / a1
                 End If
 
-                CsiAttBis = (4 * XMedio2 - (Sigy1 + EtaAttBis * Sigy2)) / (Sigy3 + EtaAttBis * Sigy4)
+                If Abs(Sigy3 + EtaAttBis * Sigy4) >= Abs(Sigx3 + EtaAttBis * Sigx4) Then
+                    CsiAttBis = (4 * XMedio2 - (Sigy1 + EtaAttBis * Sigy2)) / (Sigy3 + EtaAttBis * Sigy4)
+                Else
+                    CsiAttBis = (4 * YMedio2 - (Sigx1 + EtaAttBis * Sigx2)) / (Sigx3 + EtaAttBis * Sigx4)
+                End If
 
                 NTCM(2, 1) = 1 / 4 * (1 - CsiAttBis) * (1 - EtaAttBis)
                 NTCM(2, 2) = 1 / 4 * (1 + CsiAttBis) * (1 - EtaAttBis)
@@ -434,8 +453,13 @@ Partial Friend Module BoltSegmentSolver
 
                     Dim D As Double = Pow(a1, 2) - 4 * a2 * a0
 
-                    root1 = (-a1 + Sqrt(D)) / (2 * a2)
-                    root2 = (-a1 - Sqrt(D)) / (2 * a2)
+                    If a1 > 0 Then
+                        root1 = 2 * a0 / (-a1 - Sqrt(D))
+                        root2 = (-a1 - Sqrt(D)) / (2 * a2)
+                    Else
+                        root1 = (-a1 + Sqrt(D)) / (2 * a2)
+                        root2 = 2 * a0 / (-a1 + Sqrt(D))
+                    End If
 
                     Dim counter As Integer
                     If root1 >= -1 And root1 <= 1 Then           'preso il subset valido
@@ -452,7 +476,11 @@ Partial Friend Module BoltSegmentSolver
                     EtaAtt = -a0 / a1
                 End If
 
-                CsiAtt = (4 * XMedio1 - (Sigy1 + EtaAtt * Sigy2)) / (Sigy3 + EtaAtt * Sigy4)
+                If Abs(Sigy3 + EtaAtt * Sigy4) >= Abs(Sigx3 + EtaAtt * Sigx4) Then
+                    CsiAtt = (4 * XMedio1 - (Sigy1 + EtaAtt * Sigy2)) / (Sigy3 + EtaAtt * Sigy4)
+                Else
+                    CsiAtt = (4 * YMedio1 - (Sigx1 + EtaAtt * Sigx2)) / (Sigx3 + EtaAtt * Sigx4)
+                End If
 
                 ' N1 here equals the usual -0.25·(1-ξ)·(1-η)·(1+ξ+η). Midside nodes 5 to 8 lie on
                 ' η = -1, ξ = +1, η = +1 and ξ = -1. At ξ = η = 0 each corner gets -0.25 and each
@@ -506,8 +534,13 @@ Partial Friend Module BoltSegmentSolver
 
                     Dim D As Double = Pow(a1, 2) - 4 * a2 * a0
 
-                    root1 = (-a1 + Sqrt(D)) / (2 * a2)
-                    root2 = (-a1 - Sqrt(D)) / (2 * a2)
+                    If a1 > 0 Then
+                        root1 = 2 * a0 / (-a1 - Sqrt(D))
+                        root2 = (-a1 - Sqrt(D)) / (2 * a2)
+                    Else
+                        root1 = (-a1 + Sqrt(D)) / (2 * a2)
+                        root2 = 2 * a0 / (-a1 + Sqrt(D))
+                    End If
 
                     Dim counter As Integer
                     If root1 >= -1 And root1 <= 1 Then
@@ -524,7 +557,11 @@ Partial Friend Module BoltSegmentSolver
                     EtaAttBis = -a0 / a1
                 End If
 
-                CsiAttBis = (4 * XMedio2 - (Sigy1 + EtaAttBis * Sigy2)) / (Sigy3 + EtaAttBis * Sigy4)
+                If Abs(Sigy3 + EtaAttBis * Sigy4) >= Abs(Sigx3 + EtaAttBis * Sigx4) Then
+                    CsiAttBis = (4 * XMedio2 - (Sigy1 + EtaAttBis * Sigy2)) / (Sigy3 + EtaAttBis * Sigy4)
+                Else
+                    CsiAttBis = (4 * YMedio2 - (Sigx1 + EtaAttBis * Sigx2)) / (Sigx3 + EtaAttBis * Sigx4)
+                End If
 
                 NTCM(2, 1) = 0.25 * (1 - CsiAttBis) * (EtaAttBis - 1) * (1 + CsiAttBis + EtaAttBis)
                 NTCM(2, 2) = 0.25 * (1 + CsiAttBis) * (EtaAttBis - 1) * (1 - CsiAttBis + EtaAttBis)
