@@ -204,7 +204,7 @@ Partial Friend Module ElementMath
 				' a2 is exactly zero for a parallelogram, which takes the linear branch. Example:
 				' square nodes (0,0), (2,0), (2,2), (0,2) with point (1.5, 0.5) give a2 = 0, b1 =
 				' 16 and b2 = 8. So eta = -0.5, and then ksi = (6 - 4) / 4 = 0.5.
-				If a2 <> 0 Then
+				If Math.Abs(a2) >= 10 ^ (-10) Then
 					' A negative discriminant makes Math.Sqrt return NaN, which passes into both
 					' roots and every shape function.
 					eta1a = (-b1 + Math.Sqrt(Math.Pow(b1, 2) - 4 * a2 * b2)) / (2 * a2)
@@ -262,7 +262,7 @@ Partial Friend Module ElementMath
 				a2 = c4 * d2 - d4 * c2
 				b1 = d1 * c4 + c3 * d2 - c2 * d3 + 4 * xi * d4 - c1 * d4 - 4 * yi * c4
 				b2 = d1 * c3 + 4 * d3 * xi - d3 * c1 - 4 * yi * c3
-				If a2 <> 0 Then
+				If Math.Abs(a2) >= 10 ^ (-10) Then
 					eta1a = (-b1 + Math.Sqrt(Math.Pow(b1, 2) - 4 * a2 * b2)) / (2 * a2)
 					eta2a = (-b1 - Math.Sqrt(Math.Pow(b1, 2) - 4 * a2 * b2)) / (2 * a2)
 					Dim test As Integer
@@ -339,7 +339,7 @@ Partial Friend Module ElementMath
 				a2 = c4 * d2 - d4 * c2
 				b1 = d1 * c4 + c3 * d2 - c2 * d3 + 4 * x * d4 - c1 * d4 - 4 * y * c4
 				b2 = d1 * c3 + 4 * d3 * x - d3 * c1 - 4 * y * c3
-				If a2 <> 0 Then
+				If Math.Abs(a2) >= 10 ^ (-10) Then
 					eta1a = (-b1 + Math.Sqrt(Math.Pow(b1, 2) - 4 * a2 * b2)) / (2 * a2)
 					eta2a = (-b1 - Math.Sqrt(Math.Pow(b1, 2) - 4 * a2 * b2)) / (2 * a2)
 					Dim test As Integer
@@ -400,7 +400,7 @@ Partial Friend Module ElementMath
 				a2 = c4 * d2 - d4 * c2
 				b1 = d1 * c4 + c3 * d2 - c2 * d3 + 4 * xi * d4 - c1 * d4 - 4 * yi * c4
 				b2 = d1 * c3 + 4 * d3 * xi - d3 * c1 - 4 * yi * c3
-				If a2 <> 0 Then
+				If Math.Abs(a2) >= 10 ^ (-10) Then
 					eta1a = (-b1 + Math.Sqrt(Math.Pow(b1, 2) - 4 * a2 * b2)) / (2 * a2)
 					eta2a = (-b1 - Math.Sqrt(Math.Pow(b1, 2) - 4 * a2 * b2)) / (2 * a2)
 					Dim test As Integer
