@@ -1072,12 +1072,12 @@ Module AnalysisRunner
                     ' bolt is also left out of the stiffness below.
                     If Math.Abs(boltForces(boltCount, 1)) > ModelData.BeamMaterialTypes(ModelData.BoltElementTypes(k).MaterialType).YieldStrength Then
                         If Not ModelData.BoltElementTypes(k).Yielded Then
-                            ' Math.Atan returns −π/2 to π/2, so swapping the bolt ends gives the
-                            ' same angle. Equal x values use 1.57079635, about π/2.
+                            ' Math.Atan2 keeps the direction from the first end to the second.
+                            ' Equal x values use about ±π/2, by the sign of the y difference.
                             If ModelData.BoltElementTypes(k).x(2) - ModelData.BoltElementTypes(k).x(1) <> 0 Then
-                                angle = Math.Atan((ModelData.BoltElementTypes(k).Y(2) - ModelData.BoltElementTypes(k).Y(1)) / (ModelData.BoltElementTypes(k).x(2) - ModelData.BoltElementTypes(k).x(1)))
+                                angle = Math.Atan2(ModelData.BoltElementTypes(k).Y(2) - ModelData.BoltElementTypes(k).Y(1), ModelData.BoltElementTypes(k).x(2) - ModelData.BoltElementTypes(k).x(1))
                             Else
-                                angle = 1.57079635
+                                angle = If(ModelData.BoltElementTypes(k).Y(2) - ModelData.BoltElementTypes(k).Y(1) < 0, -1.57079635, 1.57079635)
                             End If
                             endForces(1, 1) = Math.Abs(Math.Abs(boltForces(boltCount, 1))) * Math.Cos(angle)
                             endForces(2, 1) = Math.Abs(Math.Abs(boltForces(boltCount, 1))) * Math.Sin(angle)
@@ -1118,9 +1118,9 @@ Module AnalysisRunner
                     If Math.Abs(geoForces(k, 1)) > ModelData.BeamMaterialTypes(ModelData.GeosyntheticElementTypes(k).MaterialType).YieldStrength Then
                         If Not ModelData.GeosyntheticElementTypes(k).Yielded Then
                             If ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(2)).x - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(1)).x <> 0 Then
-                                angle = Math.Atan((ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(1)).Y) / (ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(2)).x - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(1)).x))
+                                angle = Math.Atan2(ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(1)).Y, ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(2)).x - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(1)).x)
                             Else
-                                angle = 1.57079635
+                                angle = If(ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(k).Nodes(1)).Y < 0, -1.57079635, 1.57079635)
                             End If
                             endForces(1, 1) = Math.Abs(geoForces(k, 1)) * Math.Cos(angle)
                             endForces(2, 1) = Math.Abs(geoForces(k, 1)) * Math.Sin(angle)

@@ -391,13 +391,13 @@ Partial Module ElementMath
                     If Abs(ArchForce(ShellCount, 1)) > ModelData.BeamMaterialTypes(ModelData.BoltElementTypes(Ni).MaterialType).YieldStrength Then
                         If Not ModelData.BoltElementTypes(Ni).Yielded Then
                             ' A member with equal X ends is vertical and would divide by zero, so
-                            ' it takes 1.57079635 (about Pi/2) directly. Atan returns angles only
-                            ' in (-Pi/2, Pi/2), so the sign of the force comes from the pairs
-                            ' below, not from the angle.
+                            ' it takes about plus or minus Pi/2 by the sign of the Y difference. Atan2
+                            ' keeps the direction from the first end to the second, along which the
+                            ' pairs below set the sign of the force.
                             If ModelData.BoltElementTypes(Ni).X(2) - ModelData.BoltElementTypes(Ni).X(1) <> 0 Then
-                                Angle = Atan((ModelData.BoltElementTypes(Ni).Y(2) - ModelData.BoltElementTypes(Ni).Y(1)) / (ModelData.BoltElementTypes(Ni).X(2) - ModelData.BoltElementTypes(Ni).X(1)))
+                                Angle = Atan2(ModelData.BoltElementTypes(Ni).Y(2) - ModelData.BoltElementTypes(Ni).Y(1), ModelData.BoltElementTypes(Ni).X(2) - ModelData.BoltElementTypes(Ni).X(1))
                             Else
-                                Angle = 1.57079635
+                                Angle = If(ModelData.BoltElementTypes(Ni).Y(2) - ModelData.BoltElementTypes(Ni).Y(1) < 0, -1.57079635, 1.57079635)
                             End If
                             LocalForces(1, 1) = Abs(Abs(ArchForce(ShellCount, 1))) * Cos(Angle)
                             LocalForces(2, 1) = Abs(Abs(ArchForce(ShellCount, 1))) * Sin(Angle)
@@ -445,9 +445,9 @@ Partial Module ElementMath
                     If Abs(Vi(Ni, 1)) > ModelData.BeamMaterialTypes(ModelData.GeosyntheticElementTypes(Ni).MaterialType).YieldStrength Then
                         If Not ModelData.GeosyntheticElementTypes(Ni).Yielded Then
                             If ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(2)).X - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(1)).X <> 0 Then
-                                Angle = Atan((ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(1)).Y) / (ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(2)).X - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(1)).X))
+                                Angle = Atan2(ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(1)).Y, ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(2)).X - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(1)).X)
                             Else
-                                Angle = 1.57079635
+                                Angle = If(ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(Ni).Nodes(1)).Y < 0, -1.57079635, 1.57079635)
                             End If
                             LocalForces(1, 1) = Abs(Vi(Ni, 1)) * Cos(Angle)
                             LocalForces(2, 1) = Abs(Vi(Ni, 1)) * Sin(Angle)

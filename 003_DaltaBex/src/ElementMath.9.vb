@@ -318,14 +318,14 @@ Partial Module ElementMath
                     If Abs(shellForces(shellIndex, 1)) > ModelData.BeamMaterialTypes(ModelData.BoltElementTypes(idx).MaterialType).YieldStrength Then
                         If Not ModelData.BoltElementTypes(idx).Yielded Then
                             ' A zero x difference would divide by zero. Vertical members take
-                            ' about pi/2 instead.
+                            ' about plus or minus pi/2 instead, by the sign of the y difference.
                             If ModelData.BoltElementTypes(idx).x(2) - ModelData.BoltElementTypes(idx).x(1) <> 0 Then
-                                ' Atan keeps the angle within plus or minus 90°. The two ends get
-                                ' equal and opposite loads from the force magnitude, so the
-                                ' member's direction sign does not matter.
-                                angle = Atan((ModelData.BoltElementTypes(idx).Y(2) - ModelData.BoltElementTypes(idx).Y(1)) / (ModelData.BoltElementTypes(idx).x(2) - ModelData.BoltElementTypes(idx).x(1)))
+                                ' Atan2 keeps the angle in the quadrant of the direction from the
+                                ' first end to the second. The two ends get equal and opposite
+                                ' loads from the force magnitude along that direction.
+                                angle = Atan2(ModelData.BoltElementTypes(idx).Y(2) - ModelData.BoltElementTypes(idx).Y(1), ModelData.BoltElementTypes(idx).x(2) - ModelData.BoltElementTypes(idx).x(1))
                             Else
-                                angle = 1.57079635
+                                angle = If(ModelData.BoltElementTypes(idx).Y(2) - ModelData.BoltElementTypes(idx).Y(1) < 0, -1.57079635, 1.57079635)
                             End If
                             endForces(1, 1) = Abs(Abs(shellForces(shellIndex, 1))) * Cos(angle)
                             endForces(2, 1) = Abs(Abs(shellForces(shellIndex, 1))) * Sin(angle)
@@ -367,10 +367,10 @@ Partial Module ElementMath
                     If Abs(damperForces(idx, 1)) > ModelData.BeamMaterialTypes(ModelData.GeosyntheticElementTypes(idx).MaterialType).YieldStrength Then
                         If Not ModelData.GeosyntheticElementTypes(idx).Yielded Then
                             If ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(2)).x - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(1)).x <> 0 Then
-                                angle = Atan((ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(1)).Y) /
-                                             (ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(2)).x - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(1)).x))
+                                angle = Atan2(ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(1)).Y,
+                                              ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(2)).x - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(1)).x)
                             Else
-                                angle = 1.57079635
+                                angle = If(ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(idx).Nodes(1)).Y < 0, -1.57079635, 1.57079635)
                             End If
                             endForces(1, 1) = Abs(damperForces(idx, 1)) * Cos(angle)
                             endForces(2, 1) = Abs(damperForces(idx, 1)) * Sin(angle)

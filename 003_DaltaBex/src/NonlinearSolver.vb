@@ -793,12 +793,12 @@ Module NonlinearSolver
                     BoltIndex += 1
                     If Math.Abs(BoltForces(BoltIndex, 1)) > ModelData.BeamMaterialTypes(ModelData.BoltElementTypes(i).MaterialType).YieldStrength Then
                         If Not ModelData.BoltElementTypes(i).Yielded Then
-                            ' A zero x span means a vertical member. The fixed angle of about pi/2
-                            ' avoids dividing by zero.
+                            ' A zero x span means a vertical member. An angle of about plus or minus pi/2
+                            ' by the sign of the y difference avoids dividing by zero.
                             If ModelData.BoltElementTypes(i).x(2) - ModelData.BoltElementTypes(i).x(1) <> 0 Then
-                                Angle = Math.Atan((ModelData.BoltElementTypes(i).Y(2) - ModelData.BoltElementTypes(i).Y(1)) / (ModelData.BoltElementTypes(i).x(2) - ModelData.BoltElementTypes(i).x(1)))
+                                Angle = Math.Atan2(ModelData.BoltElementTypes(i).Y(2) - ModelData.BoltElementTypes(i).Y(1), ModelData.BoltElementTypes(i).x(2) - ModelData.BoltElementTypes(i).x(1))
                             Else
-                                Angle = 1.57079635
+                                Angle = If(ModelData.BoltElementTypes(i).Y(2) - ModelData.BoltElementTypes(i).Y(1) < 0, -1.57079635, 1.57079635)
                             End If
                             AxialForces(1, 1) = Math.Abs(Math.Abs(BoltForces(BoltIndex, 1))) * Math.Cos(Angle)
                             AxialForces(2, 1) = Math.Abs(Math.Abs(BoltForces(BoltIndex, 1))) * Math.Sin(Angle)
@@ -839,9 +839,9 @@ Module NonlinearSolver
                     If Math.Abs(GeoForces(i, 1)) > ModelData.BeamMaterialTypes(ModelData.GeosyntheticElementTypes(i).MaterialType).YieldStrength Then
                         If Not ModelData.GeosyntheticElementTypes(i).Yielded Then
                             If ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(2)).x - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(1)).x <> 0 Then
-                                Angle = Math.Atan((ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(1)).Y) / (ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(2)).x - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(1)).x))
+                                Angle = Math.Atan2(ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(1)).Y, ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(2)).x - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(1)).x)
                             Else
-                                Angle = 1.57079635
+                                Angle = If(ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(2)).Y - ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(1)).Y < 0, -1.57079635, 1.57079635)
                             End If
                             AxialForces(1, 1) = Math.Abs(GeoForces(i, 1)) * Math.Cos(Angle)
                             AxialForces(2, 1) = Math.Abs(GeoForces(i, 1)) * Math.Sin(Angle)
