@@ -1047,7 +1047,7 @@ Module FiniteElementKernels
                         strain(3, elem, gp, stage) = 0
                         strain(4, elem, gp, stage) = 0
 
-                        If ModelData.StagedTypes(ResultBuffers.Iteration).Region(ModelData.ElementTypes(elem).RegionType) = StringTable.a(24094) Then
+                        If ModelData.StagedTypes(stage).Region(ModelData.ElementTypes(elem).RegionType) = StringTable.a(24094) Then
                             dims = 2
                             Select Case SimulationState.[Variant]
                                 Case 1
