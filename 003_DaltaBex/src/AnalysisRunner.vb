@@ -191,8 +191,8 @@ Module AnalysisRunner
                 Next
             End If
 
-            ReDim ModelData.TableAL(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
-            ReDim ModelData.TableAB(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
+            ReDim Preserve ModelData.TableAL(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
+            ReDim Preserve ModelData.TableAB(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
             ReDim ModelData.NodeNums(SimulationState.CellCount)
 
             ' nn and nels come back for the nodes and elements active in this stage, and neq is

@@ -257,9 +257,9 @@ e_u:
                 Next i
             End If
 
-            ' Tables are rebuilt every stage with six columns per stage.
-            ModelData.TableAL = New Object(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1)) {}
-            ModelData.TableAB = New Object(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1)) {}
+            ' Tables keep earlier stages' columns, six columns per stage.
+            ReDim Preserve ModelData.TableAL(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
+            ReDim Preserve ModelData.TableAB(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
             ' NodeNums is reset before BuildLocalNumbering, and a LocalName of 0 is tested below.
             ModelData.NodeNums = New NodeNum_Type(SimulationState.CellCount) {}
 

@@ -296,8 +296,8 @@ Module SimulationState
             End If
             ' Six columns per staged type plus column 0. For example, 3 stages give columns 0..18
             ' and Segments+1 rows.
-            ReDim ModelData.TableAL(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
-            ReDim ModelData.TableAB(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
+            ReDim Preserve ModelData.TableAL(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
+            ReDim Preserve ModelData.TableAB(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel2TextChanged(StringTable.Lookup(24543) & CStr(CInt(stageIndex)))
             ' Reallocated before numbering each stage. The extra-dof count below reads LocalName
             ' from it.
