@@ -588,10 +588,10 @@ Module StructuralSolver
             If ModelData.LinerElementTypes(elementIndex).Stage <= stage Then
                 linerCount += 1
                 elementMass = New Double(6, 6) {}
-                coordinates(1, 1) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(linerCount).LNodes(1)).x
-                coordinates(1, 2) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(linerCount).LNodes(1)).Y
-                coordinates(2, 1) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(linerCount).LNodes(2)).x
-                coordinates(2, 2) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(linerCount).LNodes(2)).Y
+                coordinates(1, 1) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(elementIndex).LNodes(1)).x
+                coordinates(1, 2) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(elementIndex).LNodes(1)).Y
+                coordinates(2, 1) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(elementIndex).LNodes(2)).x
+                coordinates(2, 2) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(elementIndex).LNodes(2)).Y
                 Select Case storageMode
                     Case 1
                         FiniteElementModule.FillQuadMatrix(elementMass, ModelData.BeamMaterialTypes(ModelData.LinerElementTypes(elementIndex).MaterialType).Density, ModelData.BeamMaterialTypes(ModelData.LinerElementTypes(elementIndex).MaterialType).area, coordinates)
@@ -831,10 +831,10 @@ Module StructuralSolver
                 elementMass = New Double(6, 6) {}
                 linerStiffness = New Double(6, 6) {}
                 elementDamping = New Double(6, 6) {}
-                coordinates(1, 1) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(linerCount).LNodes(1)).x
-                coordinates(1, 2) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(linerCount).LNodes(1)).Y
-                coordinates(2, 1) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(linerCount).LNodes(2)).x
-                coordinates(2, 2) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(linerCount).LNodes(2)).Y
+                coordinates(1, 1) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(elementIndex).LNodes(1)).x
+                coordinates(1, 2) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(elementIndex).LNodes(1)).Y
+                coordinates(2, 1) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(elementIndex).LNodes(2)).x
+                coordinates(2, 2) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(elementIndex).LNodes(2)).Y
                 Select Case massMode
                     Case 1
                         FiniteElementModule.FillQuadMatrix(elementMass, ModelData.BeamMaterialTypes(ModelData.LinerElementTypes(elementIndex).MaterialType).Density, ModelData.BeamMaterialTypes(ModelData.LinerElementTypes(elementIndex).MaterialType).area, coordinates)
