@@ -221,7 +221,14 @@ Public Class AnalysisFormsTests
                                 If Membro(d, "fg_input").Cols.Count = 3 Then Clic(d, "B_Genera") : Clic(d, "B_Ok")
                                 Return True
                             End Function)
-                Assert.Equal({"registrazione", "interna"}, CType(Membro(f, "DraggableListBox1"), ListBox).Items.Cast(Of String))
+                Dim lista As ListBox = Membro(f, "DraggableListBox1")
+                Assert.Equal({"registrazione", "interna"}, lista.Items.Cast(Of String))
+                ' Dragging swaps the records, whose names carry a path or an extension, and back.
+                For Each ordine In {({"interna", "registrazione"}), ({"registrazione", "interna"})}
+                    lista.Items.Clear() : lista.Items.AddRange(ordine) : lista.SelectedIndex = 0
+                    Chiama(f, "ListBox1_Dragged", lista, EventArgs.Empty)
+                    Assert.Equal(ordine, CType(Membro(f, "accelerogrammi"), List(Of Accelerogramma)).Select(Function(a) Path.GetFileNameWithoutExtension(a.Nome)))
+                Next
                 ConDialoghi(Sub() Clic(f, "B_Ok"))
             End Using
         End Using
@@ -229,6 +236,8 @@ Public Class AnalysisFormsTests
         Assert.Equal(itr, Module_Dati.accelerogrammi.Single.Nome)
         Assert.Equal(0.01F, Module_Dati.accelerogrammi(0).Passo)
         Assert.Equal({0, 0.5F, 1, -0.8F, 0.3F, 0}, Module_Dati.accelerogrammi(0).GroundAcceleration)
+        ' A step finer than the samples' spacing, as typed in the reading window, still reaches the last sample.
+        Assert.Equal(1.0F, New Accelerogramma("passo", {0, 0.02F, 0.04F}, {0, 0, 1}, 0.01F).GroundAcceleration.Last)
     End Sub
 
     ''' <summary>

@@ -87,6 +87,9 @@ Public Class ResultsTests
                 Dim uy = Enumerable.Range(2, r.NrNoduri).Select(Function(i) r.Frm_Displacements_VSFlexGrid1(i, 2)).ToList
                 Assert.True(uy.Min < 0)
                 Assert.Equal({uy.Min, uy.Max}, Scala(f))
+                ' The first band takes the low colour of the drawing options.
+                Dim giu = opzioniDisegno.PlotResult_ColoreDOWN
+                Assert.Equal({CShort(giu.R), CShort(giu.G), CShort(giu.B)}, {DisegnoRisultati.RColor(1), DisegnoRisultati.GColor(1), DisegnoRisultati.BColor(1)})
                 Dim canvas As Geostru.xDirectCad.Canvas = Membro(f, "Canvas1")
                 ConDialoghi(Sub()
                                 Chiama(f, "RibbonExecute", Membro(mdi, "RB_OpzioniDisegno_plotrisultati"), EventArgs.Empty)

@@ -173,6 +173,74 @@ Public Class SolverStaticTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The staged analyses that share out a distributed load or keep the nail tables a stage at a time: the linear one (as its
+    ''' window sets it) and the nonlinear one with both stiffness updates.
+    ''' </summary>
+    Private Shared ReadOnly Analisi As (tipo As Solver.TipiAnalisi, rigidezza As Short)() = {
+        (Solver.TipiAnalisi.LinearAnalysis, 1S), (Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction, 1S), (Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction, 2S)}
+
+    Private Shared Function Blocco(caso As (tipo As Solver.TipiAnalisi, rigidezza As Short), nx As Integer, ny As Integer, nFasi As Integer, gamma As Double) As SolverModello
+        Dim m As New SolverModello(nx, ny, nx, ny, nFasi) With {.selfWeight = caso.rigidezza}
+        If caso.tipo = Solver.TipiAnalisi.LinearAnalysis Then
+            m.initialGeostaticStress = 1 : m.solutionMode = 2 : m.structuralAnalysisMode = 2 : m.GMultipleModalAcceleration = 1 : m.tipoRisultatiInterfaccia = 1 : m.GTipoAcquaDelTerreno = 0
+        End If
+        m.Materiale(1000, 0.3, gamma, If(caso.tipo = Solver.TipiAnalisi.LinearAnalysis, "Elastic", ClassDefaultValues.sf(61195)))
+        Return m
+    End Function
+
+    ''' <summary>
+    ''' A load growing from 0 to 60 kPa along the 1 m top edge of a weightless cell moves the top as the consistent nodal
+    ''' forces L (2 q1 + q2) / 6 = 10 and L (q1 + 2 q2) / 6 = 20 kN do.
+    ''' </summary>
+    <Fact>
+    Public Sub CaricoDistribuitoTrapezoidale()
+        For Each caso In Analisi
+            Dim m = Blocco(caso, 1, 1, 1, 0)
+            m.Distribuiti = {Nothing, New Distributed_Loads_Type With {.Name = 2, .NODE1 = m.Nodo(0, 1), .NODE2 = m.Nodo(1, 1), .q1 = 0, .q2 = 60, .StageStart = 1, .StageEnd = 1}}
+            Dim nodali = Blocco(caso, 1, 1, 1, 0)
+            nodali.Carico(m.Nodo(0, 1), 0, -10)
+            nodali.Carico(m.Nodo(1, 1), 0, -20)
+            Dim u = Esegui(m, caso.tipo).Frm_Displacements_VSFlexGrid1, atteso = Esegui(nodali, caso.tipo).Frm_Displacements_VSFlexGrid1
+            For Each n In {m.Nodo(0, 1), m.Nodo(1, 1)}
+                Assert.Equal(CDbl(atteso(n + 1, 2)), CDbl(u(n + 1, 2)), 6)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>A nail set in stage 1 keeps its stage 1 forces (columns 1 to 6) after stage 2 has run.</summary>
+    <Fact>
+    Public Sub ChiodoDellaPrimaFase()
+        For Each caso In Analisi
+            Dim m = Blocco(caso, 4, 2, 2, 20)
+            m.MaterialiBeam = {Nothing, New BeamMaterial_Type With {.Number = 1, .YoungModulus = 200000000.0, .area = 0.001, .InertialMoment = 0.000001, .ShearModulus = 80000000.0, .ShearArea = 0.001, .YieldStrength = 1000000.0}}
+            Dim chiodo As New Bolt_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 1, .ModelType = StringTable.a(37983), .Behaviour = StringTable.a(38346)}
+            chiodo.Initialize()
+            chiodo.x(1) = 0.25 : chiodo.Y(1) = 0.5 : chiodo.x(2) = 3.75 : chiodo.Y(2) = 0.5
+            m.Chiodi = {Nothing, chiodo}
+            Dim forze = Esegui(m, caso.tipo).Frm_GaussSTresses_VSFlexGrid3
+            Assert.NotNull(forze(2, 1))
+            Assert.NotNull(forze(2, 7))
+        Next
+    End Sub
+
+    ''' <summary>With the viscoplastic update a yielding geosynthetic moves the block alike whichever of its ends is given first.</summary>
+    <Fact>
+    Public Sub GeosinteticoSnervatoInEntrambiIVersi()
+        Dim u(1)(,) As Double
+        For verso = 0 To 1
+            Dim m = Blocco(Analisi(2), 4, 2, 1, 20)
+            m.MaterialiBeam = {Nothing, New BeamMaterial_Type With {.Number = 1, .YoungModulus = 200000000.0, .area = 0.001, .InertialMoment = 0.000001, .ShearModulus = 80000000.0, .ShearArea = 0.001, .YieldStrength = 0.001}}
+            Dim geo As New Geosynthetic_Element_Type With {.Name = 1, .MaterialType = 1, .Stage = 1, .Behaviour = StringTable.a(38346)}
+            geo.Initialize() : geo.Nodes(1 + verso) = m.Nodo(0, 1) : geo.Nodes(2 - verso) = m.Nodo(2, 1)
+            m.Geosintetici = {Nothing, geo}
+            u(verso) = Esegui(m, Analisi(2).tipo).Frm_Displacements_VSFlexGrid1
+        Next
+        For n = 1 To 15
+            Assert.Equal(u(0)(n + 1, 1), u(1)(n + 1, 1), 6)
+        Next
+    End Sub
+
     ''' <summary>Water table flat at y = 3 over a 4 m deep block: u = -gamma_w (3 - y) below it, nothing above.</summary>
     <Fact>
     Public Sub FaldaPiana()
