@@ -1,7 +1,7 @@
 Imports FortranTriangulation
 
 ''' <summary>
-''' The mesher driven as DalroDex drives it (MdiForm1.4.vb CreaTriangulationSolver, MdiForm1.8.vb).
+''' The mesher driven as DalroDex drives it (MdiForm1.Mesh.vb CreaTriangulationSolver, MdiForm1.ThreadMesh.vb).
 ''' The model: a 10 x 10 square (region 0) with a square hole 4..6 (region 1, given clockwise) and a
 ''' 6 x 10 region (region 2) sharing the side 1-2 with region 0. The library keeps one mesh per
 ''' process, so each result is read before the next Solver works.
@@ -20,7 +20,7 @@ Public Class MeshTests
         Return s
     End Function
 
-    ''' <summary>A new Solver fed with a mesh the way MdiForm1.8.vb feeds it (one spare row).</summary>
+    ''' <summary>A new Solver fed with a mesh the way MdiForm1.ThreadMesh.vb feeds it (one spare row).</summary>
     Private Shared Function Riassegna(nodi As PointF(), el As Integer(,), sei As Boolean) As Solver
         Dim s As New Solver
         s.AssegnaNodi(nodi)

@@ -12,48 +12,48 @@ Namespace Global.ExtraData
         Private Shared ReadOnly Pairs As Integer(,) = {
             {32940, 38346}, ' behaviour Randomica, the geosynthetic code written as the nail one (one solver id tests both): Module_Calcolo.vb:751 / Module_Calcolo.vb:732
             {32951, 38181}, ' behaviour Lineare, the geosynthetic code written as the nail one: Module_Calcolo.vb:751 / Module_Calcolo.vb:732
-            {7403, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.3.vb:122
-            {3449, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.3.vb:620
-            {12845, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.5.vb:43
-            {13656, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.6.vb:72
-            {61104, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.7.vb:262
-            {5186, 38135}, ' anchored bolt: Module_Calcolo.vb:726 / DisegnoRisultati.3.vb:506, DisegnoRisultati.2.vb:885,1254,1296
-            {7414, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.3.vb:118
-            {3409, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.3.vb:615
-            {5918, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.3.vb:301
-            {12861, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.5.vb:40
-            {13496, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.6.vb:59
-            {60126, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.7.vb:259
+            {7403, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.Deformate.vb:122
+            {3449, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.Deformate.vb:620
+            {12845, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.VettoriSpostamenti.vb:43
+            {13656, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.SmoothStresses.vb:72
+            {61104, 34100}, ' active region: Module_Calcolo.vb:938 / DisegnoRisultati.CurveDiLivello.vb:262
+            {5186, 38135}, ' anchored bolt: Module_Calcolo.vb:726 / DisegnoRisultati.Deformate.vb:506, DisegnoRisultati.ForzeInterne.vb:885,1254,1296
+            {7414, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.Deformate.vb:118
+            {3409, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.Deformate.vb:615
+            {5918, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.Deformate.vb:301
+            {12861, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.VettoriSpostamenti.vb:40
+            {13496, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.SmoothStresses.vb:59
+            {60126, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.CurveDiLivello.vb:259
             {24887, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.vb:574
             {25251, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.vb:375
             {25381, 22868}, ' phase label: DisegnoRisultati.vb:141 / DisegnoRisultati.vb:479
-            {7298, 22663}, ' no-stage label, testoFase before any Disegna (the animation's frames): DisegnoRisultati.vb:54 / DisegnoRisultati.3.vb:133
-            {13671, 22874}, ' stress x: DisegnoRisultati.vb:170 / DisegnoRisultati.6.vb:88
-            {13592, 22850}, ' stress y: DisegnoRisultati.vb:174 / DisegnoRisultati.6.vb:89
-            {13568, 22896}, ' stress xy: DisegnoRisultati.vb:178 / DisegnoRisultati.6.vb:90
-            {13622, 20382}, ' stress 1: DisegnoRisultati.vb:182 / DisegnoRisultati.6.vb:91
-            {13608, 20384}, ' stress 2: DisegnoRisultati.vb:186 / DisegnoRisultati.6.vb:92
-            {13767, 19533}, ' von Mises stress: DisegnoRisultati.vb:190 / DisegnoRisultati.6.vb:93
-            {13815, 19557}, ' strain x: DisegnoRisultati.vb:194 / DisegnoRisultati.6.vb:94
-            {13794, 19567}, ' strain y: DisegnoRisultati.vb:198 / DisegnoRisultati.6.vb:95
-            {13759, 19487}, ' strain xy: DisegnoRisultati.vb:202 / DisegnoRisultati.6.vb:96
-            {13738, 19653}, ' strain 1: DisegnoRisultati.vb:206 / DisegnoRisultati.6.vb:97
-            {10776, 19836}, ' strain 2: DisegnoRisultati.vb:210 / DisegnoRisultati.6.vb:98
-            {12022, 17802}, ' max shear strain: DisegnoRisultati.vb:214 / DisegnoRisultati.6.vb:99
-            {12207, 17836}, ' displacement x: DisegnoRisultati.vb:218 / DisegnoRisultati.6.vb:544
-            {11360, 31319}, ' displacement y: DisegnoRisultati.vb:222 / DisegnoRisultati.6.vb:557
-            {12081, 31326}, ' total displacement: DisegnoRisultati.vb:226 / DisegnoRisultati.6.vb:529
-            {11265, 29293}, ' total head (column 1): DisegnoRisultati.vb:230 / DisegnoRisultati.6.vb:574
-            {8377, 28910}, ' pore pressure (column 4): DisegnoRisultati.vb:234 / DisegnoRisultati.6.vb:616
-            {8369, 30319}, ' water table: DisegnoRisultati.vb:238 / DisegnoRisultati.6.vb:600
-            {8431, 30238}, ' pressure head (column 3): DisegnoRisultati.vb:242 / DisegnoRisultati.6.vb:587
-            {8567, 30408}, ' flow rate (column 2): DisegnoRisultati.vb:246 / DisegnoRisultati.6.vb:630
-            {9265, 30459}, ' total velocity (column 7): DisegnoRisultati.vb:250 / DisegnoRisultati.6.vb:643
-            {55547, 30569}, ' mode shape: DisegnoRisultati.vb:280 / DisegnoRisultati.6.vb:661
-            {13017, 26668}, ' displacement vectors: DisegnoRisultati.vb:286 / DisegnoRisultati.5.vb:158
-            {14063, 26668}, ' displacement vectors: DisegnoRisultati.vb:286 / DisegnoRisultati.5.vb:343
-            {13044, 30529}, ' velocity vectors: DisegnoRisultati.vb:255 / DisegnoRisultati.5.vb:159
-            {13966, 30529}, ' velocity vectors: DisegnoRisultati.vb:255 / DisegnoRisultati.5.vb:344
+            {7298, 22663}, ' no-stage label, testoFase before any Disegna (the animation's frames): DisegnoRisultati.vb:54 / DisegnoRisultati.Deformate.vb:133
+            {13671, 22874}, ' stress x: DisegnoRisultati.vb:170 / DisegnoRisultati.SmoothStresses.vb:88
+            {13592, 22850}, ' stress y: DisegnoRisultati.vb:174 / DisegnoRisultati.SmoothStresses.vb:89
+            {13568, 22896}, ' stress xy: DisegnoRisultati.vb:178 / DisegnoRisultati.SmoothStresses.vb:90
+            {13622, 20382}, ' stress 1: DisegnoRisultati.vb:182 / DisegnoRisultati.SmoothStresses.vb:91
+            {13608, 20384}, ' stress 2: DisegnoRisultati.vb:186 / DisegnoRisultati.SmoothStresses.vb:92
+            {13767, 19533}, ' von Mises stress: DisegnoRisultati.vb:190 / DisegnoRisultati.SmoothStresses.vb:93
+            {13815, 19557}, ' strain x: DisegnoRisultati.vb:194 / DisegnoRisultati.SmoothStresses.vb:94
+            {13794, 19567}, ' strain y: DisegnoRisultati.vb:198 / DisegnoRisultati.SmoothStresses.vb:95
+            {13759, 19487}, ' strain xy: DisegnoRisultati.vb:202 / DisegnoRisultati.SmoothStresses.vb:96
+            {13738, 19653}, ' strain 1: DisegnoRisultati.vb:206 / DisegnoRisultati.SmoothStresses.vb:97
+            {10776, 19836}, ' strain 2: DisegnoRisultati.vb:210 / DisegnoRisultati.SmoothStresses.vb:98
+            {12022, 17802}, ' max shear strain: DisegnoRisultati.vb:214 / DisegnoRisultati.SmoothStresses.vb:99
+            {12207, 17836}, ' displacement x: DisegnoRisultati.vb:218 / DisegnoRisultati.SmoothStresses.vb:544
+            {11360, 31319}, ' displacement y: DisegnoRisultati.vb:222 / DisegnoRisultati.SmoothStresses.vb:557
+            {12081, 31326}, ' total displacement: DisegnoRisultati.vb:226 / DisegnoRisultati.SmoothStresses.vb:529
+            {11265, 29293}, ' total head (column 1): DisegnoRisultati.vb:230 / DisegnoRisultati.SmoothStresses.vb:574
+            {8377, 28910}, ' pore pressure (column 4): DisegnoRisultati.vb:234 / DisegnoRisultati.SmoothStresses.vb:616
+            {8369, 30319}, ' water table: DisegnoRisultati.vb:238 / DisegnoRisultati.SmoothStresses.vb:600
+            {8431, 30238}, ' pressure head (column 3): DisegnoRisultati.vb:242 / DisegnoRisultati.SmoothStresses.vb:587
+            {8567, 30408}, ' flow rate (column 2): DisegnoRisultati.vb:246 / DisegnoRisultati.SmoothStresses.vb:630
+            {9265, 30459}, ' total velocity (column 7): DisegnoRisultati.vb:250 / DisegnoRisultati.SmoothStresses.vb:643
+            {55547, 30569}, ' mode shape: DisegnoRisultati.vb:280 / DisegnoRisultati.SmoothStresses.vb:661
+            {13017, 26668}, ' displacement vectors: DisegnoRisultati.vb:286 / DisegnoRisultati.VettoriSpostamenti.vb:158
+            {14063, 26668}, ' displacement vectors: DisegnoRisultati.vb:286 / DisegnoRisultati.VettoriSpostamenti.vb:343
+            {13044, 30529}, ' velocity vectors: DisegnoRisultati.vb:255 / DisegnoRisultati.VettoriSpostamenti.vb:159
+            {13966, 30529}, ' velocity vectors: DisegnoRisultati.vb:255 / DisegnoRisultati.VettoriSpostamenti.vb:344
             {26708, 31909}, ' Integer cell prefix: RisultatiEstesi.vb:267 / RisultatiEstesi.vb:552
             {26704, 31905}, ' Short cell prefix: RisultatiEstesi.vb:269 / RisultatiEstesi.vb:553
             {26719, 31916}, ' Single cell prefix: RisultatiEstesi.vb:271 / RisultatiEstesi.vb:554
@@ -76,7 +76,7 @@ Namespace Global.ExtraData
             32054, 32070, 32102, 32110, 32125, 32165}
         Private Shared ReadOnly Colours As Integer() = {23615, 33173, 33192, 33208, 33231, 33266, 34307, 34323, 34331, 34381, 34399, 34428}
         Private Shared ReadOnly Fonts As Integer() = {23363, 23569, 38638, 53797, 54237, 62851, 62946, 71701, 91814, 92503, 92537, 93738}
-        Private Shared ReadOnly NumberFormats As Integer() = {60016, 127218, 127763} ' 127763: the project file's date, MdiForm1.5.vb / MdiForm1.6.vb
+        Private Shared ReadOnly NumberFormats As Integer() = {60016, 127218, 127763} ' 127763: the project file's date, MdiForm1.SalvaProgetto.vb / MdiForm1.ApriProgetto.vb
         Private Shared ReadOnly TwoValueFormats As Integer() = {16161, 84249, 127181}
         Private Const FileFilter As Integer = 23332
         Private Const ResourceBaseName As Integer = 23096

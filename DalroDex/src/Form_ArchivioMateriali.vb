@@ -282,7 +282,7 @@ Public Class Form_ArchivioMateriali
 
     ''' <summary>
     ''' contenutoFileDB holds the curve names of the file that contain the field separator, as written
-    ''' (MdiForm1.6.vb). Such a name, stored whole in the material's curve field, would split into
+    ''' (MdiForm1.ApriProgetto.vb). Such a name, stored whole in the material's curve field, would split into
     ''' several fields: it is first replaced by the name without separators, the name under which the
     ''' curve was loaded, so that the material refers to a loaded curve.
     ''' </summary>

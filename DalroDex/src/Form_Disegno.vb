@@ -8,7 +8,7 @@ Imports Tipologie = DalroDex.Form_SceltaSelezione.Tipologie
 
 ''' <summary>
 ''' The drawing tab: the model drawn on Canvas1 for the current stage, the generic selection and the
-''' tools that pick or add objects with the mouse (Form_Disegno.2.vb).
+''' tools that pick or add objects with the mouse (Form_Disegno.Mouse.vb).
 ''' </summary>
 Partial Public Class Form_Disegno
 

@@ -18,36 +18,36 @@ Public NotInheritable Class StringTable
         {22764, 60503}, ' AbsorbentBoundary other normal: Module_Calcolo.vb:652 / StructuralSolver.vb:1238
         {22652, 61267}, ' damping, one frequency (FrequenzaSingola): Module_Calcolo.vb:297 / StructuralSolver.vb:804
         {22618, 61075}, ' damping, two frequencies (FrequenzaDoppia): Module_Calcolo.vb:296 / StructuralSolver.vb:812
-        {22603, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / ElementMath.8.vb:117
+        {22603, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / ElementMath.RunSolver.vb:117
         {23592, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / AnalysisRunner.vb:316
         {24121, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / FiniteElementKernels.vb:709
         {24330, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / NonlinearSolver.vb:301
         {24526, 61378}, ' stage seismic action: Module_Calcolo.vb:501 / SimulationState.vb:367
         {23722, 61378}, ' gravity region on: Module_Calcolo.vb:539 / StiffnessAssembler.vb:513
         {23993, 34100}, ' region active: Module_Calcolo.vb:938 / FiniteElementKernels.vb:58
-        {24066, 34100}, ' region active: Module_Calcolo.vb:938 / ElementMath.2.vb:95, ExcavationStageSolver.vb:340
+        {24066, 34100}, ' region active: Module_Calcolo.vb:938 / ElementMath.LoadsAndConvergence.vb:95, ExcavationStageSolver.vb:340
         {24094, 34100}, ' region active: Module_Calcolo.vb:938 / FiniteElementKernels.vb:1050
         {24125, 34100}, ' region active: Module_Calcolo.vb:938 / FiniteElementKernels.vb:922
-        {22667, 61218}, ' failure criterion Mohr-Coulomb: Module_Calcolo.vb:398 / ElementMath.9.vb:217
-        {23005, 61218}, ' failure criterion Mohr-Coulomb: Module_Calcolo.vb:398 / ElementMath.3.vb:271
+        {22667, 61218}, ' failure criterion Mohr-Coulomb: Module_Calcolo.vb:398 / ElementMath.UpdateElementStates.vb:217
+        {23005, 61218}, ' failure criterion Mohr-Coulomb: Module_Calcolo.vb:398 / ElementMath.StageForces.vb:271
         {24237, 61218}, ' failure criterion Mohr-Coulomb: Module_Calcolo.vb:398 / AnalysisRunner.vb:850
         {24283, 61218}, ' failure criterion Mohr-Coulomb: Module_Calcolo.vb:398 / NonlinearSolver.vb:636
-        {22637, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / ElementMath.8.vb:43
+        {22637, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / ElementMath.RunSolver.vb:43
         {22847, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / AnalysisRunner.vb:1062
-        {22963, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / StructuralSolver.vb:353, StiffnessAssembler.vb:279,300,573, BoltSegmentSolver.5.vb:39,170,312,485
-        {22978, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / ElementMath.3.vb:386
-        {23408, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / ElementMath.9.vb:316
+        {22963, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / StructuralSolver.vb:353, StiffnessAssembler.vb:279,300,573, BoltSegmentSolver.AssembleElementMatrices.vb:39,170,312,485
+        {22978, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / ElementMath.StageForces.vb:386
+        {23408, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / ElementMath.UpdateElementStates.vb:316
         {24036, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / AnalysisRunner.vb:132
         {24055, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / SimulationState.vb:250
         {24097, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / FiniteElementModule.vb:391
         {24256, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / NonlinearSolver.vb:793
         {24409, 38135}, ' bolt anchored: Module_Calcolo.vb:726 / NonlinearSolver.vb:100
         {22855, 38346}, ' behaviour Randomica (yielding): Module_Calcolo.vb:732,751 / AnalysisRunner.vb:1028
-        {22986, 38346}, ' behaviour Randomica (yielding): Module_Calcolo.vb:732,751 / ElementMath.3.vb:349
-        {23416, 38346}, ' behaviour Randomica (yielding): Module_Calcolo.vb:732,751 / ElementMath.9.vb:283
+        {22986, 38346}, ' behaviour Randomica (yielding): Module_Calcolo.vb:732,751 / ElementMath.StageForces.vb:349
+        {23416, 38346}, ' behaviour Randomica (yielding): Module_Calcolo.vb:732,751 / ElementMath.UpdateElementStates.vb:283
         {24264, 38346}, ' behaviour Randomica (yielding): Module_Calcolo.vb:732,751 / NonlinearSolver.vb:756
-        {22905, 34136}, ' liner with shear: Module_Calcolo.vb:815 / BoltSegmentSolver.2.vb:70
-        {24218, 33102}, ' liner without shear: Module_Calcolo.vb:815 / BoltSegmentSolver.2.vb:65
+        {22905, 34136}, ' liner with shear: Module_Calcolo.vb:815 / BoltSegmentSolver.BeamStiffness.vb:70
+        {24218, 33102}, ' liner without shear: Module_Calcolo.vb:815 / BoltSegmentSolver.BeamStiffness.vb:65
         {24017, 61290}, ' spectrum at end of construction: Module_Calcolo.vb:364 / FiniteElementModule.vb:66
         {24535, 61191}  ' spectrum of one phase: Module_Calcolo.vb:366 / FiniteElementModule.vb:71
     }
