@@ -201,10 +201,10 @@ Friend Module TriangulationIO
                 EdgeTables.BuildEdgeTable(elementCount, conn, neighbours)
             Case 3
                 ReDim neighbours(4, elementCount)
-                Triangulator2.BuildNeighbourTable(elementCount, conn, neighbours)
+                TriangleAdjacency.BuildNeighbourTable(elementCount, conn, neighbours)
             Case 4
                 ReDim neighbours(4, elementCount)
-                Triangulator2.BuildNeighbourTable(elementCount, conn, neighbours)
+                TriangleAdjacency.BuildNeighbourTable(elementCount, conn, neighbours)
         End Select
 
         ' The counting step must run before the fill step because it produces adjCount, which
@@ -218,7 +218,7 @@ Friend Module TriangulationIO
             Case 3
                 QuadTables.CountQuadNeighbours(nodeCount, elementCount, conn, neighbours, adjCount, pointers)
             Case 4
-                Triangulator2.CountTriangleEdges(nodeCount, elementCount, conn, neighbours, adjCount, pointers)
+                TriangleAdjacency.CountTriangleEdges(nodeCount, elementCount, conn, neighbours, adjCount, pointers)
         End Select
 
         ReDim adjacency(adjCount)
@@ -230,7 +230,7 @@ Friend Module TriangulationIO
             Case 3
                 QuadTables.FillQuadNeighbours(nodeCount, elementCount, conn, neighbours, adjCount, pointers, adjacency)
             Case 4
-                Triangulator2.BuildTriangleIndex(nodeCount, elementCount, conn, neighbours, adjCount, pointers, adjacency)
+                TriangleAdjacency.BuildTriangleIndex(nodeCount, elementCount, conn, neighbours, adjCount, pointers, adjacency)
         End Select
 
         ReDim perm(nodeCount)

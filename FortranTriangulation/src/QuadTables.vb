@@ -2,7 +2,7 @@
 ''' Node graph of 4-node quadrilaterals in the CSR form of TriangleTables: each corner is joined to
 ''' the other three (four sides and two diagonals). A side shared by two elements is listed only by
 ''' the lower-numbered one; sides are 1 = c1-c2, 2 = c2-c3, 3 = c3-c4, 4 = c4-c1, as in
-''' Triangulator2.BuildNeighbourTable.
+''' TriangleAdjacency.BuildNeighbourTable.
 ''' </summary>
 Module QuadTables
 

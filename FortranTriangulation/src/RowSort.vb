@@ -1,5 +1,5 @@
 ''' <summary>
-''' Row sort of the side tables (TriangleTables, EdgeTables, Triangulator2).
+''' Row sort of the side tables (TriangleTables, EdgeTables, TriangleAdjacency).
 ''' </summary>
 Friend Module RowSort
 

@@ -507,9 +507,9 @@ Partial Public Class Solver
         Select Case Elements_Type
             ' 3-node and 6-node meshes are refined the same way, and type 4 is left unchanged.
             Case 1
-                Diagnostics2.RefineElements()
+                MeshRefinement.RefineElements()
             Case 2
-                Diagnostics2.RefineElements()
+                MeshRefinement.RefineElements()
             Case 3
                 Throw New NotImplementedException()
             Case 4

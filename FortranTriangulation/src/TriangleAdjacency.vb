@@ -1,4 +1,4 @@
-Module Triangulator2
+Module TriangleAdjacency
 
     ''' <summary>
     ''' Sizes each node's neighbour list in CSR form. On return, node i's entries run from loc(i) to

@@ -1,4 +1,4 @@
-Module Module12
+Module Module_Coordinate
 
 #Region "SchimbaCoordinate"
 

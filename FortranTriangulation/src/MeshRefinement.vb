@@ -1,7 +1,7 @@
 ''' <summary>
 ''' Mesh refinement on the shared model data.
 ''' </summary>
-Friend Module Diagnostics2
+Friend Module MeshRefinement
 
     ''' <summary>
     ''' Splits every triangle into four at the middles of its sides (the existing midside nodes of a
