@@ -4,7 +4,7 @@ Module AnalysisRunner
     ''' Runs the staged elastic-plastic analysis. For each construction stage it renumbers the
     ''' active mesh, assembles and factorises the stiffness, then applies the stage load in steps.
     ''' Each step iterates until the out-of-balance ratio drops below tolerance or maxIterations is
-    ''' reached. Step results go to TableAX.
+    ''' reached. Step results go to NonlinearReport.
     ''' </summary>
     Public Sub AnalysisSettings(ByRef stepCount As Short, ByRef tolerance As Single, ByRef maxIterations As Short)
         Dim maxDisp As Double
@@ -161,8 +161,8 @@ Module AnalysisRunner
             linerForces(i, 4) = 0
         Next
 
-        ModelData.TableAB = Nothing
-        ModelData.TableAL = Nothing
+        ModelData.GaussStresses3 = Nothing
+        ModelData.Displacements4 = Nothing
         proceed = True
 
         If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
@@ -191,8 +191,8 @@ Module AnalysisRunner
                 Next
             End If
 
-            ReDim Preserve ModelData.TableAL(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
-            ReDim Preserve ModelData.TableAB(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
+            ReDim Preserve ModelData.Displacements4(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
+            ReDim Preserve ModelData.GaussStresses3(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
             ReDim ModelData.NodeNums(SimulationState.CellCount)
 
             ' nn and nels come back for the nodes and elements active in this stage, and neq is
@@ -375,7 +375,7 @@ Module AnalysisRunner
 
                     ' Exit For here leaves the load-step loop, not just the Do. With YScale 2,
                     ' stage 1 gets one equilibrium pass of its first step, with no convergence
-                    ' check, no totalDisp accumulation and no TableAX row.
+                    ' check, no totalDisp accumulation and no NonlinearReport row.
                     If SimulationState.YScale = 2 And stage = 1 Then
                         Exit For
                     End If
@@ -416,30 +416,30 @@ Module AnalysisRunner
                 ' ReDim Preserve can resize only the last dimension, so the rows are grown by
                 ' copying by hand. The table grows to at least loadStep + 1 rows, never shrinks
                 ' and keeps its column count.
-                Dim oldTable(,) As Object = ModelData.TableAX
-                Dim newTable(Math.Max(loadStep, oldTable.GetLength(0) - 1), ModelData.TableAX.GetLength(1) - 1) As Object
+                Dim oldTable(,) As Object = ModelData.NonlinearReport
+                Dim newTable(Math.Max(loadStep, oldTable.GetLength(0) - 1), ModelData.NonlinearReport.GetLength(1) - 1) As Object
                 For r As Integer = 0 To Math.Min(newTable.GetLength(0), oldTable.GetLength(0)) - 1
                     For c As Integer = 0 To Math.Min(newTable.GetLength(1), oldTable.GetLength(1)) - 1
                         newTable(r, c) = oldTable(r, c)
                     Next
                 Next
-                ModelData.TableAX = newTable
+                ModelData.NonlinearReport = newTable
                 oldTable = Nothing
 
                 ' Each stage takes four columns: load factor, iteration count, peak total
                 ' displacement and status. Stage 3 writes columns 8 to 11. The row is the
                 ' load-step number, so row 0 is not written here.
                 Dim column As Integer = 4 * (stage - 1)
-                ModelData.TableAX(loadStep, 0 + column) = Math.Round(loadFactor, 4)
-                ModelData.TableAX(loadStep, 2 + column) = Math.Round(maxDisp, 6)
-                ModelData.TableAX(loadStep, 1 + column) = iteration
+                ModelData.NonlinearReport(loadStep, 0 + column) = Math.Round(loadFactor, 4)
+                ModelData.NonlinearReport(loadStep, 2 + column) = Math.Round(maxDisp, 6)
+                ModelData.NonlinearReport(loadStep, 1 + column) = iteration
                 ' A step that needed exactly maxIterations gets the failure text even if it
                 ' converged on that pass. Failure ends the step loop here and ends the stage loop
                 ' after this stage's results are stored.
                 If iteration < maxIterations Then
-                    ModelData.TableAX(loadStep, 3 + column) = StringTable.GetString(24427)
+                    ModelData.NonlinearReport(loadStep, 3 + column) = StringTable.GetString(24427)
                 Else
-                    ModelData.TableAX(loadStep, 3 + column) = StringTable.GetString(24416)
+                    ModelData.NonlinearReport(loadStep, 3 + column) = StringTable.GetString(24416)
                     proceed = False
                     If Not proceed Then Exit For
                 End If
@@ -1564,7 +1564,7 @@ Module AnalysisRunner
 
     ''' <summary>
     ''' Pore pressure at each element node from the groundwater line active in each stage. It is
-    ''' written to TableAP at row node Name + 1, with the name in column 0 and the pressure in
+    ''' written to GroundWaterTable2 at row node Name + 1, with the name in column 0 and the pressure in
     ''' column stage.
     ''' </summary>
     Public Sub ComputeInterfaceNodes()
@@ -1584,8 +1584,8 @@ Module AnalysisRunner
         Dim lineA, slope As Double
         Dim stage As Short
 
-        ' ReDim without Preserve clears TableAP first.
-        ReDim ModelData.TableAP(SimulationState.CellCount + 2, ModelData.TableAP.GetLength(1))
+        ' ReDim without Preserve clears GroundWaterTable2 first.
+        ReDim ModelData.GroundWaterTable2(SimulationState.CellCount + 2, ModelData.GroundWaterTable2.GetLength(1))
         mode = SimulationState.[Variant]
         Select Case mode
             Case 1
@@ -1638,8 +1638,8 @@ Module AnalysisRunner
                         Else
                             pressure = -SimulationState.Shift * depth
                         End If
-                        ModelData.TableAP(ModelData.NodeTypes(ModelData.ElementTypes(iel).Nodes(k)).Name + 1, 0) = ModelData.NodeTypes(ModelData.ElementTypes(iel).Nodes(k)).Name
-                        ModelData.TableAP(ModelData.NodeTypes(ModelData.ElementTypes(iel).Nodes(k)).Name + 1, stage) = pressure
+                        ModelData.GroundWaterTable2(ModelData.NodeTypes(ModelData.ElementTypes(iel).Nodes(k)).Name + 1, 0) = ModelData.NodeTypes(ModelData.ElementTypes(iel).Nodes(k)).Name
+                        ModelData.GroundWaterTable2(ModelData.NodeTypes(ModelData.ElementTypes(iel).Nodes(k)).Name + 1, stage) = pressure
                     End If
                 Next
             Next
@@ -1649,7 +1649,7 @@ Module AnalysisRunner
     ''' <summary>
     ''' Steady groundwater flow per stage, with one head unknown per active node. It assembles the
     ''' matrix, applies sinks and fixed potentials, solves for heads and recovers nodal flows. It
-    ''' then writes seven columns per stage to TableAJ, plus inflow and outflow totals.
+    ''' then writes seven columns per stage to Displacements2, plus inflow and outflow totals.
     ''' </summary>
     Public Sub InitializeModel()
         Dim column As Short
@@ -1672,22 +1672,22 @@ Module AnalysisRunner
             Case 1
                 ReDim steering(SimulationState.Dimension, 6)
                 nodeDim = 1
-                ReDim ModelData.TableZ(SimulationState.Dimension, ModelData.TableZ.GetLength(1) - 1)
-                ReDim ModelData.TableZ(CInt(3.0 * SimulationState.Dimension), ModelData.TableZ.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses1(SimulationState.Dimension, ModelData.GaussStresses1.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses1(CInt(3.0 * SimulationState.Dimension), ModelData.GaussStresses1.GetLength(1) - 1)
             Case 2
                 ReDim steering(SimulationState.Dimension, 12)
                 nodeDim = 3
-                ReDim ModelData.TableZ(CInt(4.0 * SimulationState.Dimension), ModelData.TableZ.GetLength(1) - 1)
-                ReDim ModelData.TableAA(CInt(6.0 * SimulationState.Dimension), ModelData.TableAA.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses1(CInt(4.0 * SimulationState.Dimension), ModelData.GaussStresses1.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses2(CInt(6.0 * SimulationState.Dimension), ModelData.GaussStresses2.GetLength(1) - 1)
             Case 3
                 ReDim steering(SimulationState.Dimension, 8)
                 nodeDim = 4
-                ReDim ModelData.TableZ(CInt(5.0 * SimulationState.Dimension), ModelData.TableZ.GetLength(1) - 1)
-                ReDim ModelData.TableAA(CInt(4.0 * SimulationState.Dimension), ModelData.TableAA.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.Dimension), ModelData.GaussStresses1.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses2(CInt(4.0 * SimulationState.Dimension), ModelData.GaussStresses2.GetLength(1) - 1)
             Case 4
                 ReDim steering(SimulationState.Dimension, 16)
-                ReDim ModelData.TableZ(CInt(5.0 * SimulationState.Dimension), ModelData.TableZ.GetLength(1) - 1)
-                ReDim ModelData.TableAA(CInt(8.0 * SimulationState.Dimension), ModelData.TableAA.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.Dimension), ModelData.GaussStresses1.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses2(CInt(8.0 * SimulationState.Dimension), ModelData.GaussStresses2.GetLength(1) - 1)
                 nodeDim = 4
         End Select
 
@@ -1724,7 +1724,7 @@ Module AnalysisRunner
             MatrixSolvers.SolveCholeskyBand(kv, heads, kdiag, neq)
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(Integer.MaxValue)
             SolveBandedSystem(kvCopy, heads, flows, kdiag)
-            ReDim ModelData.TableAJ(SimulationState.CellCount + 10 - 1, ModelData.TableAJ.GetLength(1) - 1)
+            ReDim ModelData.Displacements2(SimulationState.CellCount + 10 - 1, ModelData.Displacements2.GetLength(1) - 1)
             ' nodeDim is passed as the integration-point count for velocities: 1, 3, 4 or 4 by
             ' variant.
             BuildElementStiffness(SimulationState.[Variant], nels, SimulationState.CellCount, nodeDim, heads, vx, vy, vmag)
@@ -1732,26 +1732,26 @@ Module AnalysisRunner
             column = 7 * stage - 7
 
             For i = 1 To SimulationState.CellCount
-                ModelData.TableAJ(i + 1, 0) = i
+                ModelData.Displacements2(i + 1, 0) = i
                 ' A LocalName of 0 reaches nodeMap(0), which stays 0, so the row is zeroed. Column
                 ' 3 is Shift × (y − head) and column 4 is head − y; for example, head 12 at y 5
                 ' with Shift 10 gives −70 and 7.
                 If nodeMap(ModelData.NodeNums(i).LocalName) <> 0 Then
-                    ModelData.TableAJ(i + 1, 1 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName))
-                    ModelData.TableAJ(i + 1, 2 + column) = flows(nodeMap(ModelData.NodeNums(i).LocalName))
-                    ModelData.TableAJ(i + 1, 3 + column) = SimulationState.Shift * (-heads(nodeMap(ModelData.NodeNums(i).LocalName)) + ModelData.NodeTypes(i).Y)
-                    ModelData.TableAJ(i + 1, 4 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName)) - ModelData.NodeTypes(i).Y
-                    ModelData.TableAJ(i + 1, 5 + column) = vx(i)
-                    ModelData.TableAJ(i + 1, 6 + column) = vy(i)
-                    ModelData.TableAJ(i + 1, 7 + column) = vmag(i)
+                    ModelData.Displacements2(i + 1, 1 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName))
+                    ModelData.Displacements2(i + 1, 2 + column) = flows(nodeMap(ModelData.NodeNums(i).LocalName))
+                    ModelData.Displacements2(i + 1, 3 + column) = SimulationState.Shift * (-heads(nodeMap(ModelData.NodeNums(i).LocalName)) + ModelData.NodeTypes(i).Y)
+                    ModelData.Displacements2(i + 1, 4 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName)) - ModelData.NodeTypes(i).Y
+                    ModelData.Displacements2(i + 1, 5 + column) = vx(i)
+                    ModelData.Displacements2(i + 1, 6 + column) = vy(i)
+                    ModelData.Displacements2(i + 1, 7 + column) = vmag(i)
                 Else
-                    ModelData.TableAJ(i + 1, 1 + column) = 0
-                    ModelData.TableAJ(i + 1, 2 + column) = 0
-                    ModelData.TableAJ(i + 1, 3 + column) = 0
-                    ModelData.TableAJ(i + 1, 4 + column) = 0
-                    ModelData.TableAJ(i + 1, 5 + column) = 0
-                    ModelData.TableAJ(i + 1, 6 + column) = 0
-                    ModelData.TableAJ(i + 1, 7 + column) = 0
+                    ModelData.Displacements2(i + 1, 1 + column) = 0
+                    ModelData.Displacements2(i + 1, 2 + column) = 0
+                    ModelData.Displacements2(i + 1, 3 + column) = 0
+                    ModelData.Displacements2(i + 1, 4 + column) = 0
+                    ModelData.Displacements2(i + 1, 5 + column) = 0
+                    ModelData.Displacements2(i + 1, 6 + column) = 0
+                    ModelData.Displacements2(i + 1, 7 + column) = 0
                 End If
             Next
 
@@ -1766,10 +1766,10 @@ Module AnalysisRunner
                     outflow += flows(i)
                 End If
             Next
-            ModelData.TableAJ(SimulationState.CellCount + 2, 1 + column) = StringTable.GetString(22742)
-            ModelData.TableAJ(SimulationState.CellCount + 2, 2 + column) = inflow
-            ModelData.TableAJ(SimulationState.CellCount + 3, 1 + column) = StringTable.GetString(22733)
-            ModelData.TableAJ(SimulationState.CellCount + 3, 2 + column) = outflow
+            ModelData.Displacements2(SimulationState.CellCount + 2, 1 + column) = StringTable.GetString(22742)
+            ModelData.Displacements2(SimulationState.CellCount + 2, 2 + column) = inflow
+            ModelData.Displacements2(SimulationState.CellCount + 3, 1 + column) = StringTable.GetString(22733)
+            ModelData.Displacements2(SimulationState.CellCount + 3, 2 + column) = outflow
         Next
     End Sub
 
@@ -2065,22 +2065,22 @@ Module AnalysisRunner
             Case 1
                 ReDim steering(SimulationState.Dimension, 6)
                 nodeDim = 1
-                ReDim ModelData.TableZ(SimulationState.Dimension - 1, ModelData.CountAs)
-                ReDim ModelData.TableAA(CInt(3.0 * SimulationState.Dimension), ModelData.CountAu)
+                ReDim ModelData.GaussStresses1(SimulationState.Dimension - 1, ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(3.0 * SimulationState.Dimension), ModelData.CountAu)
             Case 2
                 ReDim steering(SimulationState.Dimension, 12)
                 nodeDim = 3
-                ReDim ModelData.TableZ(CInt(4.0 * SimulationState.Dimension - 1), ModelData.CountAs)
-                ReDim ModelData.TableAA(CInt(6.0 * SimulationState.Dimension - 1), ModelData.CountAu)
+                ReDim ModelData.GaussStresses1(CInt(4.0 * SimulationState.Dimension - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(6.0 * SimulationState.Dimension - 1), ModelData.CountAu)
             Case 3
                 ReDim steering(SimulationState.Dimension, 8)
                 nodeDim = 4
-                ReDim ModelData.TableZ(CInt(5.0 * SimulationState.Dimension - 1), ModelData.CountAs)
-                ReDim ModelData.TableAA(CInt(4.0 * SimulationState.Dimension - 1), ModelData.CountAu)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.Dimension - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(4.0 * SimulationState.Dimension - 1), ModelData.CountAu)
             Case 4
                 ReDim steering(SimulationState.Dimension, 16)
-                ReDim ModelData.TableZ(CInt(5.0 * SimulationState.Dimension - 1), ModelData.CountAs)
-                ReDim ModelData.TableAA(CInt(8.0 * SimulationState.Dimension - 1), ModelData.CountAu)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.Dimension - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(8.0 * SimulationState.Dimension - 1), ModelData.CountAu)
                 nodeDim = 4
         End Select
 
@@ -2161,28 +2161,28 @@ Module AnalysisRunner
             Loop
 
             SolveBandedSystem(kvCopy, heads, flows, kdiag)
-            ReDim ModelData.TableAJ(SimulationState.CellCount + 10 - 1, ModelData.TableAJ.GetLength(1) - 1)
+            ReDim ModelData.Displacements2(SimulationState.CellCount + 10 - 1, ModelData.Displacements2.GetLength(1) - 1)
             BuildElementStiffness(SimulationState.[Variant], nels, SimulationState.CellCount, nodeDim, heads, vx, vy, vmag, elementFlags)
             column = 7 * stage - 7
 
             For i = 1 To SimulationState.CellCount
-                ModelData.TableAJ(i + 1, 0) = i
+                ModelData.Displacements2(i + 1, 0) = i
                 If nodeMap(ModelData.NodeNums(i).LocalName) <> 0 Then
-                    ModelData.TableAJ(i + 1, 1 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName))
-                    ModelData.TableAJ(i + 1, 2 + column) = flows(nodeMap(ModelData.NodeNums(i).LocalName))
-                    ModelData.TableAJ(i + 1, 3 + column) = SimulationState.Shift * (-heads(nodeMap(ModelData.NodeNums(i).LocalName)) + ModelData.NodeTypes(i).Y)
-                    ModelData.TableAJ(i + 1, 4 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName)) - ModelData.NodeTypes(i).Y
-                    ModelData.TableAJ(i + 1, 5 + column) = vx(i)
-                    ModelData.TableAJ(i + 1, 6 + column) = vy(i)
-                    ModelData.TableAJ(i + 1, 7 + column) = vmag(i)
+                    ModelData.Displacements2(i + 1, 1 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName))
+                    ModelData.Displacements2(i + 1, 2 + column) = flows(nodeMap(ModelData.NodeNums(i).LocalName))
+                    ModelData.Displacements2(i + 1, 3 + column) = SimulationState.Shift * (-heads(nodeMap(ModelData.NodeNums(i).LocalName)) + ModelData.NodeTypes(i).Y)
+                    ModelData.Displacements2(i + 1, 4 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName)) - ModelData.NodeTypes(i).Y
+                    ModelData.Displacements2(i + 1, 5 + column) = vx(i)
+                    ModelData.Displacements2(i + 1, 6 + column) = vy(i)
+                    ModelData.Displacements2(i + 1, 7 + column) = vmag(i)
                 Else
-                    ModelData.TableAJ(i + 1, 1 + column) = 0
-                    ModelData.TableAJ(i + 1, 2 + column) = 0
-                    ModelData.TableAJ(i + 1, 3 + column) = 0
-                    ModelData.TableAJ(i + 1, 4 + column) = 0
-                    ModelData.TableAJ(i + 1, 5 + column) = 0
-                    ModelData.TableAJ(i + 1, 6 + column) = 0
-                    ModelData.TableAJ(i + 1, 7 + column) = 0
+                    ModelData.Displacements2(i + 1, 1 + column) = 0
+                    ModelData.Displacements2(i + 1, 2 + column) = 0
+                    ModelData.Displacements2(i + 1, 3 + column) = 0
+                    ModelData.Displacements2(i + 1, 4 + column) = 0
+                    ModelData.Displacements2(i + 1, 5 + column) = 0
+                    ModelData.Displacements2(i + 1, 6 + column) = 0
+                    ModelData.Displacements2(i + 1, 7 + column) = 0
                 End If
             Next
 
@@ -2199,10 +2199,10 @@ Module AnalysisRunner
                     outflow += flows(i)
                 End If
             Next
-            ModelData.TableAJ(SimulationState.CellCount + 2, 1 + column) = StringTable.GetString(22689)
-            ModelData.TableAJ(SimulationState.CellCount + 2, 2 + column) = inflow
-            ModelData.TableAJ(SimulationState.CellCount + 3, 1 + column) = StringTable.GetString(22680)
-            ModelData.TableAJ(SimulationState.CellCount + 3, 2 + column) = outflow
+            ModelData.Displacements2(SimulationState.CellCount + 2, 1 + column) = StringTable.GetString(22689)
+            ModelData.Displacements2(SimulationState.CellCount + 2, 2 + column) = inflow
+            ModelData.Displacements2(SimulationState.CellCount + 3, 1 + column) = StringTable.GetString(22680)
+            ModelData.Displacements2(SimulationState.CellCount + 3, 2 + column) = outflow
         Next
     End Sub
 

@@ -7,7 +7,7 @@ Partial Friend Module BoltSegmentSolver
         Dim Rs(2, 2) As Double 'Matrice di rotazione
         If Segments(w).Stage <= f Then
 
-            ModelData.TableAL(w + 1, 0) = w
+            ModelData.Displacements4(w + 1, 0) = w
 
             Dim G(4, 4) As Double
             Dim J(4, 1) As Double
@@ -31,10 +31,10 @@ Partial Friend Module BoltSegmentSolver
 
             ' Each stage takes six columns starting at 6f-5, so stage 1 uses 1-6 and stage 2 uses
             ' 7-12.
-            ModelData.TableAL(w + 1, 1 + (6 * f) - 6) = H(1, 1) * 100
-            ModelData.TableAL(w + 1, 2 + (6 * f) - 6) = H(2, 1) * 100
-            ModelData.TableAL(w + 1, 4 + (6 * f) - 6) = H(3, 1) * 100
-            ModelData.TableAL(w + 1, 5 + (6 * f) - 6) = H(4, 1) * 100
+            ModelData.Displacements4(w + 1, 1 + (6 * f) - 6) = H(1, 1) * 100
+            ModelData.Displacements4(w + 1, 2 + (6 * f) - 6) = H(2, 1) * 100
+            ModelData.Displacements4(w + 1, 4 + (6 * f) - 6) = H(3, 1) * 100
+            ModelData.Displacements4(w + 1, 5 + (6 * f) - 6) = H(4, 1) * 100
 
             'Verifica del vincolo
             Dim L0 As Double
@@ -57,19 +57,19 @@ Partial Friend Module BoltSegmentSolver
                 ' active and unyielded.
                 Pe(w, 1) = Pe(w, 1) + eff(1) 'Aggiorno la matrice dei carichi
                 Pe(w, 2) = Pe(w, 2) + eff(2) 'Aggiorno la matrice dei carichi
-                ModelData.TableAB(w + 1, 0) = w
+                ModelData.GaussStresses3(w + 1, 0) = w
                 If L >= L0 Then
-                    ModelData.TableAB(w + 1, 1 + (6 * f) - 6) = -Math.Abs(Pe(w, 1))
-                    ModelData.TableAB(w + 1, 4 + (6 * f) - 6) = Math.Abs(Pe(w, 2))
+                    ModelData.GaussStresses3(w + 1, 1 + (6 * f) - 6) = -Math.Abs(Pe(w, 1))
+                    ModelData.GaussStresses3(w + 1, 4 + (6 * f) - 6) = Math.Abs(Pe(w, 2))
                 Else
-                    ModelData.TableAB(w + 1, 1 + (6 * f) - 6) = Math.Abs(Pe(w, 1))
-                    ModelData.TableAB(w + 1, 4 + (6 * f) - 6) = -Math.Abs(Pe(w, 2))
+                    ModelData.GaussStresses3(w + 1, 1 + (6 * f) - 6) = Math.Abs(Pe(w, 1))
+                    ModelData.GaussStresses3(w + 1, 4 + (6 * f) - 6) = -Math.Abs(Pe(w, 2))
                 End If
             Else
-                ModelData.TableAB(w + 1, 0) = w
+                ModelData.GaussStresses3(w + 1, 0) = w
                 ' Yielded segments show a marker and leave Pe unchanged.
-                ModelData.TableAB(w + 1, 1 + (6 * f) - 6) = "******"
-                ModelData.TableAB(w + 1, 4 + (6 * f) - 6) = "******"
+                ModelData.GaussStresses3(w + 1, 1 + (6 * f) - 6) = "******"
+                ModelData.GaussStresses3(w + 1, 4 + (6 * f) - 6) = "******"
             End If
         End If
     End Sub

@@ -2,7 +2,7 @@ Imports System.Math
 Partial Module BoltSegmentSolver
     ''' <summary>
     ''' Locates each segment's two endpoints inside its plane element, builds that element's shape
-    ''' functions at both points, and interpolates two MatrixAI values and two displacements per
+    ''' functions at both points, and interpolates two Displacements1 values and two displacements per
     ''' node to each point. mode = 1 sends the results to UpdateBoltLoads; any other mode sends them
     ''' to ComputeBoltReactions. reactions is handed on unchanged, as Nothing when the caller omits
     ''' it.
@@ -144,18 +144,18 @@ Partial Module BoltSegmentSolver
                     shapeMatrix(4, 5) = 0
 
                     shapeMatrix(4, 6) = shapeValues(2, 3)
-                    ' stage selects a pair of MatrixAI columns. Stage 1 reads columns 1 and 2, and
+                    ' stage selects a pair of Displacements1 columns. Stage 1 reads columns 1 and 2, and
                     ' stage 3 reads columns 5 and 6. A stage above 16384 overflows the Short and
                     ' throws.
                     offset = CShort(2 * stage - 2)
-                    ' Here the MatrixAI row is the node number plus one. Every MatrixAI value is
+                    ' Here the Displacements1 row is the node number plus one. Every Displacements1 value is
                     ' divided by 100, while the displacements below are used unscaled.
-                    nodalValues(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1) + 1, 1 + offset)) / 100
-                    nodalValues(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1) + 1, 2 + offset)) / 100
-                    nodalValues(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2) + 1, 1 + offset)) / 100
-                    nodalValues(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2) + 1, 2 + offset)) / 100
-                    nodalValues(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3) + 1, 1 + offset)) / 100
-                    nodalValues(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3) + 1, 2 + offset)) / 100
+                    nodalValues(1, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1) + 1, 1 + offset)) / 100
+                    nodalValues(2, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1) + 1, 2 + offset)) / 100
+                    nodalValues(3, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2) + 1, 1 + offset)) / 100
+                    nodalValues(4, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2) + 1, 2 + offset)) / 100
+                    nodalValues(5, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3) + 1, 1 + offset)) / 100
+                    nodalValues(6, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3) + 1, 2 + offset)) / 100
                     ' displacements holds two entries per node: x at 2n-1 and y at 2n. Node 5, for
                     ' example, reads entries 9 and 10.
                     nodalDisp(1, 1) = displacements(2 * ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1) - 1)
@@ -289,20 +289,20 @@ Partial Module BoltSegmentSolver
                     shapeMatrix(4, 11) = 0
                     shapeMatrix(4, 12) = shapeValues(2, 6)
                     offset = CShort(2 * stage - 2)
-                    ' From this variant on, the MatrixAI row is the node's Name plus one rather
+                    ' From this variant on, the Displacements1 row is the node's Name plus one rather
                     ' than its node number plus one.
-                    nodalValues(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 1 + offset)) / 100
-                    nodalValues(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 2 + offset)) / 100
-                    nodalValues(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 1 + offset)) / 100
-                    nodalValues(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 2 + offset)) / 100
-                    nodalValues(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 1 + offset)) / 100
-                    nodalValues(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 2 + offset)) / 100
-                    nodalValues(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 1 + offset)) / 100
-                    nodalValues(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 2 + offset)) / 100
-                    nodalValues(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(5)).Name + 1, 1 + offset)) / 100
-                    nodalValues(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(5)).Name + 1, 2 + offset)) / 100
-                    nodalValues(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(6)).Name + 1, 1 + offset)) / 100
-                    nodalValues(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(6)).Name + 1, 2 + offset)) / 100
+                    nodalValues(1, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 1 + offset)) / 100
+                    nodalValues(2, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 2 + offset)) / 100
+                    nodalValues(3, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 1 + offset)) / 100
+                    nodalValues(4, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 2 + offset)) / 100
+                    nodalValues(5, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 1 + offset)) / 100
+                    nodalValues(6, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 2 + offset)) / 100
+                    nodalValues(7, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 1 + offset)) / 100
+                    nodalValues(8, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 2 + offset)) / 100
+                    nodalValues(9, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(5)).Name + 1, 1 + offset)) / 100
+                    nodalValues(10, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(5)).Name + 1, 2 + offset)) / 100
+                    nodalValues(11, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(6)).Name + 1, 1 + offset)) / 100
+                    nodalValues(12, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(6)).Name + 1, 2 + offset)) / 100
                     nodalDisp(1, 1) = displacements(2 * ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1) - 1)
                     nodalDisp(2, 1) = displacements(2 * ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1))
                     nodalDisp(3, 1) = displacements(2 * ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2) - 1)
@@ -452,14 +452,14 @@ Partial Module BoltSegmentSolver
                     shapeMatrix(4, 8) = shapeValues(2, 4)
 
                     offset = CShort(2 * stage - 2)
-                    nodalValues(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 1 + offset)) / 100
-                    nodalValues(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 2 + offset)) / 100
-                    nodalValues(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 1 + offset)) / 100
-                    nodalValues(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 2 + offset)) / 100
-                    nodalValues(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 1 + offset)) / 100
-                    nodalValues(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 2 + offset)) / 100
-                    nodalValues(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 1 + offset)) / 100
-                    nodalValues(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 2 + offset)) / 100
+                    nodalValues(1, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 1 + offset)) / 100
+                    nodalValues(2, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 2 + offset)) / 100
+                    nodalValues(3, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 1 + offset)) / 100
+                    nodalValues(4, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 2 + offset)) / 100
+                    nodalValues(5, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 1 + offset)) / 100
+                    nodalValues(6, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 2 + offset)) / 100
+                    nodalValues(7, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 1 + offset)) / 100
+                    nodalValues(8, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 2 + offset)) / 100
                     nodalDisp(1, 1) = displacements(2 * ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1) - 1)
                     nodalDisp(2, 1) = displacements(2 * ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1))
 
@@ -618,26 +618,26 @@ Partial Module BoltSegmentSolver
                     shapeMatrix(4, 14) = shapeValues(2, 7)
                     shapeMatrix(4, 16) = shapeValues(2, 8)
                     offset = CShort(2 * stage - 2)
-                    ' There are two MatrixAI values per node for all eight nodes, in the same
+                    ' There are two Displacements1 values per node for all eight nodes, in the same
                     ' order as the columns of shapeMatrix.
-                    nodalValues(1, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 1 + offset)) / 100
-                    nodalValues(2, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 2 + offset)) / 100
-                    nodalValues(3, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 1 + offset)) / 100
-                    nodalValues(4, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 2 + offset)) / 100
-                    nodalValues(5, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 1 + offset)) / 100
-                    nodalValues(6, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 2 + offset)) / 100
-                    nodalValues(7, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 1 + offset)) / 100
-                    nodalValues(8, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 2 + offset)) / 100
-                    nodalValues(9, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(5)).Name + 1, 1 + offset)) / 100
-                    nodalValues(10, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(5)).Name + 1, 2 + offset)) / 100
-                    nodalValues(11, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(6)).Name + 1, 1 + offset)) / 100
-                    nodalValues(12, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(6)).Name + 1, 2 + offset)) / 100
+                    nodalValues(1, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 1 + offset)) / 100
+                    nodalValues(2, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1)).Name + 1, 2 + offset)) / 100
+                    nodalValues(3, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 1 + offset)) / 100
+                    nodalValues(4, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(2)).Name + 1, 2 + offset)) / 100
+                    nodalValues(5, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 1 + offset)) / 100
+                    nodalValues(6, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(3)).Name + 1, 2 + offset)) / 100
+                    nodalValues(7, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 1 + offset)) / 100
+                    nodalValues(8, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(4)).Name + 1, 2 + offset)) / 100
+                    nodalValues(9, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(5)).Name + 1, 1 + offset)) / 100
+                    nodalValues(10, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(5)).Name + 1, 2 + offset)) / 100
+                    nodalValues(11, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(6)).Name + 1, 1 + offset)) / 100
+                    nodalValues(12, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(6)).Name + 1, 2 + offset)) / 100
 
-                    nodalValues(13, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(7)).Name + 1, 1 + offset)) / 100
-                    nodalValues(14, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(7)).Name + 1, 2 + offset)) / 100
-                    nodalValues(15, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(8)).Name + 1, 1 + offset)) / 100
+                    nodalValues(13, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(7)).Name + 1, 1 + offset)) / 100
+                    nodalValues(14, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(7)).Name + 1, 2 + offset)) / 100
+                    nodalValues(15, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(8)).Name + 1, 1 + offset)) / 100
 
-                    nodalValues(16, 1) = NumericConverter.DoubleToDouble(ModelData.MatrixAI(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(8)).Name + 1, 2 + offset)) / 100
+                    nodalValues(16, 1) = NumericConverter.DoubleToDouble(ModelData.Displacements1(ModelData.NodeTypes(ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(8)).Name + 1, 2 + offset)) / 100
                     ' Displacement entries follow the same node order, with x at 2n-1 and y at 2n.
                     nodalDisp(1, 1) = displacements(2 * ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1) - 1)
                     nodalDisp(2, 1) = displacements(2 * ModelData.ElementTypes(Segments(seg).PlaneElem).Nodes(1))

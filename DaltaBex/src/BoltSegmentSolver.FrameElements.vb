@@ -19,13 +19,13 @@ Partial Module BoltSegmentSolver
         localVector = New Double(4, 1) {}
         axialForces = New Double(2) {}
         ' Table rows are offset by one from row. Column 0 holds the element number.
-        ModelData.TableAN(row + 1, 0) = element
-        ' Each stage owns four TableAN columns: stage 1 uses 1 to 4, stage 2 uses 5 to 8. Values
+        ModelData.Displacements6(row + 1, 0) = element
+        ' Each stage owns four Displacements6 columns: stage 1 uses 1 to 4, stage 2 uses 5 to 8. Values
         ' are stored times 100, and they are written for yielded bolts too.
-        ModelData.TableAN(row + 1, 1 + 4 * stage - 4) = values(1, 1) * 100
-        ModelData.TableAN(row + 1, 2 + 4 * stage - 4) = values(2, 1) * 100
-        ModelData.TableAN(row + 1, 3 + 4 * stage - 4) = values(3, 1) * 100
-        ModelData.TableAN(row + 1, 4 + 4 * stage - 4) = values(4, 1) * 100
+        ModelData.Displacements6(row + 1, 1 + 4 * stage - 4) = values(1, 1) * 100
+        ModelData.Displacements6(row + 1, 2 + 4 * stage - 4) = values(2, 1) * 100
+        ModelData.Displacements6(row + 1, 3 + 4 * stage - 4) = values(3, 1) * 100
+        ModelData.Displacements6(row + 1, 4 + 4 * stage - 4) = values(4, 1) * 100
         ' A yielded bolt gets no force increment, so forces(row, ...) keeps its total from earlier
         ' stages.
         If Not ModelData.BoltElementTypes(element).Yielded Then
@@ -65,16 +65,16 @@ Partial Module BoltSegmentSolver
             ' Totals accumulate over stages, so this must run once per stage and element.
             forces(row, 1) = forces(row, 1) + axialForces(1)
             forces(row, 2) = forces(row, 2) + axialForces(2)
-            ModelData.TableAE(row + 1, 0) = element
-            ' Two TableAE columns per stage: stage 3 uses 5 and 6. The end 1 force is stored
+            ModelData.GaussStresses6(row + 1, 0) = element
+            ' Two GaussStresses6 columns per stage: stage 3 uses 5 and 6. The end 1 force is stored
             ' negated.
-            ModelData.TableAE(row + 1, 1 + 2 * stage - 2) = -forces(row, 1)
-            ModelData.TableAE(row + 1, 2 + 2 * stage - 2) = forces(row, 2)
+            ModelData.GaussStresses6(row + 1, 1 + 2 * stage - 2) = -forces(row, 1)
+            ModelData.GaussStresses6(row + 1, 2 + 2 * stage - 2) = forces(row, 2)
         Else
-            ModelData.TableAE(row + 1, 0) = element
+            ModelData.GaussStresses6(row + 1, 0) = element
             ' Empty strings mark a yielded bolt in place of its forces.
-            ModelData.TableAE(row + 1, 1 + 2 * stage - 2) = vbNullString
-            ModelData.TableAE(row + 1, 2 + 2 * stage - 2) = vbNullString
+            ModelData.GaussStresses6(row + 1, 1 + 2 * stage - 2) = vbNullString
+            ModelData.GaussStresses6(row + 1, 2 + 2 * stage - 2) = vbNullString
         End If
     End Sub
 
@@ -123,7 +123,7 @@ Partial Module BoltSegmentSolver
     ''' <summary>
     ''' Liner elements have six degrees of freedom, in the order x, y and rotation at node 1, then
     ''' the same at node 2. End forces from the local stiffness are added to forces and written to
-    ''' TableAC.
+    ''' GaussStresses4.
     ''' </summary>
     Public Sub StoreStageLoadResults(ByRef count As Integer, ByRef values() As Double, ByRef stage As Integer, ByRef rotations(,) As Double, ByRef displacements(,) As Double, ByRef solution() As Double, ByRef forces(,) As Double)
         ' Short indices keep element counts within 32767.
@@ -142,64 +142,64 @@ Partial Module BoltSegmentSolver
             ' An element takes part from its own stage onward.
             If ModelData.LinerElementTypes(i).Stage <= stage Then
                 active = active + 1
-                ModelData.TableAK(i + 1, 0) = i
+                ModelData.Displacements3(i + 1, 0) = i
                 ' A Reserve entry of zero means the degree of freedom has no solution entry, so
                 ' its displacement is taken as 0.
                 If SimulationState.Reserve(active, 1) = 0 Then
                     stageDisplacements(1, 1) = 0
                     globalDisplacements(1, 1) = 0
-                    ModelData.TableAK(i + 1, 1 + 6 * stage - 6) = 0
+                    ModelData.Displacements3(i + 1, 1 + 6 * stage - 6) = 0
                 Else
                     ' Translations are divided by 100, while rotations at degrees of freedom 3 and
                     ' 6 are used unscaled.
                     stageDisplacements(1, 1) = displacements(i, 1) / 100
-                    ModelData.TableAK(i + 1, 1 + 6 * stage - 6) = displacements(i, 1)
+                    ModelData.Displacements3(i + 1, 1 + 6 * stage - 6) = displacements(i, 1)
                     globalDisplacements(1, 1) = solution(SimulationState.Reserve(active, 1))
                 End If
                 If SimulationState.Reserve(active, 2) = 0 Then
                     stageDisplacements(2, 1) = 0
-                    ModelData.TableAK(i + 1, 2 + 6 * stage - 6) = 0
+                    ModelData.Displacements3(i + 1, 2 + 6 * stage - 6) = 0
                     globalDisplacements(2, 1) = 0
                 Else
                     stageDisplacements(2, 1) = displacements(i, 2) / 100
-                    ModelData.TableAK(i + 1, 2 + 6 * stage - 6) = displacements(i, 2)
+                    ModelData.Displacements3(i + 1, 2 + 6 * stage - 6) = displacements(i, 2)
                     globalDisplacements(2, 1) = solution(SimulationState.Reserve(active, 2))
                 End If
                 If SimulationState.Reserve(active, 3) = 0 Then
                     stageDisplacements(3, 1) = 0
-                    ModelData.TableAK(i + 1, 3 + 6 * stage - 6) = 0
+                    ModelData.Displacements3(i + 1, 3 + 6 * stage - 6) = 0
                     globalDisplacements(3, 1) = 0
                 Else
                     ' displacements(i, 3) and (i, 4) feed degrees of freedom 4 and 5, not 3 and 4.
                     stageDisplacements(3, 1) = rotations(i, 1)
-                    ModelData.TableAK(i + 1, 3 + 6 * stage - 6) = rotations(i, 1)
+                    ModelData.Displacements3(i + 1, 3 + 6 * stage - 6) = rotations(i, 1)
                     globalDisplacements(3, 1) = solution(SimulationState.Reserve(active, 3))
                 End If
                 If SimulationState.Reserve(active, 4) = 0 Then
                     stageDisplacements(4, 1) = 0
-                    ModelData.TableAK(i + 1, 4 + 6 * stage - 6) = 0
+                    ModelData.Displacements3(i + 1, 4 + 6 * stage - 6) = 0
                     globalDisplacements(4, 1) = 0
                 Else
                     stageDisplacements(4, 1) = displacements(i, 3) / 100
-                    ModelData.TableAK(i + 1, 4 + 6 * stage - 6) = displacements(i, 3)
+                    ModelData.Displacements3(i + 1, 4 + 6 * stage - 6) = displacements(i, 3)
                     globalDisplacements(4, 1) = solution(SimulationState.Reserve(active, 4))
                 End If
                 If SimulationState.Reserve(active, 5) = 0 Then
                     stageDisplacements(5, 1) = 0
-                    ModelData.TableAK(i + 1, 5 + 6 * stage - 6) = 0
+                    ModelData.Displacements3(i + 1, 5 + 6 * stage - 6) = 0
                     globalDisplacements(5, 1) = 0
                 Else
                     stageDisplacements(5, 1) = displacements(i, 4) / 100
-                    ModelData.TableAK(i + 1, 5 + 6 * stage - 6) = displacements(i, 4)
+                    ModelData.Displacements3(i + 1, 5 + 6 * stage - 6) = displacements(i, 4)
                     globalDisplacements(5, 1) = solution(SimulationState.Reserve(active, 5))
                 End If
                 If SimulationState.Reserve(active, 6) = 0 Then
                     stageDisplacements(6, 1) = 0
-                    ModelData.TableAK(i + 1, 6 + 6 * stage - 6) = 0
+                    ModelData.Displacements3(i + 1, 6 + 6 * stage - 6) = 0
                     globalDisplacements(6, 1) = 0
                 Else
                     stageDisplacements(6, 1) = rotations(i, 2)
-                    ModelData.TableAK(i + 1, 6 + 6 * stage - 6) = rotations(i, 2)
+                    ModelData.Displacements3(i + 1, 6 + 6 * stage - 6) = rotations(i, 2)
                     globalDisplacements(6, 1) = solution(SimulationState.Reserve(active, 6))
                 End If
                 coordinates(1, 1) = ModelData.NodeLinerTypes(ModelData.LinerElementTypes(i).LNodes(1)).x
@@ -218,22 +218,22 @@ Partial Module BoltSegmentSolver
                     ' Added to the totals from earlier stages.
                     forces(i, k) = forces(i, k) + endForces(k, 1)
                 Next k
-                ModelData.TableAC(i + 1, 0) = i
-                ' Six TableAC columns per stage: stage 2 uses 7 to 12. Components 1, 3 and 5 are
+                ModelData.GaussStresses4(i + 1, 0) = i
+                ' Six GaussStresses4 columns per stage: stage 2 uses 7 to 12. Components 1, 3 and 5 are
                 ' stored negated.
-                ModelData.TableAC(i + 1, 1 + 6 * stage - 6) = -forces(i, 1)
-                ModelData.TableAC(i + 1, 2 + 6 * stage - 6) = forces(i, 2)
-                ModelData.TableAC(i + 1, 3 + 6 * stage - 6) = -forces(i, 3)
-                ModelData.TableAC(i + 1, 4 + 6 * stage - 6) = forces(i, 4)
-                ModelData.TableAC(i + 1, 5 + 6 * stage - 6) = -forces(i, 5)
-                ModelData.TableAC(i + 1, 6 + 6 * stage - 6) = forces(i, 6)
+                ModelData.GaussStresses4(i + 1, 1 + 6 * stage - 6) = -forces(i, 1)
+                ModelData.GaussStresses4(i + 1, 2 + 6 * stage - 6) = forces(i, 2)
+                ModelData.GaussStresses4(i + 1, 3 + 6 * stage - 6) = -forces(i, 3)
+                ModelData.GaussStresses4(i + 1, 4 + 6 * stage - 6) = forces(i, 4)
+                ModelData.GaussStresses4(i + 1, 5 + 6 * stage - 6) = -forces(i, 5)
+                ModelData.GaussStresses4(i + 1, 6 + 6 * stage - 6) = forces(i, 6)
             End If
         Next i
     End Sub
 
     ''' <summary>
     ''' Geosynthetic elements have four degrees of freedom, x and y at each node. Forces accumulate
-    ''' whether or not the element has yielded; only the TableAD output differs.
+    ''' whether or not the element has yielded; only the GaussStresses5 output differs.
     ''' </summary>
     Public Sub StoreStageDisplacements(ByRef count As Integer, ByRef displacements() As Double, ByRef stage As Integer, ByRef solution() As Double, ByRef forces(,) As Double)
         Dim x1, y1, x2, y2, length, angle As Double
@@ -248,45 +248,45 @@ Partial Module BoltSegmentSolver
         For i = 1 To count
             If ModelData.GeosyntheticElementTypes(i).Stage <= stage Then
                 active = active + 1
-                ModelData.TableAM(i + 1, 0) = i
+                ModelData.Displacements5(i + 1, 0) = i
                 ' A Backup entry of zero means there is no solution entry, so the displacement is
                 ' taken as 0.
                 If SimulationState.Backup(active, 1) = 0 Then
                     stageDisplacements(1, 1) = 0
-                    ModelData.TableAM(i + 1, 1 + 4 * stage - 4) = 0
+                    ModelData.Displacements5(i + 1, 1 + 4 * stage - 4) = 0
                     globalDisplacements(1, 1) = 0
                 Else
                     ' The flat displacements array holds node n at 2n - 1 for x and 2n for y. Node
                     ' 5 maps to 9 and 10.
                     stageDisplacements(1, 1) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(1) - 1) / 100
-                    ModelData.TableAM(i + 1, 1 + 4 * stage - 4) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(1) - 1)
+                    ModelData.Displacements5(i + 1, 1 + 4 * stage - 4) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(1) - 1)
                     globalDisplacements(1, 1) = solution(SimulationState.Backup(active, 1))
                 End If
                 If SimulationState.Backup(active, 2) = 0 Then
                     stageDisplacements(2, 1) = 0
-                    ModelData.TableAM(i + 1, 2 + 4 * stage - 4) = 0
+                    ModelData.Displacements5(i + 1, 2 + 4 * stage - 4) = 0
                     globalDisplacements(2, 1) = 0
                 Else
                     stageDisplacements(2, 1) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(1)) / 100
-                    ModelData.TableAM(i + 1, 2 + 4 * stage - 4) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(1))
+                    ModelData.Displacements5(i + 1, 2 + 4 * stage - 4) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(1))
                     globalDisplacements(2, 1) = solution(SimulationState.Backup(active, 2))
                 End If
                 If SimulationState.Backup(active, 3) = 0 Then
                     stageDisplacements(3, 1) = 0
-                    ModelData.TableAM(i + 1, 3 + 4 * stage - 4) = 0
+                    ModelData.Displacements5(i + 1, 3 + 4 * stage - 4) = 0
                     globalDisplacements(3, 1) = 0
                 Else
                     stageDisplacements(3, 1) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(2) - 1) / 100
-                    ModelData.TableAM(i + 1, 3 + 4 * stage - 4) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(2) - 1)
+                    ModelData.Displacements5(i + 1, 3 + 4 * stage - 4) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(2) - 1)
                     globalDisplacements(3, 1) = solution(SimulationState.Backup(active, 3))
                 End If
                 If SimulationState.Backup(active, 4) = 0 Then
                     stageDisplacements(4, 1) = 0
-                    ModelData.TableAM(i + 1, 4 + 4 * stage - 4) = 0
+                    ModelData.Displacements5(i + 1, 4 + 4 * stage - 4) = 0
                     globalDisplacements(4, 1) = 0
                 Else
                     stageDisplacements(4, 1) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(2)) / 100
-                    ModelData.TableAM(i + 1, 4 + 4 * stage - 4) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(2))
+                    ModelData.Displacements5(i + 1, 4 + 4 * stage - 4) = displacements(2 * ModelData.GeosyntheticElementTypes(i).Nodes(2))
                     globalDisplacements(4, 1) = solution(SimulationState.Backup(active, 4))
                 End If
                 x1 = ModelData.NodeTypes(ModelData.GeosyntheticElementTypes(i).Nodes(1)).x
@@ -319,13 +319,13 @@ Partial Module BoltSegmentSolver
                 forces(i, 2) = forces(i, 2) + axialForces(2)
                 ' A yielded element keeps accumulating forces but shows empty cells.
                 If Not ModelData.GeosyntheticElementTypes(i).Yielded Then
-                    ModelData.TableAD(i + 1, 0) = i
-                    ModelData.TableAD(i + 1, 1 + 2 * stage - 2) = -forces(i, 1)
-                    ModelData.TableAD(i + 1, 2 + 2 * stage - 2) = forces(i, 2)
+                    ModelData.GaussStresses5(i + 1, 0) = i
+                    ModelData.GaussStresses5(i + 1, 1 + 2 * stage - 2) = -forces(i, 1)
+                    ModelData.GaussStresses5(i + 1, 2 + 2 * stage - 2) = forces(i, 2)
                 Else
-                    ModelData.TableAD(i + 1, 0) = i
-                    ModelData.TableAD(i + 1, 1 + 2 * stage - 2) = vbNullString
-                    ModelData.TableAD(i + 1, 2 + 2 * stage - 2) = vbNullString
+                    ModelData.GaussStresses5(i + 1, 0) = i
+                    ModelData.GaussStresses5(i + 1, 1 + 2 * stage - 2) = vbNullString
+                    ModelData.GaussStresses5(i + 1, 2 + 2 * stage - 2) = vbNullString
                 End If
             End If
         Next i

@@ -4,8 +4,8 @@ Module ElementAssembler
 
     ''' <summary>
     ''' Averages per-element values, extrapolated to nodes, over the elements of regions marked
-    ''' "Inactive" in stage Intervallo, then writes them back per element node into TableAA and
-    ''' TableAG. Mode 1 averages over all such elements at a node; Mode 2 averages per node and
+    ''' "Inactive" in stage Intervallo, then writes them back per element node into GaussStresses2 and
+    ''' Strains2. Mode 1 averages over all such elements at a node; Mode 2 averages per node and
     ''' material. Any other Mode only writes the row labels.
     ''' </summary>
     Public Sub AssembleElements(ByRef ElemType As Short, ByRef SnapIndex As Integer, ByRef Intervallo As Short, Optional ByRef IntervalloOffset As Short = 0)
@@ -116,56 +116,56 @@ Module ElementAssembler
 
                         ' Column 0 of each element row holds the label "element,node". Rows run
                         ' from Elem+cont, in the element's own node order.
-                        ModelData.TableAA(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
-                        ModelData.TableAA(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
-                        ModelData.TableAA(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
+                        ModelData.GaussStresses2(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
+                        ModelData.GaussStresses2(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
+                        ModelData.GaussStresses2(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
 
-                        ModelData.TableAG(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
-                        ModelData.TableAG(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
-                        ModelData.TableAG(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
+                        ModelData.Strains2(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
+                        ModelData.Strains2(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
+                        ModelData.Strains2(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
 
                     Case 2
-                        ModelData.TableAA(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
-                        ModelData.TableAA(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
-                        ModelData.TableAA(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
-                        ModelData.TableAA(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
-                        ModelData.TableAA(Elem + cont + 4, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(5))
-                        ModelData.TableAA(Elem + cont + 5, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(6))
+                        ModelData.GaussStresses2(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
+                        ModelData.GaussStresses2(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
+                        ModelData.GaussStresses2(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
+                        ModelData.GaussStresses2(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
+                        ModelData.GaussStresses2(Elem + cont + 4, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(5))
+                        ModelData.GaussStresses2(Elem + cont + 5, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(6))
 
-                        ModelData.TableAG(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
-                        ModelData.TableAG(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
-                        ModelData.TableAG(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
-                        ModelData.TableAG(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
-                        ModelData.TableAG(Elem + cont + 4, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(5))
-                        ModelData.TableAG(Elem + cont + 5, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(6))
+                        ModelData.Strains2(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
+                        ModelData.Strains2(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
+                        ModelData.Strains2(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
+                        ModelData.Strains2(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
+                        ModelData.Strains2(Elem + cont + 4, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(5))
+                        ModelData.Strains2(Elem + cont + 5, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(6))
                     Case 3
-                        ModelData.TableAA(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
-                        ModelData.TableAA(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
-                        ModelData.TableAA(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
-                        ModelData.TableAA(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
+                        ModelData.GaussStresses2(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
+                        ModelData.GaussStresses2(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
+                        ModelData.GaussStresses2(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
+                        ModelData.GaussStresses2(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
 
-                        ModelData.TableAG(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
-                        ModelData.TableAG(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
-                        ModelData.TableAG(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
-                        ModelData.TableAG(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
+                        ModelData.Strains2(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
+                        ModelData.Strains2(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
+                        ModelData.Strains2(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
+                        ModelData.Strains2(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
                     Case 4
-                        ModelData.TableAA(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
-                        ModelData.TableAA(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
-                        ModelData.TableAA(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
-                        ModelData.TableAA(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
-                        ModelData.TableAA(Elem + cont + 4, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(5))
-                        ModelData.TableAA(Elem + cont + 5, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(6))
-                        ModelData.TableAA(Elem + cont + 6, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(7))
-                        ModelData.TableAA(Elem + cont + 7, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(8))
+                        ModelData.GaussStresses2(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
+                        ModelData.GaussStresses2(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
+                        ModelData.GaussStresses2(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
+                        ModelData.GaussStresses2(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
+                        ModelData.GaussStresses2(Elem + cont + 4, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(5))
+                        ModelData.GaussStresses2(Elem + cont + 5, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(6))
+                        ModelData.GaussStresses2(Elem + cont + 6, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(7))
+                        ModelData.GaussStresses2(Elem + cont + 7, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(8))
 
-                        ModelData.TableAG(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
-                        ModelData.TableAG(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
-                        ModelData.TableAG(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
-                        ModelData.TableAG(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
-                        ModelData.TableAG(Elem + cont + 4, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(5))
-                        ModelData.TableAG(Elem + cont + 5, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(6))
-                        ModelData.TableAG(Elem + cont + 6, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(7))
-                        ModelData.TableAG(Elem + cont + 7, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(8))
+                        ModelData.Strains2(Elem + cont, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(1))
+                        ModelData.Strains2(Elem + cont + 1, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(2))
+                        ModelData.Strains2(Elem + cont + 2, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(3))
+                        ModelData.Strains2(Elem + cont + 3, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(4))
+                        ModelData.Strains2(Elem + cont + 4, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(5))
+                        ModelData.Strains2(Elem + cont + 5, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(6))
+                        ModelData.Strains2(Elem + cont + 6, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(7))
+                        ModelData.Strains2(Elem + cont + 7, 0) = CStr(Elem) & "," & CStr(ModelData.ElementTypes(Elem).Nodes(8))
 
                 End Select
 
@@ -251,11 +251,11 @@ Module ElementAssembler
                                 ' the skipped variable Nmax-1, which keeps the stage block at
                                 ' Nmax-1 columns.
                                 If i <> Nmax Then
-                                    ModelData.TableAA(Elem + cont + k, i + nvar) = UnAtm(ModelData.ElementTypes(Elem).Nodes(k + 1), i, ModelData.ElementTypes(Elem).MaterialType)
-                                    ModelData.TableAG(Elem + cont + k, i + nvar) = UnAtmN(ModelData.ElementTypes(Elem).Nodes(k + 1), i, ModelData.ElementTypes(Elem).MaterialType)
+                                    ModelData.GaussStresses2(Elem + cont + k, i + nvar) = UnAtm(ModelData.ElementTypes(Elem).Nodes(k + 1), i, ModelData.ElementTypes(Elem).MaterialType)
+                                    ModelData.Strains2(Elem + cont + k, i + nvar) = UnAtmN(ModelData.ElementTypes(Elem).Nodes(k + 1), i, ModelData.ElementTypes(Elem).MaterialType)
                                 Else
-                                    ModelData.TableAA(Elem + cont + k, i - 1 + nvar) = UnAtm(ModelData.ElementTypes(Elem).Nodes(k + 1), i, ModelData.ElementTypes(Elem).MaterialType)
-                                    ModelData.TableAG(Elem + cont + k, i - 1 + nvar) = UnAtmN(ModelData.ElementTypes(Elem).Nodes(k + 1), i, ModelData.ElementTypes(Elem).MaterialType)
+                                    ModelData.GaussStresses2(Elem + cont + k, i - 1 + nvar) = UnAtm(ModelData.ElementTypes(Elem).Nodes(k + 1), i, ModelData.ElementTypes(Elem).MaterialType)
+                                    ModelData.Strains2(Elem + cont + k, i - 1 + nvar) = UnAtmN(ModelData.ElementTypes(Elem).Nodes(k + 1), i, ModelData.ElementTypes(Elem).MaterialType)
                                 End If
                             Next k
                         End If
@@ -274,11 +274,11 @@ Module ElementAssembler
                         If i <> Nmax - 1 Then
                             For k = 0 To NODIEL - 1
                                 If i <> Nmax Then
-                                    ModelData.TableAA(Elem + cont + k, i + nvar) = UnAt(ModelData.ElementTypes(Elem).Nodes(k + 1), i)
-                                    ModelData.TableAG(Elem + cont + k, i + nvar) = UnAtN(ModelData.ElementTypes(Elem).Nodes(k + 1), i)
+                                    ModelData.GaussStresses2(Elem + cont + k, i + nvar) = UnAt(ModelData.ElementTypes(Elem).Nodes(k + 1), i)
+                                    ModelData.Strains2(Elem + cont + k, i + nvar) = UnAtN(ModelData.ElementTypes(Elem).Nodes(k + 1), i)
                                 Else
-                                    ModelData.TableAA(Elem + cont + k, i - 1 + nvar) = UnAt(ModelData.ElementTypes(Elem).Nodes(k + 1), i)
-                                    ModelData.TableAG(Elem + cont + k, i - 1 + nvar) = UnAtN(ModelData.ElementTypes(Elem).Nodes(k + 1), i)
+                                    ModelData.GaussStresses2(Elem + cont + k, i - 1 + nvar) = UnAt(ModelData.ElementTypes(Elem).Nodes(k + 1), i)
+                                    ModelData.Strains2(Elem + cont + k, i - 1 + nvar) = UnAtN(ModelData.ElementTypes(Elem).Nodes(k + 1), i)
                                 End If
                             Next k
                         End If
@@ -291,7 +291,7 @@ Module ElementAssembler
     End Sub
 
     ''' <summary>
-    ''' Loads the corner values of element reg for one stage from TableZ and TableAF, then spreads
+    ''' Loads the corner values of element reg for one stage from GaussStresses1 and Strains1, then spreads
     ''' them to the element nodes in Val and Val1. Here nodo receives the stage number and nodo1 the
     ''' stage offset from AssembleElements.
     ''' </summary>
@@ -374,8 +374,8 @@ Module ElementAssembler
         For i = 1 To NCORNER
             For j = 1 To Nmax
                 If j <> Nmax - 1 Then
-                    U(i, j) = CDbl(ModelData.TableZ(i + ct, j + ct1))
-                    U1(i, j) = CDbl(ModelData.TableAF(i + ct, j + ct1))
+                    U(i, j) = CDbl(ModelData.GaussStresses1(i + ct, j + ct1))
+                    U1(i, j) = CDbl(ModelData.Strains1(i + ct, j + ct1))
                 End If
             Next j
         Next i

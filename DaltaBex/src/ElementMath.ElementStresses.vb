@@ -44,9 +44,9 @@ Partial Module ElementMath
                     ' Mode 1 has no centre row, so each element takes nodeCount rows. With
                     ' nodeCount = 3 and GlobalName 5, the first row is (5 - 1) * 3 + 2 = 14, and
                     ' the nodes go on rows 14 to 16. Only the first row gets a label.
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
 
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
 
                     rowStride = CShort(nodeCount)
 
@@ -56,15 +56,15 @@ Partial Module ElementMath
                     ' below the element's first row, so it expects nodeCount = 3. With nodeCount =
                     ' 3 and GlobalName 5, the first row is (5 - 1) * 4 + 2 = 18. The nodes go on
                     ' rows 18 to 20 and the centre on row 21.
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
 
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
 
                     rowStride = CShort(nodeCount)
 
@@ -72,33 +72,33 @@ Partial Module ElementMath
 
                     ' Modes 3 and 4 write labels on 5 rows and put the centre values 4 rows below
                     ' the first row, so they expect nodeCount = 4.
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-2"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-2"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
 
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-2"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-2"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
 
                     rowStride = CShort(nodeCount + 1)
 
                 Case 4
 
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-2"
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-2"
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
 
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-2"
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-E"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 1, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-S"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 2, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-B"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-2"
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, 0) = ModelData.LocalElements(elementIndex).GlobalName & "-K"
 
                     rowStride = CShort(nodeCount + 1)
 
@@ -110,27 +110,27 @@ Partial Module ElementMath
 
                 If mode = 1 Then
 
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 1 + columnOffset) = primaryValues(1, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 2 + columnOffset) = primaryValues(2, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 3 + columnOffset) = primaryValues(3, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 4 + columnOffset) = primaryValues(4, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 1 + columnOffset) = primaryValues(1, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 2 + columnOffset) = primaryValues(2, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 3 + columnOffset) = primaryValues(3, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 4 + columnOffset) = primaryValues(4, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
 
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 1 + columnOffset) = secondaryValues(1, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 2 + columnOffset) = secondaryValues(2, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 3 + columnOffset) = secondaryValues(3, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 4 + columnOffset) = secondaryValues(4, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 1 + columnOffset) = secondaryValues(1, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 2 + columnOffset) = secondaryValues(2, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 3 + columnOffset) = secondaryValues(3, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * nodeCount + 2 + nodeIndex, 4 + columnOffset) = secondaryValues(4, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
 
                 Else
 
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 1 + columnOffset) = primaryValues(1, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 2 + columnOffset) = primaryValues(2, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 3 + columnOffset) = primaryValues(3, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 4 + columnOffset) = primaryValues(4, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 1 + columnOffset) = primaryValues(1, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 2 + columnOffset) = primaryValues(2, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 3 + columnOffset) = primaryValues(3, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 4 + columnOffset) = primaryValues(4, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
 
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 1 + columnOffset) = secondaryValues(1, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 2 + columnOffset) = secondaryValues(2, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 3 + columnOffset) = secondaryValues(3, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
-                    ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 4 + columnOffset) = secondaryValues(4, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 1 + columnOffset) = secondaryValues(1, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 2 + columnOffset) = secondaryValues(2, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 3 + columnOffset) = secondaryValues(3, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
+                    ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeIndex, 4 + columnOffset) = secondaryValues(4, ModelData.LocalElements(elementIndex).GlobalName, nodeIndex + 1)
 
                 End If
 
@@ -143,13 +143,13 @@ Partial Module ElementMath
                     xi = 1 / 3 : eta = 1 / 3
                     For component = 1 To componentCount Step +1
 
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, component + columnOffset) = xi * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + eta * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + (1 - xi - eta) * primaryValues(component, _
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, component + columnOffset) = xi * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + eta * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + (1 - xi - eta) * primaryValues(component, _
                         ModelData.LocalElements(elementIndex).GlobalName, 3)
 
                     Next
                     For component = 1 To componentCount Step +1
 
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, component + columnOffset) = xi * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + eta * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + (1 - xi - eta) * secondaryValues(component, _
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 3, component + columnOffset) = xi * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + eta * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + (1 - xi - eta) * secondaryValues(component, _
                         ModelData.LocalElements(elementIndex).GlobalName, 3)
 
                     Next
@@ -163,13 +163,13 @@ Partial Module ElementMath
                     n4 = 1 / 4 * (1 - xi) * (1 + eta)
                     For component = 1 To componentCount Step +1
 
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, component + columnOffset) = n1 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + n2 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + n3 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 3) + _
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, component + columnOffset) = n1 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + n2 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + n3 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 3) + _
                         n4 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 4)
 
                     Next
                     For component = 1 To componentCount Step +1
 
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, component + columnOffset) = n1 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + n2 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + n3 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 3) + _
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, component + columnOffset) = n1 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + n2 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + n3 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 3) + _
                         n4 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 4)
 
                     Next
@@ -181,13 +181,13 @@ Partial Module ElementMath
                     n4 = 1 / 4 * (1 - xi) * (1 + eta)
                     For component = 1 To componentCount Step +1
 
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, component + columnOffset) = n1 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + n2 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + n3 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 3) + _
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, component + columnOffset) = n1 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + n2 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + n3 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 3) + _
                         n4 * primaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 4)
 
                     Next
                     For component = 1 To componentCount Step +1
 
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, component + columnOffset) = n1 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + n2 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + n3 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 3) + _
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + 4, component + columnOffset) = n1 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 1) + n2 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 2) + n3 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 3) + _
                         n4 * secondaryValues(component, ModelData.LocalElements(elementIndex).GlobalName, 4)
 
                     Next
@@ -229,7 +229,7 @@ Partial Module ElementMath
 
                     For component = 1 To (5 - 1) Step +1
 
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + (nodeIndex - 1), (componentCount + component) + columnOffset) = principal(component, nodeIndex)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + (nodeIndex - 1), (componentCount + component) + columnOffset) = principal(component, nodeIndex)
 
                     Next
 
@@ -237,7 +237,7 @@ Partial Module ElementMath
 
                     For component = 1 To (5 - 1) Step +1
 
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount) + 2 + (nodeIndex - 1), (componentCount + component) + columnOffset) = principal(component, nodeIndex)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount) + 2 + (nodeIndex - 1), (componentCount + component) + columnOffset) = principal(component, nodeIndex)
 
                     Next
 
@@ -254,7 +254,7 @@ Partial Module ElementMath
                         ' not the principal value of the averaged components, so the two can
                         ' differ on the same row. It reads the principal entries just filled for
                         ' this element, so it must stay after the node loop.
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = xi * principal(component, 1) + eta * principal(component, 2) + (1 - xi - eta) * principal(component, 3)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = xi * principal(component, 1) + eta * principal(component, 2) + (1 - xi - eta) * principal(component, 3)
 
                     Next
                 Case 3
@@ -266,7 +266,7 @@ Partial Module ElementMath
 
                     For component = 1 To 5 - 1 Step +1
 
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = n1 * principal(component, 1) + n2 * principal(component, 2) + n3 * principal(component, 3) + n4 * principal(component, 4)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = n1 * principal(component, 1) + n2 * principal(component, 2) + n3 * principal(component, 3) + n4 * principal(component, 4)
 
                     Next
                 Case 4
@@ -278,7 +278,7 @@ Partial Module ElementMath
 
                     For component = 1 To 5 - 1 Step +1
 
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = n1 * principal(component, 1) + n2 * principal(component, 2) + n3 * principal(component, 3) + n4 * principal(component, 4)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = n1 * principal(component, 1) + n2 * principal(component, 2) + n3 * principal(component, 3) + n4 * principal(component, 4)
 
                     Next
                 Case 1
@@ -311,7 +311,7 @@ Partial Module ElementMath
 
                     For component = 1 To (5 - 1) Step +1
 
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + (nodeIndex - 1), (componentCount + component) + columnOffset) = principal(component, nodeIndex)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + (nodeIndex - 1), (componentCount + component) + columnOffset) = principal(component, nodeIndex)
 
                     Next
 
@@ -319,7 +319,7 @@ Partial Module ElementMath
 
                     For component = 1 To (5 - 1) Step +1
 
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount) + 2 + (nodeIndex - 1), (componentCount + component) + columnOffset) = principal(component, nodeIndex)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount) + 2 + (nodeIndex - 1), (componentCount + component) + columnOffset) = principal(component, nodeIndex)
 
                     Next
 
@@ -331,7 +331,7 @@ Partial Module ElementMath
                     xi = 1 / 3 : eta = 1 / 3
                     For component = 1 To 5 - 1 Step +1
 
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = xi * principal(component, 1) + eta * principal(component, 2) + (1 - xi - eta) * principal(component, 3)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = xi * principal(component, 1) + eta * principal(component, 2) + (1 - xi - eta) * principal(component, 3)
 
                     Next
                 Case 3
@@ -342,7 +342,7 @@ Partial Module ElementMath
                     n4 = 1 / 4 * (1 - xi) * (1 + eta)
                     For component = 1 To 5 - 1 Step +1
 
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = n1 * principal(component, 1) + n2 * principal(component, 2) + n3 * principal(component, 3) + n4 * principal(component, 4)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = n1 * principal(component, 1) + n2 * principal(component, 2) + n3 * principal(component, 3) + n4 * principal(component, 4)
 
                     Next
                 Case 4
@@ -353,7 +353,7 @@ Partial Module ElementMath
                     n4 = 1 / 4 * (1 - xi) * (1 + eta)
                     For component = 1 To 5 - 1 Step +1
 
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = n1 * principal(component, 1) + n2 * principal(component, 2) + n3 * principal(component, 3) + n4 * principal(component, 4)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (nodeCount + 1) + 2 + nodeCount + 1 - 1, (componentCount + component) + columnOffset) = n1 * principal(component, 1) + n2 * principal(component, 2) + n3 * principal(component, 3) + n4 * principal(component, 4)
 
                     Next
                 Case 1

@@ -58,7 +58,7 @@ Partial Module ElementMath
     End Sub
 
     ''' <summary>
-    ''' Adds, for each node, one x/y column pair of MatrixAH scaled by Factor into GF.
+    ''' Adds, for each node, one x/y column pair of SeismicForces scaled by Factor into GF.
     ''' </summary>
     Sub AddStiffnessTerms(ByRef Width As Integer, ByRef TimeStep As Integer, ByRef Component As Integer, ByRef Ni() As Integer, ByRef Nj() As Integer, ByRef GF() As Double, ByRef Factor As Double)
         'Set Variables
@@ -68,10 +68,10 @@ Partial Module ElementMath
         ' TimeStep=2 and Component=2 the offset is 2+6=8, so columns 9 and 10 are read.
         Dim ColOffset As Short = CShort(2 * Component - 2 + 2 * Width * (TimeStep - 1))
         For d1 = 1 To CShort(SimulationState.CellCount)
-            ' Row d1 + 2 holds node d1, so the first two rows of MatrixAH are never read here.
+            ' Row d1 + 2 holds node d1, so the first two rows of SeismicForces are never read here.
             ' CellCount above 32767 overflows the Short conversion.
-            Fx = NumericConverter.DoubleToDouble(ModelData.MatrixAH(d1 + 2, 1 + ColOffset))
-            Fy = NumericConverter.DoubleToDouble(ModelData.MatrixAH(d1 + 2, 2 + ColOffset))
+            Fx = NumericConverter.DoubleToDouble(ModelData.SeismicForces(d1 + 2, 1 + ColOffset))
+            Fy = NumericConverter.DoubleToDouble(ModelData.SeismicForces(d1 + 2, 2 + ColOffset))
             GF(Ni(ModelData.NodeNums(d1).LocalName)) = GF(Ni(ModelData.NodeNums(d1).LocalName)) + Fx * Factor
             GF(Nj(ModelData.NodeNums(d1).LocalName)) = GF(Nj(ModelData.NodeNums(d1).LocalName)) + Fy * Factor
         Next

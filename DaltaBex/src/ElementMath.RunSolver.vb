@@ -48,7 +48,7 @@ Partial Module ElementMath
         ReDim linerStresses(UBound(ModelData.LinerElementTypes, 1), 4)
         ReDim linerDisplacements(UBound(ModelData.LinerElementTypes, 1), 6)
         For i = 1 To UBound(ModelData.LinerElementTypes, 1) : linerLoads(i, 1) = 0 : linerLoads(i, 2) = 0 : linerStresses(i, 1) = 0 : linerStresses(i, 2) = 0 : linerStresses(i, 3) = 0 : linerStresses(i, 4) = 0 : Next
-        ModelData.TableAB = Nothing : ModelData.TableAL = Nothing
+        ModelData.GaussStresses3 = Nothing : ModelData.Displacements4 = Nothing
         currentStage = ResultBuffers.Iteration
         If SimulationState.Variant = 1 Or SimulationState.Variant = 2 Then
             BoltSegmentSolver.Initialize()
@@ -62,8 +62,8 @@ Partial Module ElementMath
             For i = 1 To UBound(BoltSegmentSolver.Segments, 1) : For j = 1 To 2 : segmentForces(i, j) = 0 : segmentForcesTotal(i, j) = 0 : Next : Next
         End If
         ' Rows run to segment count + 1, and there are 6 columns per staged type plus one.
-        ModelData.TableAL = New Object(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1) {}
-        ModelData.TableAB = New Object(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1) {}
+        ModelData.Displacements4 = New Object(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1) {}
+        ModelData.GaussStresses3 = New Object(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1) {}
         ModelData.NodeNums = New DaltaBex.Strutture.NodeNum_Type(SimulationState.CellCount) {}
 
         ExcavationStageSolver.BuildLocalNumbering(currentStage, nodeCount, elementCount)
@@ -212,18 +212,18 @@ Partial Module ElementMath
                 UpdateElementStates(currentStage, displacements, elementCount, elementDofs, convergedFlag, iteration, maxIterations, residual, stageStresses, loadFactors(stepIndex), gaussStresses, gaussStrains, elementState, segmentForcesTotal, boltForcesTotal, geoForcesTotal)
             Loop While convergedFlag <> 1 And iteration <> maxIterations
             FindMaxAbsValue(displacements, dofCount, maxDisplacement)
-            ' TableAX takes stepIndex + 1 rows, keeping the rows it holds.
-            Dim grownTable(stepIndex, ModelData.TableAX.GetLength(1) - 1) As Object
-            For i = 0 To Math.Min(stepIndex, ModelData.TableAX.GetUpperBound(0)) : For j = 0 To ModelData.TableAX.GetUpperBound(1) : grownTable(i, j) = ModelData.TableAX(i, j) : Next : Next
-            ModelData.TableAX = grownTable
-            ModelData.TableAX(stepIndex, 0) = Math.Round(loadFactors(stepIndex), 4) : ModelData.TableAX(stepIndex, 2) = Math.Round(maxDisplacement * 100, 6) : ModelData.TableAX(stepIndex, 1) = iteration
+            ' NonlinearReport takes stepIndex + 1 rows, keeping the rows it holds.
+            Dim grownTable(stepIndex, ModelData.NonlinearReport.GetLength(1) - 1) As Object
+            For i = 0 To Math.Min(stepIndex, ModelData.NonlinearReport.GetUpperBound(0)) : For j = 0 To ModelData.NonlinearReport.GetUpperBound(1) : grownTable(i, j) = ModelData.NonlinearReport(i, j) : Next : Next
+            ModelData.NonlinearReport = grownTable
+            ModelData.NonlinearReport(stepIndex, 0) = Math.Round(loadFactors(stepIndex), 4) : ModelData.NonlinearReport(stepIndex, 2) = Math.Round(maxDisplacement * 100, 6) : ModelData.NonlinearReport(stepIndex, 1) = iteration
             ' Fewer than maxIterations means the step converged.
             If iteration < maxIterations Then
-                ModelData.TableAX(stepIndex, 3) = StringTable.a(22777)
+                ModelData.NonlinearReport(stepIndex, 3) = StringTable.a(22777)
             Else
                 ' A plain load run stops at the first step that hits maxIterations. The bracket
                 ' search keeps going, because a failed step is what narrows the bracket.
-                ModelData.TableAX(stepIndex, 3) = StringTable.a(22780) : If Not SimulationState.IsDirty Then Exit For
+                ModelData.NonlinearReport(stepIndex, 3) = StringTable.a(22780) : If Not SimulationState.IsDirty Then Exit For
             End If
             ' The bracket search ends once upper and lower differ by less than Lift, so Lift sets
             ' the precision of the limit factor.

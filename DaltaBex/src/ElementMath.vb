@@ -84,9 +84,9 @@ e_u:
         Dim i As Integer
 
         For i = 1 To indice_stato
-            ModelData.MatrixAI(i + 1, 0) = i
-            ModelData.MatrixAI(i + 1, (1 + (2 * cariche) - 2)) = [char](2 * i - 1)
-            ModelData.MatrixAI(i + 1, (2 + (2 * cariche) - 2)) = [char](2 * i)
+            ModelData.Displacements1(i + 1, 0) = i
+            ModelData.Displacements1(i + 1, (1 + (2 * cariche) - 2)) = [char](2 * i - 1)
+            ModelData.Displacements1(i + 1, (2 + (2 * cariche) - 2)) = [char](2 * i)
         Next i
 
     End Sub
@@ -229,8 +229,8 @@ e_u:
             linerLoads(i, 4) = 0.0#
         Next i
 
-        ModelData.TableAB = Nothing
-        ModelData.TableAL = Nothing
+        ModelData.GaussStresses3 = Nothing
+        ModelData.Displacements4 = Nothing
         continueStages = True
 
         If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
@@ -258,8 +258,8 @@ e_u:
             End If
 
             ' Tables keep earlier stages' columns, six columns per stage.
-            ReDim Preserve ModelData.TableAL(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
-            ReDim Preserve ModelData.TableAB(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
+            ReDim Preserve ModelData.Displacements4(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
+            ReDim Preserve ModelData.GaussStresses3(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
             ' NodeNums is reset before BuildLocalNumbering, and a LocalName of 0 is tested below.
             ModelData.NodeNums = New NodeNum_Type(SimulationState.CellCount) {}
 
@@ -436,29 +436,29 @@ e_u:
                 End If
                 FindMaxAbsValue(nodalTotals, dofCount, maxValue)
 
-                ' TableAX grows to at least stepIndex+1 rows while keeping existing cells, and each
-                ' stage takes its own four columns, as in AnalysisRunner. TableAX must
+                ' NonlinearReport grows to at least stepIndex+1 rows while keeping existing cells, and each
+                ' stage takes its own four columns, as in AnalysisRunner. NonlinearReport must
                 ' already be allocated before entry.
-                Dim oldTable(,) As Object = ModelData.TableAX
-                Dim newTable(Math.Max(stepIndex, oldTable.GetLength(0) - 1), ModelData.TableAX.GetLength(1) - 1) As Object
+                Dim oldTable(,) As Object = ModelData.NonlinearReport
+                Dim newTable(Math.Max(stepIndex, oldTable.GetLength(0) - 1), ModelData.NonlinearReport.GetLength(1) - 1) As Object
                 For row As Integer = 0 To Math.Min(newTable.GetLength(0), oldTable.GetLength(0)) - 1
                     For col As Integer = 0 To Math.Min(newTable.GetLength(1), oldTable.GetLength(1)) - 1
                         newTable(row, col) = oldTable(row, col)
                     Next col
                 Next row
-                ModelData.TableAX = newTable
+                ModelData.NonlinearReport = newTable
                 oldTable = Nothing
 
                 Dim column As Integer = 4 * (stageIndex - 1)
-                ModelData.TableAX(stepIndex, 0 + column) = Math.Round(loadFactor, 4)
-                ModelData.TableAX(stepIndex, 2 + column) = Math.Round(maxValue, 6)
-                ModelData.TableAX(stepIndex, 1 + column) = iteration
+                ModelData.NonlinearReport(stepIndex, 0 + column) = Math.Round(loadFactor, 4)
+                ModelData.NonlinearReport(stepIndex, 2 + column) = Math.Round(maxValue, 6)
+                ModelData.NonlinearReport(stepIndex, 1 + column) = iteration
                 ' Reaching N_iter_max stops the step loop. Through the test after the stage
                 ' results, it also stops all later stages once this stage is written.
                 If iteration < N_iter_max Then
-                    ModelData.TableAX(stepIndex, 3 + column) = StringTable.a(22777)
+                    ModelData.NonlinearReport(stepIndex, 3 + column) = StringTable.a(22777)
                 Else
-                    ModelData.TableAX(stepIndex, 3 + column) = StringTable.a(22780)
+                    ModelData.NonlinearReport(stepIndex, 3 + column) = StringTable.a(22780)
                     continueStages = False
                     If Not continueStages Then Exit For
                 End If

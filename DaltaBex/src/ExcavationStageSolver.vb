@@ -297,10 +297,10 @@ Module ExcavationStageSolver
         ' so columns 7 and 8. CShort throws OverflowException above 32767.
         ColumnOffset = CShort(2 * DOFNumber - 2 + 2 * NodeX * (AxialElementCount - 1))
         For NodeCounter = 1 To SimulationState.CellCount
-            ' Solid node n sits in row n + 2 of MatrixAH. Every node from 1 to CellCount is read
+            ' Solid node n sits in row n + 2 of SeismicForces. Every node from 1 to CellCount is read
             ' and placed through its LocalName.
-            ForceX = ModelData.MatrixAH(NodeCounter + 2, 1 + ColumnOffset)
-            ForceY = ModelData.MatrixAH(NodeCounter + 2, 2 + ColumnOffset)
+            ForceX = ModelData.SeismicForces(NodeCounter + 2, 1 + ColumnOffset)
+            ForceY = ModelData.SeismicForces(NodeCounter + 2, 2 + ColumnOffset)
             TotalForceVector(DofX(ModelData.NodeNums(NodeCounter).LocalName)) = TotalForceVector(DofX(ModelData.NodeNums(NodeCounter).LocalName)) + ForceX
             TotalForceVector(DofY(ModelData.NodeNums(NodeCounter).LocalName)) = TotalForceVector(DofY(ModelData.NodeNums(NodeCounter).LocalName)) + ForceY
         Next

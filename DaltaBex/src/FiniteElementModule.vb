@@ -1129,15 +1129,15 @@ Module FiniteElementModule
         Dim offset As Short = 2 * mode - 2 + 2 * ResultBuffers.Index * (stage - 1)
 
         For idx = 1 To nodeCount
-            ModelData.TableAQ(idx + 2, 0) = idx
-            ModelData.TableAQ(idx + 2, 1 + offset) = displacements(2 * idx - 1) / maxValue
-            ModelData.TableAQ(idx + 2, 2 + offset) = displacements(2 * idx) / maxValue
+            ModelData.ModalShapes(idx + 2, 0) = idx
+            ModelData.ModalShapes(idx + 2, 1 + offset) = displacements(2 * idx - 1) / maxValue
+            ModelData.ModalShapes(idx + 2, 2 + offset) = displacements(2 * idx) / maxValue
         Next
 
         ' The row after the last node holds a label and the eigenvalue, which is omega squared,
         ' not the period.
-        ModelData.TableAQ(nodeCount + 3, 1 + offset) = StringTable.a(22828)
-        ModelData.TableAQ(nodeCount + 3, 2 + offset) = eigenValues(mode)
+        ModelData.ModalShapes(nodeCount + 3, 1 + offset) = StringTable.a(22828)
+        ModelData.ModalShapes(nodeCount + 3, 2 + offset) = eigenValues(mode)
 
         ' Liners use six columns per mode in the same pattern: x, y and rotation of end 1, then
         ' the same for end 2.
@@ -1243,7 +1243,7 @@ Module FiniteElementModule
         Dim damping As Double
 
         ' Any spectrum type other than 0 or ENTC throws NotImplementedException. This happens
-        ' after VectorOps has already written the mode shape to TableAQ.
+        ' after VectorOps has already written the mode shape to ModalShapes.
         If SpectrumSettings.SpectrumType <> 0 AndAlso SpectrumSettings.SpectrumType <> DaltaBex.Strutture.ESpectrumType.ENTC Then
             Throw New NotImplementedException(StringTable.a(22801))
         End If
@@ -1277,17 +1277,17 @@ Module FiniteElementModule
     End Function
 
     ''' <summary>
-    ''' Writes the nodal forces into MatrixAH using the same column layout as the mode shapes in
-    ''' TableAQ.
+    ''' Writes the nodal forces into SeismicForces using the same column layout as the mode shapes in
+    ''' ModalShapes.
     ''' </summary>
     Public Sub WriteNodeLocations(ByRef nodeCount As Integer, ByRef dofX() As Integer, ByRef dofY() As Integer, ByRef forces() As Double, ByRef mode As Integer, ByRef stage As Integer)
         Dim node As Integer
         Dim offset As Short = 2 * mode - 2 + 2 * ResultBuffers.Index * (stage - 1)
 
         For node = 1 To nodeCount
-            ModelData.MatrixAH(node + 2, 0) = node
-            ModelData.MatrixAH(node + 2, 1 + offset) = forces(2 * node - 1)
-            ModelData.MatrixAH(node + 2, 2 + offset) = forces(2 * node)
+            ModelData.SeismicForces(node + 2, 0) = node
+            ModelData.SeismicForces(node + 2, 1 + offset) = forces(2 * node - 1)
+            ModelData.SeismicForces(node + 2, 2 + offset) = forces(2 * node)
         Next
     End Sub
 

@@ -37,22 +37,22 @@ Module ModelData
     ''' The trailing As Object applies to every name in the list, so each is a two-dimensional
     ''' Object array.
     ''' </summary>
-    Public TableY(,), TableZ(,), TableAA(,), TableAB(,), TableAC(,), TableAD(,) As Object
-    Public TableAE(,), TableAF(,), TableAG(,) As Object
+    Public TableY(,), GaussStresses1(,), GaussStresses2(,), GaussStresses3(,), GaussStresses4(,), GaussStresses5(,) As Object
+    Public GaussStresses6(,), Strains1(,), Strains2(,) As Object
     ''' <summary>
     ''' The As Double covers both names, so each is a two-dimensional Double array.
     ''' </summary>
-    Public MatrixAH(,), MatrixAI(,) As Double
-    Public TableAJ(,), TableAK(,), TableAL(,), TableAM(,), TableAN(,), TableAO(,) As Object
-    Public TableAP(,), TableAQ(,) As Object
+    Public SeismicForces(,), Displacements1(,) As Double
+    Public Displacements2(,), Displacements3(,), Displacements4(,), Displacements5(,), Displacements6(,), TableAO(,) As Object
+    Public GroundWaterTable2(,), ModalShapes(,) As Object
     Public VectorList As List(Of Double())
     Public CountAs As Integer
     Public CountAt As Integer
     Public CountAu As Integer
     Public CountAv As Integer
     Public CountAw As Integer
-    Public TableAX(,) As Object
-    Public MatrixList As List(Of Double(,))
+    Public NonlinearReport(,) As Object
+    Public TimeHistoryNodes As List(Of Double(,))
     Public TableList As List(Of Object(,))
     Public PrescribedAccelerations As PrescribedAccelerations_Type()
     Public AbsorbentBoundaries As AbsorbentBoundary_Type()
@@ -88,32 +88,32 @@ Module ModelData
         LocalElements = Nothing
         GroundwaterTypes = Nothing
         TableY = Nothing
-        TableZ = Nothing
-        TableAA = Nothing
-        TableAB = Nothing
-        TableAC = Nothing
-        TableAD = Nothing
-        TableAE = Nothing
-        TableAF = Nothing
-        TableAG = Nothing
-        MatrixAH = Nothing
-        MatrixAI = Nothing
-        TableAJ = Nothing
-        TableAK = Nothing
-        TableAL = Nothing
-        TableAM = Nothing
-        TableAN = Nothing
+        GaussStresses1 = Nothing
+        GaussStresses2 = Nothing
+        GaussStresses3 = Nothing
+        GaussStresses4 = Nothing
+        GaussStresses5 = Nothing
+        GaussStresses6 = Nothing
+        Strains1 = Nothing
+        Strains2 = Nothing
+        SeismicForces = Nothing
+        Displacements1 = Nothing
+        Displacements2 = Nothing
+        Displacements3 = Nothing
+        Displacements4 = Nothing
+        Displacements5 = Nothing
+        Displacements6 = Nothing
         TableAO = Nothing
-        TableAP = Nothing
-        TableAQ = Nothing
+        GroundWaterTable2 = Nothing
+        ModalShapes = Nothing
         ' Counters go back to zero so they agree with the emptied tables.
         CountAs = 0
         CountAt = 0
         CountAu = 0
         CountAv = 0
         CountAw = 0
-        TableAX = Nothing
-        MatrixList = Nothing
+        NonlinearReport = Nothing
+        TimeHistoryNodes = Nothing
         TableList = Nothing
         PrescribedAccelerations = Nothing
         AbsorbentBoundaries = Nothing

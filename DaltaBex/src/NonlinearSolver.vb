@@ -5,7 +5,7 @@ Module NonlinearSolver
     ''' <summary>
     ''' Solves the current construction stage in load steps. Each step starts from zero displacement
     ''' and iterates until the residual ratio drops below Tolerance or MaxIterations is reached.
-    ''' Each step also appends one row to ModelData.TableAX.
+    ''' Each step also appends one row to ModelData.NonlinearReport.
     ''' </summary>
     Public Sub AnalysisConfig(ByRef StepCount As Short, ByRef Tolerance As Single, ByRef MaxIterations As Short)
         Dim MaxDisplacement As Double
@@ -126,8 +126,8 @@ Module NonlinearSolver
         Next i
         ' Both tables are released here and reallocated below, sized from the current segment and
         ' stage counts.
-        ModelData.TableAB = Nothing
-        ModelData.TableAL = Nothing
+        ModelData.GaussStresses3 = Nothing
+        ModelData.Displacements4 = Nothing
         ' Index 0 holds the starting factor. Indices 1 to StepCount hold one factor per step.
         ReDim LoadFactors(StepCount + 1)
         CurrentStage = ResultBuffers.Iteration
@@ -152,8 +152,8 @@ Module NonlinearSolver
         End If
         ' There is one row more than the segment count, and six columns per entry of
         ' ModelData.StagedTypes.
-        ReDim ModelData.TableAL(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
-        ReDim ModelData.TableAB(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
+        ReDim ModelData.Displacements4(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
+        ReDim ModelData.GaussStresses3(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
         ReDim ModelData.NodeNums(SimulationState.CellCount)
         ' The local numbering must exist before the bucket arrays can be sized and DOFs assigned.
         ' The next calls rely on this order.
@@ -384,27 +384,27 @@ Module NonlinearSolver
             ElementMath.FindMaxAbsValue(NodeDisplacements, NumDofs, MaxDisplacement)
             ' ReDim Preserve can resize only the last dimension. The table therefore gains a row
             ' by copying into a new array of iStep + 1 rows with the same column count.
-            ' ModelData.TableAX must already be allocated.
-            OldTable = ModelData.TableAX
-            NewTable = New Object(iStep, ModelData.TableAX.GetLength(1) - 1) {}
+            ' ModelData.NonlinearReport must already be allocated.
+            OldTable = ModelData.NonlinearReport
+            NewTable = New Object(iStep, ModelData.NonlinearReport.GetLength(1) - 1) {}
             For Row = 0 To Math.Min(NewTable.GetLength(0), OldTable.GetLength(0)) - 1
                 For Col = 0 To Math.Min(NewTable.GetLength(1), OldTable.GetLength(1)) - 1
                     NewTable(Row, Col) = OldTable(Row, Col)
                 Next Col
             Next Row
-            ModelData.TableAX = NewTable
+            ModelData.NonlinearReport = NewTable
             OldTable = Nothing
             ' Column 0 holds the load factor (4 decimals), column 1 the iterations used, column 2
             ' the largest displacement (6 decimals) and column 3 the status text.
-            ModelData.TableAX(iStep, 0) = Math.Round(LoadFactors(iStep), 4)
-            ModelData.TableAX(iStep, 2) = Math.Round(MaxDisplacement, 6)
-            ModelData.TableAX(iStep, 1) = Iter
+            ModelData.NonlinearReport(iStep, 0) = Math.Round(LoadFactors(iStep), 4)
+            ModelData.NonlinearReport(iStep, 2) = Math.Round(MaxDisplacement, 6)
+            ModelData.NonlinearReport(iStep, 1) = Iter
             ' A failed step ends the analysis in normal mode. In bracketing mode it only narrows
             ' the bracket.
             If Iter < MaxIterations Then
-                ModelData.TableAX(iStep, 3) = StringTable.GetString(24545)
+                ModelData.NonlinearReport(iStep, 3) = StringTable.GetString(24545)
             Else
-                ModelData.TableAX(iStep, 3) = StringTable.GetString(24548)
+                ModelData.NonlinearReport(iStep, 3) = StringTable.GetString(24548)
                 If Not SimulationState.IsDirty Then
                     Exit For
                 End If

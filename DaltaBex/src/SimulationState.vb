@@ -182,36 +182,36 @@ Module SimulationState
         Stage = 1
         ResultBuffers.Iteration = 1
         ' Element variant sets connectivity width and dofs per node: 1→6/1, 2→12/3, 3→8/4, 4→16/4.
-        ' Table row bounds scale with Dimension, e.g. Variant 2 with Dimension 10 gives TableZ
+        ' Table row bounds scale with Dimension, e.g. Variant 2 with Dimension 10 gives GaussStresses1
         ' rows 0..41.
         Select Case [Variant]
             Case 1
                 ReDim connectivity(Dimension, 6)
                 dofPerNode = 1
-                ReDim ModelData.TableZ(Dimension + 2 - 1, ModelData.CountAs)
-                ReDim ModelData.TableAA(CInt(3.0 * Dimension + 2 - 1), ModelData.CountAu)
-                ReDim ModelData.TableAF(Dimension + 2 - 1, ModelData.CountAt)
-                ReDim ModelData.TableAG(CInt(3.0 * Dimension + 2 - 1), ModelData.CountAv)
+                ReDim ModelData.GaussStresses1(Dimension + 2 - 1, ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(3.0 * Dimension + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.Strains1(Dimension + 2 - 1, ModelData.CountAt)
+                ReDim ModelData.Strains2(CInt(3.0 * Dimension + 2 - 1), ModelData.CountAv)
             Case 2
                 ReDim connectivity(Dimension, 12)
                 dofPerNode = 3
-                ReDim ModelData.TableZ(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAs)
-                ReDim ModelData.TableAA(CInt(6.0 * Dimension + 2 - 1), ModelData.CountAu)
-                ReDim ModelData.TableAF(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAt)
-                ReDim ModelData.TableAG(CInt(6.0 * Dimension + 2 - 1), ModelData.CountAv)
+                ReDim ModelData.GaussStresses1(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(6.0 * Dimension + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.Strains1(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAt)
+                ReDim ModelData.Strains2(CInt(6.0 * Dimension + 2 - 1), ModelData.CountAv)
             Case 3
                 ReDim connectivity(Dimension, 8)
                 dofPerNode = 4
-                ReDim ModelData.TableZ(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAs)
-                ReDim ModelData.TableAA(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAu)
-                ReDim ModelData.TableAF(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAt)
-                ReDim ModelData.TableAG(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAv)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.Strains1(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAt)
+                ReDim ModelData.Strains2(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAv)
             Case 4
                 ReDim connectivity(Dimension, 16)
-                ReDim ModelData.TableZ(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAs)
-                ReDim ModelData.TableAA(CInt(8.0 * Dimension + 2 - 1), ModelData.CountAu)
-                ReDim ModelData.TableAF(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAt)
-                ReDim ModelData.TableAG(CInt(8.0 * Dimension + 2 - 1), ModelData.CountAv)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(8.0 * Dimension + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.Strains1(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAt)
+                ReDim ModelData.Strains2(CInt(8.0 * Dimension + 2 - 1), ModelData.CountAv)
                 dofPerNode = 4
         End Select
 
@@ -276,8 +276,8 @@ Module SimulationState
 
         ' Dropped here and reallocated per stage inside the loop. The sizes depend on Segments,
         ' which Initialize sets up.
-        ModelData.TableAB = Nothing
-        ModelData.TableAL = Nothing
+        ModelData.GaussStresses3 = Nothing
+        ModelData.Displacements4 = Nothing
         If [Variant] = 1 Or [Variant] = 2 Then
             BoltSegmentSolver.Initialize()
         Else
@@ -296,8 +296,8 @@ Module SimulationState
             End If
             ' Six columns per staged type plus column 0. For example, 3 stages give columns 0..18
             ' and Segments+1 rows.
-            ReDim Preserve ModelData.TableAL(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
-            ReDim Preserve ModelData.TableAB(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
+            ReDim Preserve ModelData.Displacements4(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
+            ReDim Preserve ModelData.GaussStresses3(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1)
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel2TextChanged(StringTable.Lookup(24543) & CStr(CInt(stageIndex)))
             ' Reallocated before numbering each stage. The extra-dof count below reads LocalName
             ' from it.

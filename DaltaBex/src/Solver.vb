@@ -106,7 +106,7 @@ Public Class Solver
             ModelData.CountAv = 6 * UBound(G_StageConstruction)
         End If
 
-        ' CountAw is the last column index of MatrixAI below, giving two columns per stage plus
+        ' CountAw is the last column index of Displacements1 below, giving two columns per stage plus
         ' column 0.
         ModelData.CountAw = 2 * UBound(G_StageConstruction)
         SimulationState.NodeCount = NoRegions
@@ -143,25 +143,25 @@ Public Class Solver
         ' A table passed in from the caller is reused as it is. Otherwise an empty table is made
         ' with CellCount + 3 rows and one column per stage plus 2.
         If backup_Frm_GroundWaterTable_VSFlexGrid2 Is Nothing Then
-            ModelData.TableAP = New Object(SimulationState.CellCount + 2, UBound(G_StageConstruction) + 1) {}
+            ModelData.GroundWaterTable2 = New Object(SimulationState.CellCount + 2, UBound(G_StageConstruction) + 1) {}
         Else
-            ModelData.TableAP = backup_Frm_GroundWaterTable_VSFlexGrid2
+            ModelData.GroundWaterTable2 = backup_Frm_GroundWaterTable_VSFlexGrid2
         End If
 
         ModelData.TableY = New Object(17, 14) {}
 
-        ModelData.MatrixAI = New Double(SimulationState.CellCount + 1, ModelData.CountAw) {}
+        ModelData.Displacements1 = New Double(SimulationState.CellCount + 1, ModelData.CountAw) {}
         ' With 0-based arrays, an upper bound of UBound + 2 - 1 gives UBound + 2 rows. Example:
         ' UBound(G_Geosynthetics) = 5 gives 7 rows and 4 * stages + 1 columns.
-        ModelData.TableAM = New Object(UBound(G_Geosynthetics) + 2 - 1, 4 * UBound(G_StageConstruction) + 1 - 1) {}
-        ModelData.TableAD = New Object(UBound(G_Geosynthetics) + 2 - 1, 2 * UBound(G_StageConstruction) + 1 - 1) {}
-        ModelData.TableAN = New Object(UBound(G_BoltElements) + 2 - 1, 4 * UBound(G_StageConstruction) + 1 - 1) {}
-        ModelData.TableAE = New Object(UBound(G_BoltElements) + 2 - 1, 2 * UBound(G_StageConstruction) + 1 - 1) {}
-        ModelData.TableAJ = New Object(SimulationState.CellCount + 10 - 1, 7 * UBound(G_StageConstruction) + 1 - 1) {}
-        ModelData.TableAK = New Object(UBound(G_LinerElements) + 2 - 1, 6 * UBound(G_StageConstruction) + 1 - 1) {}
-        ModelData.TableAC = New Object(UBound(G_LinerElements) + 2 - 1, 6 * UBound(G_StageConstruction) + 1 - 1) {}
+        ModelData.Displacements5 = New Object(UBound(G_Geosynthetics) + 2 - 1, 4 * UBound(G_StageConstruction) + 1 - 1) {}
+        ModelData.GaussStresses5 = New Object(UBound(G_Geosynthetics) + 2 - 1, 2 * UBound(G_StageConstruction) + 1 - 1) {}
+        ModelData.Displacements6 = New Object(UBound(G_BoltElements) + 2 - 1, 4 * UBound(G_StageConstruction) + 1 - 1) {}
+        ModelData.GaussStresses6 = New Object(UBound(G_BoltElements) + 2 - 1, 2 * UBound(G_StageConstruction) + 1 - 1) {}
+        ModelData.Displacements2 = New Object(SimulationState.CellCount + 10 - 1, 7 * UBound(G_StageConstruction) + 1 - 1) {}
+        ModelData.Displacements3 = New Object(UBound(G_LinerElements) + 2 - 1, 6 * UBound(G_StageConstruction) + 1 - 1) {}
+        ModelData.GaussStresses4 = New Object(UBound(G_LinerElements) + 2 - 1, 6 * UBound(G_StageConstruction) + 1 - 1) {}
         ' With UBound(G_StageConstruction) = 0 the upper bound is -1, which gives a 2 by 0 table.
-        ModelData.TableAX = New Object(1, 4 * UBound(G_StageConstruction) - 1) {}
+        ModelData.NonlinearReport = New Object(1, 4 * UBound(G_StageConstruction) - 1) {}
 
         Dim zColumns As Integer = 8 * UBound(G_StageConstruction)
         Dim afColumns As Integer = 8 * UBound(G_StageConstruction)
@@ -172,32 +172,32 @@ Public Class Solver
         ' leaves these four tables as they were before this constructor ran.
         Select Case ElementType
             Case 0
-                ModelData.TableZ = New Object(1, zColumns) {}
-                ModelData.TableAF = New Object(1, afColumns) {}
-                ModelData.TableAA = New Object(1, aaColumns) {}
-                ModelData.TableAG = New Object(1, agColumns) {}
+                ModelData.GaussStresses1 = New Object(1, zColumns) {}
+                ModelData.Strains1 = New Object(1, afColumns) {}
+                ModelData.GaussStresses2 = New Object(1, aaColumns) {}
+                ModelData.Strains2 = New Object(1, agColumns) {}
             Case 1
-                ModelData.TableZ = New Object(SimulationState.Dimension + 2 - 1, zColumns) {}
-                ModelData.TableAF = New Object(SimulationState.Dimension + 2 - 1, afColumns) {}
+                ModelData.GaussStresses1 = New Object(SimulationState.Dimension + 2 - 1, zColumns) {}
+                ModelData.Strains1 = New Object(SimulationState.Dimension + 2 - 1, afColumns) {}
                 ' The arithmetic gives whole numbers, so CInt rounds nothing. Example: Dimension =
                 ' 10 gives upper bound 3 * 10 + 1 = 31, which is 32 rows.
-                ModelData.TableAA = New Object(CInt(3.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
-                ModelData.TableAG = New Object(CInt(3.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
+                ModelData.GaussStresses2 = New Object(CInt(3.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
+                ModelData.Strains2 = New Object(CInt(3.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
             Case 2
-                ModelData.TableZ = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), zColumns) {}
-                ModelData.TableAF = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), afColumns) {}
-                ModelData.TableAA = New Object(CInt(6.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
-                ModelData.TableAG = New Object(CInt(6.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
+                ModelData.GaussStresses1 = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), zColumns) {}
+                ModelData.Strains1 = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), afColumns) {}
+                ModelData.GaussStresses2 = New Object(CInt(6.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
+                ModelData.Strains2 = New Object(CInt(6.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
             Case 3
-                ModelData.TableZ = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), zColumns) {}
-                ModelData.TableAF = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), afColumns) {}
-                ModelData.TableAA = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
-                ModelData.TableAG = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
+                ModelData.GaussStresses1 = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), zColumns) {}
+                ModelData.Strains1 = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), afColumns) {}
+                ModelData.GaussStresses2 = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
+                ModelData.Strains2 = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
             Case 4
-                ModelData.TableZ = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), zColumns) {}
-                ModelData.TableAF = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), afColumns) {}
-                ModelData.TableAA = New Object(CInt(8.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
-                ModelData.TableAG = New Object(CInt(8.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
+                ModelData.GaussStresses1 = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), zColumns) {}
+                ModelData.Strains1 = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), afColumns) {}
+                ModelData.GaussStresses2 = New Object(CInt(8.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
+                ModelData.Strains2 = New Object(CInt(8.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
         End Select
 
         SimulationState.IsMuted = InsertReactions
@@ -246,9 +246,9 @@ Public Class Solver
             ModelData.CountAu = 6 * (UBound(G_StageConstruction) + Number_OF_EARTHQUAKES - 1)
             ModelData.CountAt = 7 * (UBound(G_StageConstruction) + Number_OF_EARTHQUAKES - 1)
             ModelData.CountAv = 6 * (UBound(G_StageConstruction) + Number_OF_EARTHQUAKES - 1)
-            ' This replaces the MatrixAI built earlier with one of 2 * Number_OF_EARTHQUAKES + 1
+            ' This replaces the Displacements1 built earlier with one of 2 * Number_OF_EARTHQUAKES + 1
             ' columns, so its width no longer follows CountAw.
-            ModelData.MatrixAI = New Double(SimulationState.CellCount + 1, 2 * Number_OF_EARTHQUAKES) {}
+            ModelData.Displacements1 = New Double(SimulationState.CellCount + 1, 2 * Number_OF_EARTHQUAKES) {}
         End If
 
         SpectrumSettings.SpectrumType = SpectrumType
@@ -265,9 +265,9 @@ Public Class Solver
             ' This reduces to 2 * NMODES * UBound(G_StageConstruction) - 2. Example: NMODES = 5
             ' and 3 stages give 10 - 2 + 10 * 2 = 28, so the last column index is 30.
             Dim modalColumnsAQ As Integer = 2 * NMODES - 2 + 2 * NMODES * (UBound(G_StageConstruction) - 1)
-            ModelData.TableAQ = New Object(SimulationState.CellCount + 3, 2 + modalColumnsAQ) {}
+            ModelData.ModalShapes = New Object(SimulationState.CellCount + 3, 2 + modalColumnsAQ) {}
             Dim modalColumnsAH As Integer = 2 * NMODES - 2 + 2 * NMODES * (UBound(G_StageConstruction) - 1)
-            ModelData.MatrixAH = New Double(SimulationState.CellCount + 2, 2 + modalColumnsAH) {}
+            ModelData.SeismicForces = New Double(SimulationState.CellCount + 2, 2 + modalColumnsAH) {}
 
             Dim linerElementsCount As Short = CShort(UBound(G_LinerElements))
             Dim linerRows As Integer = 0
@@ -295,9 +295,9 @@ Public Class Solver
 
         CancelToken = token
 
-        ' MatrixList and TableList are cleared, and VectorList starts empty on every run. A second
+        ' TimeHistoryNodes and TableList are cleared, and VectorList starts empty on every run. A second
         ' Calcola on the same Solver therefore does not keep the earlier lists.
-        ModelData.MatrixList = Nothing
+        ModelData.TimeHistoryNodes = Nothing
         ModelData.TableList = Nothing
         ModelData.VectorList = New List(Of Double())()
 
@@ -387,29 +387,29 @@ Public Class Solver
 
         If ContieneDati(ModelData.TableY) = False Then ModelData.TableY = Nothing
         If ContieneDati(ModelData.TableY) = False Then ModelData.TableY = Nothing
-        If ContieneDati(ModelData.TableZ) = False Then ModelData.TableZ = Nothing
+        If ContieneDati(ModelData.GaussStresses1) = False Then ModelData.GaussStresses1 = Nothing
 
 
-        If ContieneDati(ModelData.TableAA) = False Then ModelData.TableAA = Nothing
-        If ContieneDati(ModelData.TableAB) = False Then ModelData.TableAB = Nothing
-        If ContieneDati(ModelData.TableAC) = False Then ModelData.TableAC = Nothing
-        If ContieneDati(ModelData.TableAD) = False Then ModelData.TableAD = Nothing
+        If ContieneDati(ModelData.GaussStresses2) = False Then ModelData.GaussStresses2 = Nothing
+        If ContieneDati(ModelData.GaussStresses3) = False Then ModelData.GaussStresses3 = Nothing
+        If ContieneDati(ModelData.GaussStresses4) = False Then ModelData.GaussStresses4 = Nothing
+        If ContieneDati(ModelData.GaussStresses5) = False Then ModelData.GaussStresses5 = Nothing
 
-        If ContieneDati(ModelData.TableAE) = False Then ModelData.TableAE = Nothing
-        If ContieneDati(ModelData.TableAF) = False Then ModelData.TableAF = Nothing
-        If ContieneDati(ModelData.TableAG) = False Then ModelData.TableAG = Nothing
-        If ContieneValoriNonNulli(ModelData.MatrixAH) = False Then ModelData.MatrixAH = Nothing
-        If ContieneValoriNonNulli(ModelData.MatrixAI) = False Then ModelData.MatrixAI = Nothing
-        If ContieneDati(ModelData.TableAJ) = False Then ModelData.TableAJ = Nothing
-        If ContieneDati(ModelData.TableAK) = False Then ModelData.TableAK = Nothing
-        If ContieneDati(ModelData.TableAL) = False Then ModelData.TableAL = Nothing
-        If ContieneDati(ModelData.TableAM) = False Then ModelData.TableAM = Nothing
+        If ContieneDati(ModelData.GaussStresses6) = False Then ModelData.GaussStresses6 = Nothing
+        If ContieneDati(ModelData.Strains1) = False Then ModelData.Strains1 = Nothing
+        If ContieneDati(ModelData.Strains2) = False Then ModelData.Strains2 = Nothing
+        If ContieneValoriNonNulli(ModelData.SeismicForces) = False Then ModelData.SeismicForces = Nothing
+        If ContieneValoriNonNulli(ModelData.Displacements1) = False Then ModelData.Displacements1 = Nothing
+        If ContieneDati(ModelData.Displacements2) = False Then ModelData.Displacements2 = Nothing
+        If ContieneDati(ModelData.Displacements3) = False Then ModelData.Displacements3 = Nothing
+        If ContieneDati(ModelData.Displacements4) = False Then ModelData.Displacements4 = Nothing
+        If ContieneDati(ModelData.Displacements5) = False Then ModelData.Displacements5 = Nothing
 
-        If ContieneDati(ModelData.TableAN) = False Then ModelData.TableAN = Nothing
+        If ContieneDati(ModelData.Displacements6) = False Then ModelData.Displacements6 = Nothing
         If ContieneDati(ModelData.TableAO) = False Then ModelData.TableAO = Nothing
-        If ContieneDati(ModelData.TableAP) = False Then ModelData.TableAP = Nothing
+        If ContieneDati(ModelData.GroundWaterTable2) = False Then ModelData.GroundWaterTable2 = Nothing
 
-        If ContieneDati(ModelData.TableAQ) = False Then ModelData.TableAQ = Nothing
+        If ContieneDati(ModelData.ModalShapes) = False Then ModelData.ModalShapes = Nothing
 
 
     End Sub
@@ -545,7 +545,7 @@ Public Class Solver
         ' The arguments map as follows: nrNoduri is CellCount (UBound of nodes), noRegions is
         ' NodeCount, nrElemente is Dimension (UBound of elements), and analysis is XScale, the
         ' strategy code rather than the TipiAnalisi value.
-        Return New Solver.RisultatiAnalisi(Me.m_TipoAnalisi, SimulationState.CellCount, SimulationState.NodeCount, SimulationState.Dimension, SimulationState.[Variant], SimulationState.XScale, SimulationState.Rank, ModelData.TableZ, ModelData.TableAA, ModelData.TableAB, ModelData.TableAC, ModelData.TableAD, ModelData.TableAE, ModelData.TableAF, ModelData.TableAG, ModelData.MatrixAI, ModelData.TableAJ, ModelData.TableAK, ModelData.TableAL, ModelData.TableAM, ModelData.TableAN, ModelData.TableAP, ResultBuffers.Index, ModelData.TableAX, ModelData.MatrixList, SimulationState.Pivot, ModelData.MatrixAH, ModelData.TableAQ, BoltSegmentSolver.Segments, ModelData.VectorList)
+        Return New Solver.RisultatiAnalisi(Me.m_TipoAnalisi, SimulationState.CellCount, SimulationState.NodeCount, SimulationState.Dimension, SimulationState.[Variant], SimulationState.XScale, SimulationState.Rank, ModelData.GaussStresses1, ModelData.GaussStresses2, ModelData.GaussStresses3, ModelData.GaussStresses4, ModelData.GaussStresses5, ModelData.GaussStresses6, ModelData.Strains1, ModelData.Strains2, ModelData.Displacements1, ModelData.Displacements2, ModelData.Displacements3, ModelData.Displacements4, ModelData.Displacements5, ModelData.Displacements6, ModelData.GroundWaterTable2, ResultBuffers.Index, ModelData.NonlinearReport, ModelData.TimeHistoryNodes, SimulationState.Pivot, ModelData.SeismicForces, ModelData.ModalShapes, BoltSegmentSolver.Segments, ModelData.VectorList)
 
     End Function
 

@@ -532,14 +532,14 @@ Module StiffnessAssembler
                     Case 1
                         If ResultBuffers.Limit = 2 Then
                             For i = 1 To nNodes
-                                ' Table rows are the node number plus 1. TableAJ uses column 4 ×
-                                ' CurrentStage - 1, so stage 2 reads column 7, and TableAP uses
+                                ' Table rows are the node number plus 1. Displacements2 uses column 4 ×
+                                ' CurrentStage - 1, so stage 2 reads column 7, and GroundWaterTable2 uses
                                 ' column CurrentStage.
-                                FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.TableAJ(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, 4 * CurrentStage - 1))
+                                FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.Displacements2(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, 4 * CurrentStage - 1))
                             Next i
                         ElseIf ResultBuffers.Limit = 1 Then
                             For i = 1 To nNodes
-                                FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.TableAP(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, CurrentStage))
+                                FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.GroundWaterTable2(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, CurrentStage))
                             Next i
                         End If
                         Call FiniteElementKernels.IntegrateElementResiduals(IndMKT, Element_Coord, FiUniforme, Q_M)
@@ -553,11 +553,11 @@ Module StiffnessAssembler
                     Case 2
                         If ResultBuffers.Limit = 2 Then
                             For i = 1 To nNodes
-                                FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.TableAJ(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, 4 * CurrentStage - 1))
+                                FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.Displacements2(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, 4 * CurrentStage - 1))
                             Next i
                         ElseIf ResultBuffers.Limit = 1 Then
                             For i = 1 To nNodes
-                                FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.TableAP(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, CurrentStage))
+                                FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.GroundWaterTable2(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, CurrentStage))
                             Next i
                         End If
                         Call FiniteElementKernels.AssembleBodyLoads(IndMKT, FiUniforme, Ms, ModelData.LocalElements(j).GlobalName)

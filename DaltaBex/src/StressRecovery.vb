@@ -174,50 +174,50 @@ Module StressRecovery
                     ' With one integration point each element uses a single row, (GlobalName - 1)
                     ' + 2, so element 5 lands on row 6. Rows are keyed by the global element name,
                     ' not by the loop index, so the tables must be sized for the global numbering.
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName)
 
                 Case 2
                     ' The other layouts take NumberOfGaussPoints + 1 rows per element: one per
                     ' integration point, then the centre row. With three points, element 5 fills
                     ' rows 18 to 20 and centre row 21.
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
 
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
 
                 Case 3
                     ' Four integration points give five rows per element. Element 5 uses rows 22
                     ' to 25 and centre row 26.
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24132)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24132)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
 
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24132)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24132)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
 
                 Case 4
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24132)
-                    ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24132)
+                    ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
 
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24132)
-                    ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23981)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23626)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(23631)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24132)
+                    ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(ElmntNo).GlobalName) & StringTable.GetString(24140)
 
             End Select
 
@@ -302,11 +302,11 @@ Module StressRecovery
                     ' Only the one-point layout has no centre row, so its stride is
                     ' NumberOfGaussPoints rather than NumberOfGaussPoints + 1.
                     If SimulationState.Variant <> 1 Then
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J, I + maxTopArrayDimension) = SigmaGlobal(J + 1, I)
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J, I + maxTopArrayDimension) = EpsilonGlobal(J + 1, I)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J, I + maxTopArrayDimension) = SigmaGlobal(J + 1, I)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J, I + maxTopArrayDimension) = EpsilonGlobal(J + 1, I)
                     Else
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2 + J, I + maxTopArrayDimension) = SigmaGlobal(J + 1, I)
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2 + J, I + maxTopArrayDimension) = EpsilonGlobal(J + 1, I)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2 + J, I + maxTopArrayDimension) = SigmaGlobal(J + 1, I)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2 + J, I + maxTopArrayDimension) = EpsilonGlobal(J + 1, I)
                     End If
                 Next
             Next
@@ -319,10 +319,10 @@ Module StressRecovery
                     ar = (1 / 3)
                     dr = (1 / 3)
                     For I = 1 To ModelOrder
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, I + maxTopArrayDimension) = ar * SigmaGlobal(1, I) + dr * SigmaGlobal(2, I) + (1 - ar - dr) * SigmaGlobal(3, I)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, I + maxTopArrayDimension) = ar * SigmaGlobal(1, I) + dr * SigmaGlobal(2, I) + (1 - ar - dr) * SigmaGlobal(3, I)
                     Next
                     For I = 1 To ModelOrder
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, I + maxTopArrayDimension) = ar * EpsilonGlobal(1, I) + dr * EpsilonGlobal(2, I) + (1 - ar - dr) * EpsilonGlobal(3, I)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 3, I + maxTopArrayDimension) = ar * EpsilonGlobal(1, I) + dr * EpsilonGlobal(2, I) + (1 - ar - dr) * EpsilonGlobal(3, I)
                     Next
                 Case 3
                     ar = 0.0#
@@ -334,10 +334,10 @@ Module StressRecovery
                     Lz = 1 / 4 * (1 + ar) * (1 + dr)
                     Distance = 1 / 4 * (1 - ar) * (1 + dr)
                     For I = 1 To ModelOrder
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, I + maxTopArrayDimension) = Lx * SigmaGlobal(1, I) + Ly * SigmaGlobal(2, I) + Lz * SigmaGlobal(3, I) + Distance * SigmaGlobal(4, I)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, I + maxTopArrayDimension) = Lx * SigmaGlobal(1, I) + Ly * SigmaGlobal(2, I) + Lz * SigmaGlobal(3, I) + Distance * SigmaGlobal(4, I)
                     Next
                     For I = 1 To ModelOrder
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, I + maxTopArrayDimension) = Lx * EpsilonGlobal(1, I) + Ly * EpsilonGlobal(2, I) + Lz * EpsilonGlobal(3, I) + Distance * EpsilonGlobal(4, I)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, I + maxTopArrayDimension) = Lx * EpsilonGlobal(1, I) + Ly * EpsilonGlobal(2, I) + Lz * EpsilonGlobal(3, I) + Distance * EpsilonGlobal(4, I)
                     Next
                 Case 4
                     ar = 0.0#
@@ -349,10 +349,10 @@ Module StressRecovery
                     Lz = 1 / 4 * (1 + ar) * (1 + dr)
                     Distance = 1 / 4 * (1 - ar) * (1 + dr)
                     For I = 1 To ModelOrder
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, I + maxTopArrayDimension) = Lx * SigmaGlobal(1, I) + Ly * SigmaGlobal(2, I) + Lz * SigmaGlobal(3, I) + Distance * SigmaGlobal(4, I)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, I + maxTopArrayDimension) = Lx * SigmaGlobal(1, I) + Ly * SigmaGlobal(2, I) + Lz * SigmaGlobal(3, I) + Distance * SigmaGlobal(4, I)
                     Next
                     For I = 1 To ModelOrder
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, I + maxTopArrayDimension) = Lx * EpsilonGlobal(1, I) + Ly * EpsilonGlobal(2, I) + Lz * EpsilonGlobal(3, I) + Distance * EpsilonGlobal(4, I)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + 4, I + maxTopArrayDimension) = Lx * EpsilonGlobal(1, I) + Ly * EpsilonGlobal(2, I) + Lz * EpsilonGlobal(3, I) + Distance * EpsilonGlobal(4, I)
                     Next
                 ' The one-point layout writes no centre row, because its single row already holds
                 ' the only values.
@@ -383,11 +383,11 @@ Module StressRecovery
 
                 If SimulationState.Variant <> 1 Then
                     For I = 1 To 4
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
                     Next
                 Else
                     For I = 1 To 4
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
                     Next
                 End If
             Next
@@ -400,7 +400,7 @@ Module StressRecovery
                         ' Centre principal values are the weighted mean of the integration-point
                         ' principal values. They are not recomputed from the centre components, so
                         ' the two can differ.
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = ar * PrincipalValues(I, 1) + dr * PrincipalValues(I, 2) + (1 - ar - dr) * PrincipalValues(I, 3)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = ar * PrincipalValues(I, 1) + dr * PrincipalValues(I, 2) + (1 - ar - dr) * PrincipalValues(I, 3)
                     Next
                 Case 3
                     ar = 0.0#
@@ -410,7 +410,7 @@ Module StressRecovery
                     Lz = 1 / 4 * (1 + ar) * (1 + dr)
                     Distance = 1 / 4 * (1 - ar) * (1 + dr)
                     For I = 1 To 4
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = Lx * PrincipalValues(I, 1) + Ly * PrincipalValues(I, 2) + Lz * PrincipalValues(I, 3) + Distance * PrincipalValues(I, 4)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = Lx * PrincipalValues(I, 1) + Ly * PrincipalValues(I, 2) + Lz * PrincipalValues(I, 3) + Distance * PrincipalValues(I, 4)
                     Next
                 Case 4
                     ar = 0.0#
@@ -420,7 +420,7 @@ Module StressRecovery
                     Lz = 1 / 4 * (1 + ar) * (1 + dr)
                     Distance = 1 / 4 * (1 - ar) * (1 + dr)
                     For I = 1 To 4
-                        ModelData.TableZ((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = Lx * PrincipalValues(I, 1) + Ly * PrincipalValues(I, 2) + Lz * PrincipalValues(I, 3) + Distance * PrincipalValues(I, 4)
+                        ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = Lx * PrincipalValues(I, 1) + Ly * PrincipalValues(I, 2) + Lz * PrincipalValues(I, 3) + Distance * PrincipalValues(I, 4)
                     Next
                 Case 1
             End Select
@@ -445,11 +445,11 @@ Module StressRecovery
 
                 If SimulationState.Variant <> 1 Then
                     For I = 1 To 4
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
                     Next
                 Else
                     For I = 1 To 4
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * NumberOfGaussPoints + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
                     Next
                 End If
             Next
@@ -459,7 +459,7 @@ Module StressRecovery
                     ar = (1 / 3)
                     dr = (1 / 3)
                     For I = 1 To 4
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = ar * PrincipalValues(I, 1) + dr * PrincipalValues(I, 2) + (1 - ar - dr) * PrincipalValues(I, 3)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = ar * PrincipalValues(I, 1) + dr * PrincipalValues(I, 2) + (1 - ar - dr) * PrincipalValues(I, 3)
                     Next
                 Case 3
                     ar = 0.0#
@@ -469,7 +469,7 @@ Module StressRecovery
                     Lz = 1 / 4 * (1 + ar) * (1 + dr)
                     Distance = 1 / 4 * (1 - ar) * (1 + dr)
                     For I = 1 To 4
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = Lx * PrincipalValues(I, 1) + Ly * PrincipalValues(I, 2) + Lz * PrincipalValues(I, 3) + Distance * PrincipalValues(I, 4)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = Lx * PrincipalValues(I, 1) + Ly * PrincipalValues(I, 2) + Lz * PrincipalValues(I, 3) + Distance * PrincipalValues(I, 4)
                     Next
                 Case 4
                     ar = 0.0#
@@ -479,7 +479,7 @@ Module StressRecovery
                     Lz = 1 / 4 * (1 + ar) * (1 + dr)
                     Distance = 1 / 4 * (1 - ar) * (1 + dr)
                     For I = 1 To 4
-                        ModelData.TableAF((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = Lx * PrincipalValues(I, 1) + Ly * PrincipalValues(I, 2) + Lz * PrincipalValues(I, 3) + Distance * PrincipalValues(I, 4)
+                        ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + NumberOfGaussPoints + 1 - 1, ModelOrder + I + maxTopArrayDimension) = Lx * PrincipalValues(I, 1) + Ly * PrincipalValues(I, 2) + Lz * PrincipalValues(I, 3) + Distance * PrincipalValues(I, 4)
                     Next
                 Case 1
             End Select

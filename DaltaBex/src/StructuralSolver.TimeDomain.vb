@@ -44,10 +44,10 @@ Partial Module StructuralSolver
         ' reads block stage, which every record then fills. Dynamic loads follow record 1 whatever the record
         ' (ApplyNodalForces), so XScale 10 runs record 1 alone.
         Dim records As Integer = If(SimulationState.XScale = 10, 1, SimulationState.Pivot)
-        ReDim ModelData.TableZ(CInt(Choose(SimulationState.[Variant], 1, 4, 5, 5)) * SimulationState.Dimension + 1, ModelData.CountAs)
-        ReDim ModelData.TableAF(CInt(Choose(SimulationState.[Variant], 1, 4, 5, 5)) * SimulationState.Dimension + 1, ModelData.CountAt)
-        ReDim ModelData.TableAA(CInt(Choose(SimulationState.[Variant], 3, 6, 4, 8)) * SimulationState.Dimension + 1, ModelData.CountAu)
-        ReDim ModelData.TableAG(CInt(Choose(SimulationState.[Variant], 3, 6, 4, 8)) * SimulationState.Dimension + 1, ModelData.CountAv)
+        ReDim ModelData.GaussStresses1(CInt(Choose(SimulationState.[Variant], 1, 4, 5, 5)) * SimulationState.Dimension + 1, ModelData.CountAs)
+        ReDim ModelData.Strains1(CInt(Choose(SimulationState.[Variant], 1, 4, 5, 5)) * SimulationState.Dimension + 1, ModelData.CountAt)
+        ReDim ModelData.GaussStresses2(CInt(Choose(SimulationState.[Variant], 3, 6, 4, 8)) * SimulationState.Dimension + 1, ModelData.CountAu)
+        ReDim ModelData.Strains2(CInt(Choose(SimulationState.[Variant], 3, 6, 4, 8)) * SimulationState.Dimension + 1, ModelData.CountAv)
 
         rsl.RaiseProStageMinChanged(0)
         rsl.RaiseProStageMaxChanged(UBound(ModelData.StagedTypes))
@@ -118,8 +118,8 @@ Partial Module StructuralSolver
                     LinearSolver.DecomposeCholesky(keff, n, heights)
 
                     For i = 1 To SimulationState.CellCount
-                        ModelData.MatrixAI(i + 1, 2 * record - 1) = 0
-                        ModelData.MatrixAI(i + 1, 2 * record) = 0
+                        ModelData.Displacements1(i + 1, 2 * record - 1) = 0
+                        ModelData.Displacements1(i + 1, 2 * record) = 0
                     Next
                     ReDim u(n), v(n), acc(n), stresses(4, SimulationState.Dimension, gaussCount), strains(4, SimulationState.Dimension, gaussCount), maxShear(elementCount)
                     maxShearStress = Nothing
@@ -181,9 +181,9 @@ Partial Module StructuralSolver
                         End If
                         StoreElementResults(SimulationState.CellCount, dofX, dofY, nodeU, nodeV, nodeA, lU, lV, lA, lR, lRV, lRA, time, stepIndex, stage, record)
                         For i = 1 To SimulationState.CellCount
-                            ModelData.MatrixAI(i + 1, 0) = i
-                            If Math.Abs(nodeU(2 * i - 1)) > Math.Abs(ModelData.MatrixAI(i + 1, 2 * record - 1)) Then ModelData.MatrixAI(i + 1, 2 * record - 1) = nodeU(2 * i - 1)
-                            If Math.Abs(nodeU(2 * i)) > Math.Abs(ModelData.MatrixAI(i + 1, 2 * record)) Then ModelData.MatrixAI(i + 1, 2 * record) = nodeU(2 * i)
+                            ModelData.Displacements1(i + 1, 0) = i
+                            If Math.Abs(nodeU(2 * i - 1)) > Math.Abs(ModelData.Displacements1(i + 1, 2 * record - 1)) Then ModelData.Displacements1(i + 1, 2 * record - 1) = nodeU(2 * i - 1)
+                            If Math.Abs(nodeU(2 * i)) > Math.Abs(ModelData.Displacements1(i + 1, 2 * record)) Then ModelData.Displacements1(i + 1, 2 * record) = nodeU(2 * i)
                         Next
                     Next
                     If Not written Then AccumulateStressResults(block, SimulationState.Rank, New Double(n) {}, dofX, dofY, elementCount, location, strains, stresses, stage, maxShear, maxShearStress, True)

@@ -1426,12 +1426,12 @@ Module StructuralSolver
         Dim lastLiner As Integer
         Dim objectTable(,) As Object
 
-        If ModelData.MatrixList Is Nothing Then
-            ModelData.MatrixList = New List(Of Double(,))
+        If ModelData.TimeHistoryNodes Is Nothing Then
+            ModelData.TimeHistoryNodes = New List(Of Double(,))
         End If
         ' A table is created only on the first call for a recordIndex and keeps that size; later
-        ' calls reuse it. MatrixList is zero-based, hence recordIndex − 1.
-        If ModelData.MatrixList.Count < recordIndex Then
+        ' calls reuse it. TimeHistoryNodes is zero-based, hence recordIndex − 1.
+        If ModelData.TimeHistoryNodes.Count < recordIndex Then
             ' Rows cover the listed Queue nodes, or every node when UBound(Queue) is 0. With 10
             ' nodes, rowCount is 10 + 10 − 9 = 11, so the array runs to row 12, the row of node
             ' 10.
@@ -1439,34 +1439,34 @@ Module StructuralSolver
             columnCount = 6 * ElementsPerStage(recordIndex) + 1
             rowCount = rowCount - 9
             columnCount = columnCount - 8
-            Do While ModelData.MatrixList.Count < recordIndex
+            Do While ModelData.TimeHistoryNodes.Count < recordIndex
                 table = New Double(rowCount + 1, columnCount + 1) {}
-                ModelData.MatrixList.Add(table)
+                ModelData.TimeHistoryNodes.Add(table)
             Loop
         End If
 
         columnOffset = 6 * stepIndex - 6
         ' Time is repeated in all six columns of the step so each column carries its own time
         ' stamp.
-        ModelData.MatrixList(recordIndex - 1)(1, 1 + columnOffset) = time
-        ModelData.MatrixList(recordIndex - 1)(1, 2 + columnOffset) = time
-        ModelData.MatrixList(recordIndex - 1)(1, 3 + columnOffset) = time
-        ModelData.MatrixList(recordIndex - 1)(1, 4 + columnOffset) = time
-        ModelData.MatrixList(recordIndex - 1)(1, 5 + columnOffset) = time
-        ModelData.MatrixList(recordIndex - 1)(1, 6 + columnOffset) = time
+        ModelData.TimeHistoryNodes(recordIndex - 1)(1, 1 + columnOffset) = time
+        ModelData.TimeHistoryNodes(recordIndex - 1)(1, 2 + columnOffset) = time
+        ModelData.TimeHistoryNodes(recordIndex - 1)(1, 3 + columnOffset) = time
+        ModelData.TimeHistoryNodes(recordIndex - 1)(1, 4 + columnOffset) = time
+        ModelData.TimeHistoryNodes(recordIndex - 1)(1, 5 + columnOffset) = time
+        ModelData.TimeHistoryNodes(recordIndex - 1)(1, 6 + columnOffset) = time
 
         lastRow = If(UBound(SimulationState.Queue) = 0, nodeCount, UBound(SimulationState.Queue))
         For index = 1 To lastRow
             ' With a Queue only the listed nodes are written, in Queue order; otherwise nodes 1 to
             ' nodeCount are written.
             nodeIndex = If(UBound(SimulationState.Queue) = 0, index, SimulationState.Queue(index))
-            ModelData.MatrixList(recordIndex - 1)(index + 2, 0) = nodeIndex
-            ModelData.MatrixList(recordIndex - 1)(index + 2, 1 + columnOffset) = displacements(2 * nodeIndex - 1)
-            ModelData.MatrixList(recordIndex - 1)(index + 2, 2 + columnOffset) = displacements(2 * nodeIndex)
-            ModelData.MatrixList(recordIndex - 1)(index + 2, 3 + columnOffset) = velocities(2 * nodeIndex - 1)
-            ModelData.MatrixList(recordIndex - 1)(index + 2, 4 + columnOffset) = velocities(2 * nodeIndex)
-            ModelData.MatrixList(recordIndex - 1)(index + 2, 5 + columnOffset) = accelerations(2 * nodeIndex - 1)
-            ModelData.MatrixList(recordIndex - 1)(index + 2, 6 + columnOffset) = accelerations(2 * nodeIndex)
+            ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 0) = nodeIndex
+            ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 1 + columnOffset) = displacements(2 * nodeIndex - 1)
+            ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 2 + columnOffset) = displacements(2 * nodeIndex)
+            ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 3 + columnOffset) = velocities(2 * nodeIndex - 1)
+            ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 4 + columnOffset) = velocities(2 * nodeIndex)
+            ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 5 + columnOffset) = accelerations(2 * nodeIndex - 1)
+            ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 6 + columnOffset) = accelerations(2 * nodeIndex)
         Next
 
         ' Liner columns also shift by stage: 2·ElementsPerStage(recordIndex) columns per earlier
@@ -1530,7 +1530,7 @@ Module StructuralSolver
     ''' <summary>
     ''' Adds the stress and strain increments produced by displacements to the totals kept per
     ''' element and integration point. When writeTables is True it also writes totals, centre values
-    ''' and principal values to TableZ (stresses) and TableAF (strains). It always tracks the
+    ''' and principal values to GaussStresses1 (stresses) and Strains1 (strains). It always tracks the
     ''' largest average shear per element. displacements must hold only the increment since the
     ''' previous call; passing totals again would count them twice.
     ''' </summary>
@@ -1654,39 +1654,39 @@ Module StructuralSolver
             If writeTables Then
                 Select Case SimulationState.[Variant]
                     Case 1
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
                     Case 2
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
                     Case 3
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22700)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22700)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22700)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22700)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
                     Case 4
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22700)
-                        ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22700)
-                        ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22700)
+                        ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22725)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 1, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22714)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22719)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22700)
+                        ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName) & StringTable.a(22708)
                 End Select
             End If
 
@@ -1753,11 +1753,11 @@ Module StructuralSolver
                 For index = 1 To componentCount
                     For component = 0 To pointCount - 1
                         If SimulationState.[Variant] <> 1 Then
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component, index + columnOffset) = stressesAtPoints(component + 1, index)
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component, index + columnOffset) = strainsAtPoints(component + 1, index)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component, index + columnOffset) = stressesAtPoints(component + 1, index)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component, index + columnOffset) = strainsAtPoints(component + 1, index)
                         Else
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2 + component, index + columnOffset) = stressesAtPoints(component + 1, index)
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2 + component, index + columnOffset) = strainsAtPoints(component + 1, index)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2 + component, index + columnOffset) = stressesAtPoints(component + 1, index)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2 + component, index + columnOffset) = strainsAtPoints(component + 1, index)
                         End If
                     Next
                 Next
@@ -1770,10 +1770,10 @@ Module StructuralSolver
                         xi = 1 / 3
                         eta = 1 / 3
                         For index = 1 To componentCount
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, index + columnOffset) = xi * stressesAtPoints(1, index) + eta * stressesAtPoints(2, index) + (1 - xi - eta) * stressesAtPoints(3, index)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, index + columnOffset) = xi * stressesAtPoints(1, index) + eta * stressesAtPoints(2, index) + (1 - xi - eta) * stressesAtPoints(3, index)
                         Next
                         For index = 1 To componentCount
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, index + columnOffset) = xi * strainsAtPoints(1, index) + eta * strainsAtPoints(2, index) + (1 - xi - eta) * strainsAtPoints(3, index)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 3, index + columnOffset) = xi * strainsAtPoints(1, index) + eta * strainsAtPoints(2, index) + (1 - xi - eta) * strainsAtPoints(3, index)
                         Next
                     Case 3
                         xi = 0
@@ -1783,10 +1783,10 @@ Module StructuralSolver
                         weight3 = 0.25 * (1 + xi) * (1 + eta)
                         weight4 = 0.25 * (1 - xi) * (1 + eta)
                         For index = 1 To componentCount
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, index + columnOffset) = weight1 * stressesAtPoints(1, index) + weight2 * stressesAtPoints(2, index) + weight3 * stressesAtPoints(3, index) + weight4 * stressesAtPoints(4, index)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, index + columnOffset) = weight1 * stressesAtPoints(1, index) + weight2 * stressesAtPoints(2, index) + weight3 * stressesAtPoints(3, index) + weight4 * stressesAtPoints(4, index)
                         Next
                         For index = 1 To componentCount
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, index + columnOffset) = weight1 * strainsAtPoints(1, index) + weight2 * strainsAtPoints(2, index) + weight3 * strainsAtPoints(3, index) + weight4 * strainsAtPoints(4, index)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, index + columnOffset) = weight1 * strainsAtPoints(1, index) + weight2 * strainsAtPoints(2, index) + weight3 * strainsAtPoints(3, index) + weight4 * strainsAtPoints(4, index)
                         Next
                     Case 4
                         xi = 0
@@ -1796,10 +1796,10 @@ Module StructuralSolver
                         weight3 = 0.25 * (1 + xi) * (1 + eta)
                         weight4 = 0.25 * (1 - xi) * (1 + eta)
                         For index = 1 To componentCount
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, index + columnOffset) = weight1 * stressesAtPoints(1, index) + weight2 * stressesAtPoints(2, index) + weight3 * stressesAtPoints(3, index) + weight4 * stressesAtPoints(4, index)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, index + columnOffset) = weight1 * stressesAtPoints(1, index) + weight2 * stressesAtPoints(2, index) + weight3 * stressesAtPoints(3, index) + weight4 * stressesAtPoints(4, index)
                         Next
                         For index = 1 To componentCount
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, index + columnOffset) = weight1 * strainsAtPoints(1, index) + weight2 * strainsAtPoints(2, index) + weight3 * strainsAtPoints(3, index) + weight4 * strainsAtPoints(4, index)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + 4, index + columnOffset) = weight1 * strainsAtPoints(1, index) + weight2 * strainsAtPoints(2, index) + weight3 * strainsAtPoints(3, index) + weight4 * strainsAtPoints(4, index)
                         Next
                 End Select
 
@@ -1820,11 +1820,11 @@ Module StructuralSolver
                     principal(4, component) = Math.Sqrt((stressesAtPoints(component, 1) + stressesAtPoints(component, 2)) ^ 2 - 3 * (stressesAtPoints(component, 1) * stressesAtPoints(component, 2) - stressesAtPoints(component, 3) ^ 2))
                     If SimulationState.[Variant] <> 1 Then
                         For index = 1 To 4
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
                         Next
                     Else
                         For index = 1 To 4
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
                         Next
                     End If
                 Next
@@ -1834,7 +1834,7 @@ Module StructuralSolver
                         xi = 1 / 3
                         eta = 1 / 3
                         For index = 1 To 4
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = xi * principal(index, 1) + eta * principal(index, 2) + (1 - xi - eta) * principal(index, 3)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = xi * principal(index, 1) + eta * principal(index, 2) + (1 - xi - eta) * principal(index, 3)
                         Next
                     Case 3
                         xi = 0
@@ -1844,7 +1844,7 @@ Module StructuralSolver
                         weight3 = 0.25 * (1 + xi) * (1 + eta)
                         weight4 = 0.25 * (1 - xi) * (1 + eta)
                         For index = 1 To 4
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = weight1 * principal(index, 1) + weight2 * principal(index, 2) + weight3 * principal(index, 3) + weight4 * principal(index, 4)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = weight1 * principal(index, 1) + weight2 * principal(index, 2) + weight3 * principal(index, 3) + weight4 * principal(index, 4)
                         Next
                     Case 4
                         xi = 0
@@ -1854,7 +1854,7 @@ Module StructuralSolver
                         weight3 = 0.25 * (1 + xi) * (1 + eta)
                         weight4 = 0.25 * (1 - xi) * (1 + eta)
                         For index = 1 To 4
-                            ModelData.TableZ((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = weight1 * principal(index, 1) + weight2 * principal(index, 2) + weight3 * principal(index, 3) + weight4 * principal(index, 4)
+                            ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = weight1 * principal(index, 1) + weight2 * principal(index, 2) + weight3 * principal(index, 3) + weight4 * principal(index, 4)
                         Next
                 End Select
 
@@ -1871,11 +1871,11 @@ Module StructuralSolver
                     principal(4, component) = 0.5 * Math.Sqrt((strainsAtPoints(component, 1) - strainsAtPoints(component, 2)) ^ 2 + 4 * strainsAtPoints(component, 3) ^ 2)
                     If SimulationState.[Variant] <> 1 Then
                         For index = 1 To 4
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
                         Next
                     Else
                         For index = 1 To 4
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
                         Next
                     End If
                 Next
@@ -1885,7 +1885,7 @@ Module StructuralSolver
                         xi = 1 / 3
                         eta = 1 / 3
                         For index = 1 To 4
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = xi * principal(index, 1) + eta * principal(index, 2) + (1 - xi - eta) * principal(index, 3)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = xi * principal(index, 1) + eta * principal(index, 2) + (1 - xi - eta) * principal(index, 3)
                         Next
                     Case 3
                         xi = 0
@@ -1895,7 +1895,7 @@ Module StructuralSolver
                         weight3 = 0.25 * (1 + xi) * (1 + eta)
                         weight4 = 0.25 * (1 - xi) * (1 + eta)
                         For index = 1 To 4
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = weight1 * principal(index, 1) + weight2 * principal(index, 2) + weight3 * principal(index, 3) + weight4 * principal(index, 4)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = weight1 * principal(index, 1) + weight2 * principal(index, 2) + weight3 * principal(index, 3) + weight4 * principal(index, 4)
                         Next
                     Case 4
                         xi = 0
@@ -1905,7 +1905,7 @@ Module StructuralSolver
                         weight3 = 0.25 * (1 + xi) * (1 + eta)
                         weight4 = 0.25 * (1 - xi) * (1 + eta)
                         For index = 1 To 4
-                            ModelData.TableAF((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = weight1 * principal(index, 1) + weight2 * principal(index, 2) + weight3 * principal(index, 3) + weight4 * principal(index, 4)
+                            ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + pointCount + 1 - 1, componentCount + index + columnOffset) = weight1 * principal(index, 1) + weight2 * principal(index, 2) + weight3 * principal(index, 3) + weight4 * principal(index, 4)
                         Next
                 End Select
             End If
