@@ -57,60 +57,60 @@ Module AnalysisRunner
         Dim extraDofs As Short
         Dim linerNode As Short
 
-        ' Variant picks the element: 1 has 1 integration point and 6 unknowns, 2 has 3 and 12, 3
+        ' ElementType picks the element: 1 has 1 integration point and 6 unknowns, 2 has 3 and 12, 3
         ' has 4 and 8, 4 has 4 and 16. Any other value leaves nip and ndof at 0 and these arrays
         ' unallocated.
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 nip = 1
                 ndof = 6
-                ReDim stresses(4, SimulationState.Dimension, nip)
-                ReDim oldStresses(4, SimulationState.Dimension, nip)
-                ReDim strainState(SimulationState.Dimension, nip)
-                ReDim stageStresses(4, SimulationState.Dimension, nip, UBound(ModelData.StagedTypes))
-                ReDim oldStageStresses(4, SimulationState.Dimension, nip, UBound(ModelData.StagedTypes))
+                ReDim stresses(4, SimulationState.NumberOfElements, nip)
+                ReDim oldStresses(4, SimulationState.NumberOfElements, nip)
+                ReDim strainState(SimulationState.NumberOfElements, nip)
+                ReDim stageStresses(4, SimulationState.NumberOfElements, nip, UBound(ModelData.StagedTypes))
+                ReDim oldStageStresses(4, SimulationState.NumberOfElements, nip, UBound(ModelData.StagedTypes))
             Case 2
                 nip = 3
                 ndof = 12
-                ReDim stresses(4, SimulationState.Dimension, nip)
-                ReDim oldStresses(4, SimulationState.Dimension, nip)
-                ReDim strainState(SimulationState.Dimension, nip)
-                ReDim stageStresses(4, SimulationState.Dimension, nip, UBound(ModelData.StagedTypes))
-                ReDim oldStageStresses(4, SimulationState.Dimension, nip, UBound(ModelData.StagedTypes))
+                ReDim stresses(4, SimulationState.NumberOfElements, nip)
+                ReDim oldStresses(4, SimulationState.NumberOfElements, nip)
+                ReDim strainState(SimulationState.NumberOfElements, nip)
+                ReDim stageStresses(4, SimulationState.NumberOfElements, nip, UBound(ModelData.StagedTypes))
+                ReDim oldStageStresses(4, SimulationState.NumberOfElements, nip, UBound(ModelData.StagedTypes))
             Case 3
                 nip = 4
                 ndof = 8
-                ReDim stresses(4, SimulationState.Dimension, nip)
-                ReDim oldStresses(4, SimulationState.Dimension, nip)
-                ReDim strainState(SimulationState.Dimension, nip + 1)
-                ReDim stageStresses(4, SimulationState.Dimension, nip, UBound(ModelData.StagedTypes))
-                ReDim oldStageStresses(4, SimulationState.Dimension, nip, UBound(ModelData.StagedTypes))
+                ReDim stresses(4, SimulationState.NumberOfElements, nip)
+                ReDim oldStresses(4, SimulationState.NumberOfElements, nip)
+                ReDim strainState(SimulationState.NumberOfElements, nip + 1)
+                ReDim stageStresses(4, SimulationState.NumberOfElements, nip, UBound(ModelData.StagedTypes))
+                ReDim oldStageStresses(4, SimulationState.NumberOfElements, nip, UBound(ModelData.StagedTypes))
             Case 4
                 nip = 4
                 ndof = 16
-                ReDim stresses(4, SimulationState.Dimension, nip)
-                ReDim oldStresses(4, SimulationState.Dimension, nip)
-                ReDim strainState(SimulationState.Dimension, nip)
-                ReDim stageStresses(4, SimulationState.Dimension, nip, UBound(ModelData.StagedTypes))
-                ReDim oldStageStresses(4, SimulationState.Dimension, nip, UBound(ModelData.StagedTypes))
+                ReDim stresses(4, SimulationState.NumberOfElements, nip)
+                ReDim oldStresses(4, SimulationState.NumberOfElements, nip)
+                ReDim strainState(SimulationState.NumberOfElements, nip)
+                ReDim stageStresses(4, SimulationState.NumberOfElements, nip, UBound(ModelData.StagedTypes))
+                ReDim oldStageStresses(4, SimulationState.NumberOfElements, nip, UBound(ModelData.StagedTypes))
         End Select
 
-        ReDim plasticMultipliers(nip, SimulationState.Dimension)
+        ReDim plasticMultipliers(nip, SimulationState.NumberOfElements)
         For i = 1 To nip
-            For j = 1 To SimulationState.Dimension
+            For j = 1 To SimulationState.NumberOfElements
                 plasticMultipliers(i, j) = 0
             Next
         Next
-        ReDim steering(SimulationState.Dimension, ndof)
+        ReDim steering(SimulationState.NumberOfElements, ndof)
         ' This neq counts two unknowns for every node of the whole mesh. totalDisp and increments
         ' keep that size for all stages, while neq itself is recomputed per stage below.
-        neq = 2 * SimulationState.CellCount
+        neq = 2 * SimulationState.NumberOfNodes
         ReDim totalDisp(neq)
         FiniteElementKernels.ClearVector(totalDisp, neq)
         ReDim increments(neq)
         FiniteElementKernels.ClearVector(increments, neq)
-        FiniteElementKernels.AssembleElementMatrices(stresses, oldStresses, nip, SimulationState.Dimension)
-        FiniteElementKernels.AssembleElementMatrices3D(stageStresses, oldStageStresses, nip, SimulationState.Dimension)
+        FiniteElementKernels.AssembleElementMatrices(stresses, oldStresses, nip, SimulationState.NumberOfElements)
+        FiniteElementKernels.AssembleElementMatrices3D(stageStresses, oldStageStresses, nip, SimulationState.NumberOfElements)
         ' The solver arrays are 1-based. Index 0 is left alone.
         For i = 1 To UBound(strainState, 1)
             For j = 1 To UBound(strainState, 2)
@@ -165,7 +165,7 @@ Module AnalysisRunner
         ModelData.Displacements4 = Nothing
         proceed = True
 
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             BoltSegmentSolver.Initialize()
         Else
             ElementGeometry.Initialize()
@@ -193,7 +193,7 @@ Module AnalysisRunner
 
             ReDim Preserve ModelData.Displacements4(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
             ReDim Preserve ModelData.GaussStresses3(UBound(BoltSegmentSolver.Segments) + 1, 6 * UBound(ModelData.StagedTypes))
-            ReDim ModelData.NodeNums(SimulationState.CellCount)
+            ReDim ModelData.NodeNums(SimulationState.NumberOfNodes)
 
             ' nn and nels come back for the nodes and elements active in this stage, and neq is
             ' rebuilt from them as two unknowns per active node.
@@ -201,7 +201,7 @@ Module AnalysisRunner
             ReDim ResultBuffers.Buckets(nn)
             ReDim ResultBuffers.Indices(nn)
             neq = 2 * nn
-            ExcavationStageSolver.ClearFixedDisplacements(nn, SimulationState.MinGrade, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
+            ExcavationStageSolver.ClearFixedDisplacements(nn, SimulationState.NumberOfFixedNodes, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
             ExcavationStageSolver.AssignDofIndices(nn, neq, ResultBuffers.Buckets, ResultBuffers.Indices)
             ' Epoch keeps the soil-only equation count, taken before the liner equations are
             ' added.
@@ -244,49 +244,49 @@ Module AnalysisRunner
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(maxIterations)
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
 
-            ' pointLoads is created only when Density is nonzero. Otherwise it stays Nothing and
+            ' pointLoads is created only when NumberOfPrescribedDisplacements is nonzero. Otherwise it stays Nothing and
             ' is passed as Nothing to AccumulateLoads.
-            If SimulationState.Density <> 0 Then
+            If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
                 ReDim pointLoads(neq)
                 FiniteElementKernels.ClearVector(pointLoads, neq)
             End If
 
             ReDim kdiag(neq)
-            SimulationState.Rank = 3
-            ' Rank is fixed at 3 here and is read again by ApplyExcavationLoads and by
+            SimulationState.PlaneState = 3
+            ' PlaneState is fixed at 3 here and is read again by ApplyExcavationLoads and by
             ' AssembleElements at the end of the stage.
-            StiffnessAssembler.AssembleGlobalSystem(nip, SimulationState.Rank, nels, neq, kv, kdiag, residual, steering, ResultBuffers.Buckets, ResultBuffers.Indices, SimulationState.IsLocked, stage, strainState)
+            StiffnessAssembler.AssembleGlobalSystem(nip, SimulationState.PlaneState, nels, neq, kv, kdiag, residual, steering, ResultBuffers.Buckets, ResultBuffers.Indices, SimulationState.SteadyState, stage, strainState)
             ' The stage's full excavation load is left in residual and copied to initialLoads,
             ' which every step then scales.
-            ExcavationStageSolver.ApplyExcavationLoads(stage, nip, SimulationState.Rank, ResultBuffers.Buckets, ResultBuffers.Indices, stresses, residual)
+            ExcavationStageSolver.ApplyExcavationLoads(stage, nip, SimulationState.PlaneState, ResultBuffers.Buckets, ResultBuffers.Indices, stresses, residual)
             FiniteElementKernels.CopyVectorRange(residual, initialLoads, neq)
             ' This changes kv, so it must come before the factorisation.
-            StiffnessAssembler.ApplyStageForces(SimulationState.Pressure, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
-            If SimulationState.Density <> 0 Then
-                StiffnessAssembler.ApplyPointLoads(SimulationState.Density, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, pointLoads, stage)
+            StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
+            If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
+                StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, pointLoads, stage)
             End If
-            ' The factorisation happens once per stage. The load steps reuse it unless Width is 1.
+            ' The factorisation happens once per stage. The load steps reuse it unless UpdateStiffness is 1.
             MatrixSolvers.FactorCholeskyBand(kv, kdiag, neq)
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
 
-            ' Each step adds an equal fraction: Mass 4 gives load factors 0.25, 0.5, 0.75 and 1.0.
-            ' The fraction stays 1/Mass even when stepCount steps are used, so Mass 10 with
+            ' Each step adds an equal fraction: LoadIncrement 4 gives load factors 0.25, 0.5, 0.75 and 1.0.
+            ' The fraction stays 1/LoadIncrement even when stepCount steps are used, so LoadIncrement 10 with
             ' stepCount 4 stops that stage at 0.4 of its load.
-            stepFactor = 1 / SimulationState.Mass
+            stepFactor = 1 / SimulationState.LoadIncrement
             loadFactor = 0
-            ' loadSteps is never reset between stages. With an XScale other than 6 or 2, a stage
+            ' loadSteps is never reset between stages. With an AnalysisStrategy other than 6 or 2, a stage
             ' repeats the previous stage's step count, and the first stage gets 0 steps.
-            If SimulationState.XScale = 6 Then
-                loadSteps = CShort(SimulationState.Mass)
+            If SimulationState.AnalysisStrategy = 6 Then
+                loadSteps = CShort(SimulationState.LoadIncrement)
             End If
-            If SimulationState.XScale = 2 Then
-                If stage < ResultBuffers.Iteration Then
-                    loadSteps = CShort(SimulationState.Mass)
+            If SimulationState.AnalysisStrategy = 2 Then
+                If stage < ResultBuffers.StageStart Then
+                    loadSteps = CShort(SimulationState.LoadIncrement)
                 End If
-                If stage = ResultBuffers.Iteration Then
+                If stage = ResultBuffers.StageStart Then
                     loadSteps = stepCount
                 End If
-                If stage > ResultBuffers.Iteration Then
+                If stage > ResultBuffers.StageStart Then
                     loadSteps = 0
                 End If
             End If
@@ -312,18 +312,18 @@ Module AnalysisRunner
                 ' total the residual is measured against.
                 ElementMath.IndexHelper(dispIncrement, initialLoads, neq, stepFactor)
                 ElementMath.IndexHelper(externalLoads, initialLoads, neq, loadFactor)
-                ElementMath.AccumulateLoads(SimulationState.Temperature, SimulationState.Density, ResultBuffers.Buckets, ResultBuffers.Indices, dispIncrement, pointLoads, stepFactor, stage)
-                ElementMath.AccumulateLoads(SimulationState.Temperature, SimulationState.Density, ResultBuffers.Buckets, ResultBuffers.Indices, externalLoads, pointLoads, loadFactor, stage)
+                ElementMath.AccumulateLoads(SimulationState.NumberOfLoads, SimulationState.NumberOfPrescribedDisplacements, ResultBuffers.Buckets, ResultBuffers.Indices, dispIncrement, pointLoads, stepFactor, stage)
+                ElementMath.AccumulateLoads(SimulationState.NumberOfLoads, SimulationState.NumberOfPrescribedDisplacements, ResultBuffers.Buckets, ResultBuffers.Indices, externalLoads, pointLoads, loadFactor, stage)
 
-                ' Seismic terms are added only when Count is 2 and this stage's action matches
+                ' Seismic terms are added only when SeismicForceEvaluation is 2 and this stage's action matches
                 ' StringTable 23592. They are scaled the same two ways as the loads above.
-                If ResultBuffers.Count = 2 And ModelData.StagedConstructionSeismic(stage).Action = StringTable.GetString(23592) Then
-                    ElementMath.AddStiffnessTerms(ResultBuffers.Index, stage, ResultBuffers.Sequence, ResultBuffers.Buckets, ResultBuffers.Indices, dispIncrement, stepFactor)
-                    ElementMath.AddStiffnessTerms(ResultBuffers.Index, stage, ResultBuffers.Sequence, ResultBuffers.Buckets, ResultBuffers.Indices, externalLoads, loadFactor)
+                If ResultBuffers.SeismicForceEvaluation = 2 And ModelData.StagedConstructionSeismic(stage).Action = StringTable.GetString(23592) Then
+                    ElementMath.AddStiffnessTerms(ResultBuffers.NumberOfModes, stage, ResultBuffers.SeismicModalShape, ResultBuffers.Buckets, ResultBuffers.Indices, dispIncrement, stepFactor)
+                    ElementMath.AddStiffnessTerms(ResultBuffers.NumberOfModes, stage, ResultBuffers.SeismicModalShape, ResultBuffers.Buckets, ResultBuffers.Indices, externalLoads, loadFactor)
                 End If
 
-                ElementMath.ApplyElementFluxes(SimulationState.Flux, ResultBuffers.Buckets, ResultBuffers.Indices, dispIncrement, stage, stepFactor)
-                ElementMath.ApplyElementFluxes(SimulationState.Flux, ResultBuffers.Buckets, ResultBuffers.Indices, externalLoads, stage, loadFactor)
+                ElementMath.ApplyElementFluxes(SimulationState.NumberOfDistributedLoads, ResultBuffers.Buckets, ResultBuffers.Indices, dispIncrement, stage, stepFactor)
+                ElementMath.ApplyElementFluxes(SimulationState.NumberOfDistributedLoads, ResultBuffers.Buckets, ResultBuffers.Indices, externalLoads, stage, loadFactor)
 
                 ' maxIterations must be at least 1. The loop ends only on convergence or when the
                 ' counter equals it, so with 0 or less it runs until convergence.
@@ -344,19 +344,19 @@ Module AnalysisRunner
                     MatrixSolvers.SolveCholeskyBand(kv, dispIncrement, kdiag, neq)
                     FiniteElementKernels.ClearVector(residual, neq)
                     FiniteElementKernels.ClearVector(internalForces, neq)
-                    ' With Width 1, kv is cleared here, rebuilt inside ProcessElements and
+                    ' With UpdateStiffness 1, kv is cleared here, rebuilt inside ProcessElements and
                     ' refactorised below, giving a new tangent every iteration. Otherwise the
                     ' matrix factorised at the start of the stage is reused.
-                    If ResultBuffers.Width = 1 Then
+                    If ResultBuffers.UpdateStiffness = 1 Then
                         FiniteElementKernels.ClearVector(kv, UBound(kv))
                     End If
 
                     ' Stage is 2 while iterating. It is set to 1 for the end-of-stage pass, where
                     ' the segment routines get Nothing in place of force arrays.
                     SimulationState.Stage = 2
-                    ' The sum is capped at 2 × CellCount and at the upper bound of both arrays, so
+                    ' The sum is capped at 2 × NumberOfNodes and at the upper bound of both arrays, so
                     ' it never goes past either vector. Entries above the cap are not accumulated.
-                    Dim limit As Integer = 2 * SimulationState.CellCount
+                    Dim limit As Integer = 2 * SimulationState.NumberOfNodes
                     If stepDisp.Count() - 1 < limit Then
                         limit = stepDisp.Count() - 1
                     End If
@@ -366,26 +366,26 @@ Module AnalysisRunner
                     FiniteElementKernels.SumVectorsSkipNaN(stepDisp, dispIncrement, stepDisp, limit)
                     ' The yield checks see the stage's increment so far, as the end of the stage writes it.
                     FiniteElementKernels.SumVectorsSkipNaN(stageDisp, stepDisp, stageDispSoFar, neq)
-                    ElementMath.CopyMappedValues(increments, linerValues, stageDispSoFar, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
+                    ElementMath.CopyMappedValues(increments, linerValues, stageDispSoFar, SimulationState.NumberOfNodes, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
                     BoltSegmentSolver.BuildElementMatrices(stage, increments, segDisp, SimulationState.Stage, segForces)
                     BoltSegmentSolver.AssembleElementMatrices(stage, increments, boltDisp, SimulationState.Stage, boltForces)
                     BoltSegmentSolver.ComputeStageEndForces(UBound(ModelData.GeosyntheticElementTypes), stage, stageDispSoFar, geoDisp, geoForces)
 
                     ProcessElements(kv, kdiag, dispIncrement, nels, steering, stresses, converged, iteration, maxIterations, internalForces, stageStresses, stage, plasticMultipliers, residual, externalLoads, strainState, segForces, boltForces, geoForces)
 
-                    ' Exit For here leaves the load-step loop, not just the Do. With YScale 2,
+                    ' Exit For here leaves the load-step loop, not just the Do. With GeoStaticStress 2,
                     ' stage 1 gets one equilibrium pass of its first step, with no convergence
                     ' check, no totalDisp accumulation and no NonlinearReport row.
-                    If SimulationState.YScale = 2 And stage = 1 Then
+                    If SimulationState.GeoStaticStress = 2 And stage = 1 Then
                         Exit For
                     End If
 
-                    StiffnessAssembler.ApplyStageForces(SimulationState.Pressure, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
-                    If SimulationState.Density <> 0 Then
-                        StiffnessAssembler.ApplyPointLoads(SimulationState.Density, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, pointLoads, stage)
+                    StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
+                    If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
+                        StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, pointLoads, stage)
                     End If
                     ' The matrix is refactorised only when it was rebuilt in this iteration.
-                    If ResultBuffers.Width = 1 Then
+                    If ResultBuffers.UpdateStiffness = 1 Then
                         MatrixSolvers.FactorCholeskyBand(kv, kdiag, neq)
                     End If
 
@@ -405,11 +405,11 @@ Module AnalysisRunner
                 Loop While converged = 0 And Not (iteration = maxIterations)
 
                 FiniteElementKernels.SumVectorsSkipNaN(stageDisp, stepDisp, stageDisp, neq)
-                ElementMath.AccumulateFlows(totalDisp, stepDisp, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, stage, linerDisp, linerForces)
-                ' With IsPaused, displacements from stage 1 are dropped after every step, so the
+                ElementMath.AccumulateFlows(totalDisp, stepDisp, SimulationState.NumberOfNodes, ResultBuffers.Buckets, ResultBuffers.Indices, stage, linerDisp, linerForces)
+                ' With ResetDisplacementsToZero, displacements from stage 1 are dropped after every step, so the
                 ' totals of later stages start from zero at the end of stage 1.
-                If SimulationState.IsPaused And stage = 1 Then
-                    FiniteElementKernels.ClearVector(totalDisp, 2 * SimulationState.CellCount)
+                If SimulationState.ResetDisplacementsToZero And stage = 1 Then
+                    FiniteElementKernels.ClearVector(totalDisp, 2 * SimulationState.NumberOfNodes)
                 End If
                 ElementMath.FindMaxAbsValue(totalDisp, neq, maxDisp)
 
@@ -447,17 +447,17 @@ Module AnalysisRunner
 
             ' End-of-stage stresses are kept per stage. ProcessElements subtracts the previous
             ' stage's copy when forming internal forces, so this must run before the next stage
-            ' starts. Every element up to Dimension is copied, not only the active ones.
-            CopyLayerState(stresses, stageStresses, nip, SimulationState.Dimension, stage)
-            ElementMath.CopyMappedValues(increments, linerValues, stageDisp, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
-            ElementMath.FillIndexTable(SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, totalDisp, stage)
+            ' starts. Every element up to NumberOfElements is copied, not only the active ones.
+            CopyLayerState(stresses, stageStresses, nip, SimulationState.NumberOfElements, stage)
+            ElementMath.CopyMappedValues(increments, linerValues, stageDisp, SimulationState.NumberOfNodes, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
+            ElementMath.FillIndexTable(SimulationState.NumberOfNodes, ResultBuffers.Buckets, ResultBuffers.Indices, totalDisp, stage)
             SimulationState.Stage = 1
             BoltSegmentSolver.BuildElementMatrices(stage, increments, segDisp, SimulationState.Stage, Nothing)
             BoltSegmentSolver.AssembleElementMatrices(stage, increments, boltDisp, SimulationState.Stage, Nothing)
             BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes), totalDisp, stage, linerDisp, linerForces, stageDisp, linerResults)
             BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes), totalDisp, stage, stageDisp, geoDisp)
-            ElementMath.WriteElementStresses(SimulationState.[Variant], nels, nip, stresses, oldStresses, stage)
-            ElementAssembler.AssembleElements(SimulationState.Rank, SimulationState.Dimension, stage, 0)
+            ElementMath.WriteElementStresses(SimulationState.ElementType, nels, nip, stresses, oldStresses, stage)
+            ElementAssembler.AssembleElements(SimulationState.PlaneState, SimulationState.NumberOfElements, stage, 0)
             If Not proceed Then Exit For
         Next
     End Sub
@@ -483,7 +483,7 @@ Module AnalysisRunner
     ''' One equilibrium pass over the active elements. It turns the latest displacement increment
     ''' into strains and updates the stress at every integration point by the material's failure
     ''' criterion. It then accumulates internal forces, applies segment, bolt and geosynthetic
-    ''' yielding, and writes the residual. With Width 1 it also rebuilds the global stiffness in kv.
+    ''' yielding, and writes the residual. With UpdateStiffness 1 it also rebuilds the global stiffness in kv.
     ''' </summary>
     Public Sub ProcessElements(ByRef kv() As Double, ByRef kdiag() As Integer, ByRef disps() As Double, ByRef nels As Integer, ByRef steering(,) As Integer, ByRef stresses(,,) As Double, ByRef converged As Short, ByRef iteration As Short, ByRef maxIterations As Short, ByRef internalForces() As Double, ByRef stageStresses(,,,) As Double, ByRef stage As Short, ByRef plasticMultipliers(,) As Double, ByRef residual() As Double, ByRef externalLoads() As Double, ByRef strainState(,) As Double, ByRef segmentForces(,) As Double, ByRef boltForces(,) As Double, ByRef geoForces(,) As Double)
         Dim kb(,) As Double
@@ -558,7 +558,7 @@ Module AnalysisRunner
         ReDim plStrain(1, nst)
         ReDim pl(nst, nst)
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 nod = 3
                 ndof = 6
@@ -587,7 +587,7 @@ Module AnalysisRunner
         ReDim dbee(nst, ndof)
         ReDim btdb(ndof, ndof)
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 nip = 1
                 ReDim points(nip, 2)
@@ -643,7 +643,7 @@ Module AnalysisRunner
             FiniteElementKernels.ZeroMatrixRange(km, ndof, ndof)
 
             For k = 1 To nip
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
                         FiniteElementKernels.ComputeLinearShapeDerivatives(der, fun, points, k)
                     Case 2
@@ -669,16 +669,16 @@ Module AnalysisRunner
 
                 ' The elastic matrix is rebuilt at every point because the plastic branches below
                 ' overwrite dee with a tangent.
-                FiniteElementKernels.BuildElasticityMatrixAxisymmetric(dee, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
+                FiniteElementKernels.BuildElasticityMatrixAxisymmetric(dee, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
                 SimulationState.Label = ModelData.StrengthMaterialTypes(ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType).FailureCriteria
 
                 ' Only the two failure criteria handled below update stresses. For any other label
                 ' a point adds stiffness but no stress or internal force.
                 Select Case SimulationState.Label
                     Case StringTable.GetString(24253)
-                        Select Case ResultBuffers.Height
-                            ' Height 1 uses a one-step return. dsbar of the trial stress is
-                            ' compared with √3 × Grid(5); for example, Grid(5) = 10 gives a limit
+                        Select Case ResultBuffers.VonMisesReturnAlgorithm
+                            ' VonMisesReturnAlgorithm 1 uses a one-step return. dsbar of the trial stress is
+                            ' compared with √3 × MaterialProperties(5); for example, MaterialProperties(5) = 10 gives a limit
                             ' of 17.32.
                             Case 1
                                 StiffnessAssembler.MultiplyMatrixVector(dee, eps, nst, nst, sigmaInc)
@@ -687,7 +687,7 @@ Module AnalysisRunner
                                 sigma(3) = sigmaInc(3) + stresses(3, ModelData.LocalElements(iel).GlobalName, k)
                                 sigma(4) = sigmaInc(4) + stresses(4, ModelData.LocalElements(iel).GlobalName, k)
                                 ElementMath.ComputeStressInvariants(sigma, sigm, dsbar, lode)
-                                fnew = dsbar - Math.Sqrt(3) * SimulationState.Grid(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                                fnew = dsbar - Math.Sqrt(3) * SimulationState.MaterialProperties(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
                                 ' At or past the limit, the stress is pulled back once along D·a
                                 ' by λ = f / (aᵀ·D·a). dee then becomes (D − D·a·aᵀ·D / (aᵀ·D·a))
                                 ' × (1 − f / dsbar), using the trial dsbar.
@@ -703,7 +703,7 @@ Module AnalysisRunner
                                     BuildStrainMatrix(flow, dee, pl)
                                     ApplyRelaxation(dee, pl, denom, fnew, dsbar)
                                 End If
-                            ' Height 2 uses an iterative return that keeps each point's plastic
+                            ' VonMisesReturnAlgorithm 2 uses an iterative return that keeps each point's plastic
                             ' multiplier between passes.
                             Case 2
                                 sigma(1) = stresses(1, ModelData.LocalElements(iel).GlobalName, k)
@@ -714,7 +714,7 @@ Module AnalysisRunner
                                 ' A point already at yield from earlier passes gets the consistent
                                 ' tangent from its stored multiplier before the trial stress is
                                 ' formed.
-                                If dsbar - Math.Sqrt(3) * SimulationState.Grid(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType) > tol Then
+                                If dsbar - Math.Sqrt(3) * SimulationState.MaterialProperties(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType) > tol Then
                                     lambda = plasticMultipliers(k, ModelData.LocalElements(iel).GlobalName)
                                     ComputeDeviatoricStress(sigma, dsbar, flow)
                                     InvertFourByFour(flow, dsbar, lambda, dee, consMat)
@@ -729,12 +729,12 @@ Module AnalysisRunner
                                 sigma(3) = sigmaInc(3) + stresses(3, ModelData.LocalElements(iel).GlobalName, k)
                                 sigma(4) = sigmaInc(4) + stresses(4, ModelData.LocalElements(iel).GlobalName, k)
                                 ElementMath.ComputeStressInvariants(sigma, sigm, dsbar, lode)
-                                fnew = dsbar - Math.Sqrt(3) * SimulationState.Grid(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                                fnew = dsbar - Math.Sqrt(3) * SimulationState.MaterialProperties(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
                                 ' The trial yield value is kept because the return loop overwrites
                                 ' fnew. It also decides below whether dee is reset to elastic.
                                 fTrial = fnew
                                 If fnew > 0 Then
-                                    FiniteElementKernels.BuildElasticityMatrixAxisymmetric(dee, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
+                                    FiniteElementKernels.BuildElasticityMatrixAxisymmetric(dee, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
                                     ComputeDeviatoricStress(sigma, dsbar, flow)
                                     StiffnessAssembler.MultiplyMatrixVector(dee, flow, nst, nst, dFlow)
                                     denom = flow(1) * dFlow(1) + flow(2) * dFlow(2) + flow(3) * dFlow(3) + flow(4) * dFlow(4)
@@ -751,12 +751,12 @@ Module AnalysisRunner
                                     sigma(3) = sigmaInc(3) + stresses(3, ModelData.LocalElements(iel).GlobalName, k) - plStrain(1, 3)
                                     sigma(4) = sigmaInc(4) + stresses(4, ModelData.LocalElements(iel).GlobalName, k) - plStrain(1, 4)
                                     ElementMath.ComputeStressInvariants(sigma, sigm, dsbar, lode)
-                                    fnew = dsbar - Math.Sqrt(3) * SimulationState.Grid(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                                    fnew = dsbar - Math.Sqrt(3) * SimulationState.MaterialProperties(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
 
                                     iters = 0
                                     ' Each pass linearises σ = σ_old + Δσ_trial − λ·D·a together
-                                    ' with the yield condition. It stops when f drops below Theta
-                                    ' or after Span + 1 passes, and the stress is accepted either
+                                    ' with the yield condition. It stops when f drops below YieldSurfaceReturnErrorTolerance
+                                    ' or after MaxPlasticIterations + 1 passes, and the stress is accepted either
                                     ' way.
                                     Do
                                         iters += 1
@@ -814,9 +814,9 @@ Module AnalysisRunner
                                         sigma(3) = sigma(3) + dSigma(3)
                                         sigma(4) = sigma(4) + dSigma(4)
                                         ElementMath.ComputeStressInvariants(sigma, sigm, dsbar, lode)
-                                        fnew = dsbar - Math.Sqrt(3) * SimulationState.Grid(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                                        fnew = dsbar - Math.Sqrt(3) * SimulationState.MaterialProperties(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
                                         lambda = lambda + dLambda
-                                    Loop Until fnew < SimulationState.Theta Or iters > SimulationState.Span
+                                    Loop Until fnew < SimulationState.YieldSurfaceReturnErrorTolerance Or iters > SimulationState.MaxPlasticIterations
 
                                     ' The final multiplier is stored per point and element for the
                                     ' next pass's tangent. The elastic trial minus the returned
@@ -830,7 +830,7 @@ Module AnalysisRunner
                                     ' Triangle variants 1 and 2 take half the Jacobian determinant
                                     ' and quadrilaterals take the whole. The stiffness factor
                                     ' below uses the same split, so keep the two in step.
-                                    If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+                                    If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
                                         factor = 0.5 * det * weights(k)
                                     Else
                                         factor = det * weights(k)
@@ -848,11 +848,11 @@ Module AnalysisRunner
                                 ' An fTrial of exactly 0 matches neither test, so dee keeps
                                 ' whatever the start of this point left in it.
                                 If fTrial < 0 Then
-                                    FiniteElementKernels.BuildElasticityMatrixAxisymmetric(dee, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
+                                    FiniteElementKernels.BuildElasticityMatrixAxisymmetric(dee, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
                                 End If
                         End Select
-                    ' In this criterion dfA is built with Grid(7), the value
-                    ' RotateStressComponents also reads, and dfB with Grid(8). The tangent pairs
+                    ' In this criterion dfA is built with MaterialProperties(7), the value
+                    ' RotateStressComponents also reads, and dfB with MaterialProperties(8). The tangent pairs
                     ' them as D·dfB·dfAᵀ·D over a scalar denominator.
                     Case StringTable.GetString(24237)
                         sigma(1) = stresses(1, ModelData.LocalElements(iel).GlobalName, k)
@@ -860,12 +860,12 @@ Module AnalysisRunner
                         sigma(3) = stresses(3, ModelData.LocalElements(iel).GlobalName, k)
                         sigma(4) = stresses(4, ModelData.LocalElements(iel).GlobalName, k)
                         ElementMath.ComputeStressInvariants(sigma, sigm, dsbar, lode)
-                        ElementMath.RotateStressComponents(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.Grid(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), sigm, dsbar, lode, fnew)
+                        ElementMath.RotateStressComponents(SimulationState.MaterialProperties(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.MaterialProperties(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), sigm, dsbar, lode, fnew)
                         ' A point already at or past yield, within tol, gets an elasto-plastic
                         ' tangent before the trial stress is formed. SubtractScaled leaves dee
                         ' elastic when the denominator is zero.
                         If fnew >= tol Then
-                            ElementMath.ComputeShearFactors(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
+                            ElementMath.ComputeShearFactors(SimulationState.MaterialProperties(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
                             ElementMath.BuildQuadShapeMatrices(sigma, m1, m2, m3)
                             For ri = 1 To nst
                                 For ci = 1 To nst
@@ -873,7 +873,7 @@ Module AnalysisRunner
                                 Next
                             Next
                             StiffnessAssembler.MultiplyMatrixVector(ddf, sigma, nst, nst, dfA)
-                            ElementMath.ComputeShearFactors(SimulationState.Grid(8, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
+                            ElementMath.ComputeShearFactors(SimulationState.MaterialProperties(8, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
                             For ri = 1 To nst
                                 For ci = 1 To nst
                                     ddf(ri, ci) = m1(ri, ci) * dq1 + m2(ri, ci) * dq2 + m3(ri, ci) * dq3
@@ -893,17 +893,17 @@ Module AnalysisRunner
                         ElementMath.ComputeStressInvariants(sigma, sigm, dsbar, lode)
                         ' The trial stress uses the tangent above. dee is then reset to elastic
                         ' before the return.
-                        FiniteElementKernels.BuildElasticityMatrixAxisymmetric(dee, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
-                        ElementMath.RotateStressComponents(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.Grid(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), sigm, dsbar, lode, fnew)
+                        FiniteElementKernels.BuildElasticityMatrixAxisymmetric(dee, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
+                        ElementMath.RotateStressComponents(SimulationState.MaterialProperties(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.MaterialProperties(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), sigm, dsbar, lode, fnew)
                         ' Each pass moves the stress along D·dfA by f / (dfAᵀ·D·dfA) and
-                        ' re-evaluates the yield value. It stops below Theta or after Span + 1
+                        ' re-evaluates the yield value. It stops below YieldSurfaceReturnErrorTolerance or after MaxPlasticIterations + 1
                         ' passes.
                         If fnew >= 0 Then
                             dLambda = 0
                             iters = 0
                             Do
                                 iters += 1
-                                ElementMath.ComputeShearFactors(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
+                                ElementMath.ComputeShearFactors(SimulationState.MaterialProperties(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
                                 ElementMath.BuildQuadShapeMatrices(sigma, m1, m2, m3)
                                 For ri = 1 To nst
                                     For ci = 1 To nst
@@ -911,7 +911,7 @@ Module AnalysisRunner
                                     Next
                                 Next
                                 StiffnessAssembler.MultiplyMatrixVector(ddf, sigma, nst, nst, dfA)
-                                ElementMath.ComputeShearFactors(SimulationState.Grid(8, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
+                                ElementMath.ComputeShearFactors(SimulationState.MaterialProperties(8, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
                                 ElementMath.BuildQuadShapeMatrices(sigma, m1, m2, m3)
                                 For ri = 1 To nst
                                     For ci = 1 To nst
@@ -927,10 +927,10 @@ Module AnalysisRunner
                                 sigma(3) = sigma(3) - dFlow(3) * dLambda
                                 sigma(4) = sigma(4) - dFlow(4) * dLambda
                                 ElementMath.ComputeStressInvariants(sigma, sigm, dsbar, lode)
-                                ElementMath.RotateStressComponents(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.Grid(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), sigm, dsbar, lode, fnew)
-                            Loop Until fnew < SimulationState.Theta Or iters > SimulationState.Span
+                                ElementMath.RotateStressComponents(SimulationState.MaterialProperties(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.MaterialProperties(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), sigm, dsbar, lode, fnew)
+                            Loop Until fnew < SimulationState.YieldSurfaceReturnErrorTolerance Or iters > SimulationState.MaxPlasticIterations
 
-                            ElementMath.ComputeShearFactors(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
+                            ElementMath.ComputeShearFactors(SimulationState.MaterialProperties(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
                             ElementMath.BuildQuadShapeMatrices(sigma, m1, m2, m3)
                             For ri = 1 To nst
                                 For ci = 1 To nst
@@ -938,7 +938,7 @@ Module AnalysisRunner
                                 Next
                             Next
                             StiffnessAssembler.MultiplyMatrixVector(ddf, sigma, nst, nst, dfA)
-                            ElementMath.ComputeShearFactors(SimulationState.Grid(8, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
+                            ElementMath.ComputeShearFactors(SimulationState.MaterialProperties(8, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), dsbar, lode, dq1, dq2, dq3)
                             For ri = 1 To nst
                                 For ci = 1 To nst
                                     ddf(ri, ci) = m1(ri, ci) * dq1 + m2(ri, ci) * dq2 + m3(ri, ci) * dq3
@@ -952,26 +952,26 @@ Module AnalysisRunner
                         End If
                 End Select
 
-                ' Grid(3) of the material scales both the stiffness and the internal force of the
+                ' MaterialProperties(3) of the material scales both the stiffness and the internal force of the
                 ' point.
-                If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
-                    factor = 0.5 * det * weights(k) * SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
+                    factor = 0.5 * det * weights(k) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
                 Else
-                    factor = det * weights(k) * SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                    factor = det * weights(k) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
                 End If
                 FiniteElementKernels.MultiplyMatrices(dee, bee, dbee, nst, nst, ndof)
                 FiniteElementKernels.TransposeMatrixCopy(beeT, bee, nst, ndof)
                 FiniteElementKernels.MultiplyMatrices(beeT, dbee, btdb, ndof, nst, ndof)
-                If ResultBuffers.Width = 1 Then
+                If ResultBuffers.UpdateStiffness = 1 Then
                     FiniteElementKernels.ScaleMatrixEntries(btdb, factor, ndof, ndof)
                     FiniteElementKernels.AddMatrices(km, btdb, ndof, ndof)
                 End If
 
                 ' In Visual Basic And binds tighter than Or, so this reads as the criterion from
-                ' StringTable 24237, or the one from 24253 with Height 1. Changing the grouping
+                ' StringTable 24237, or the one from 24253 with VonMisesReturnAlgorithm 1. Changing the grouping
                 ' would change which points store their stress and add internal force. The same
                 ' parsing holds at the two later copies of this test.
-                If SimulationState.Label = StringTable.GetString(24237) Or SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.Height = 1 Then
+                If SimulationState.Label = StringTable.GetString(24237) Or SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.VonMisesReturnAlgorithm = 1 Then
                     stresses(1, ModelData.LocalElements(iel).GlobalName, k) = sigma(1)
                     stresses(2, ModelData.LocalElements(iel).GlobalName, k) = sigma(2)
                     stresses(3, ModelData.LocalElements(iel).GlobalName, k) = sigma(3)
@@ -992,10 +992,10 @@ Module AnalysisRunner
                     Next
                 End If
 
-                ' Height 2 stores the trial stress less the plastic correction. Its plastic body
+                ' VonMisesReturnAlgorithm 2 stores the trial stress less the plastic correction. Its plastic body
                 ' load goes to the residual at the end of the element instead of to internal
                 ' forces.
-                If SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.Height = 2 Then
+                If SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.VonMisesReturnAlgorithm = 2 Then
                     stresses(1, ModelData.LocalElements(iel).GlobalName, k) = stresses(1, ModelData.LocalElements(iel).GlobalName, k) + sigmaInc(1) - plStrain(1, 1)
                     stresses(2, ModelData.LocalElements(iel).GlobalName, k) = stresses(2, ModelData.LocalElements(iel).GlobalName, k) + sigmaInc(2) - plStrain(1, 2)
                     stresses(3, ModelData.LocalElements(iel).GlobalName, k) = stresses(3, ModelData.LocalElements(iel).GlobalName, k) + sigmaInc(3) - plStrain(1, 3)
@@ -1009,7 +1009,7 @@ Module AnalysisRunner
 
             ' This adds to the residual the caller has cleared. Unknowns shared with elements of
             ' the other branch are overwritten when the residual is formed below.
-            If SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.Height = 2 Then
+            If SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.VonMisesReturnAlgorithm = 2 Then
                 For k = 1 To ndof
                     If steering(iel, k) <> 0 Then
                         residual(steering(iel, k)) = residual(steering(iel, k)) + bload(k)
@@ -1017,7 +1017,7 @@ Module AnalysisRunner
                 Next
             End If
 
-            If SimulationState.Label = StringTable.GetString(24237) Or SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.Height = 1 Then
+            If SimulationState.Label = StringTable.GetString(24237) Or SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.VonMisesReturnAlgorithm = 1 Then
                 For k = 1 To ndof
                     If steering(iel, k) <> 0 Then
                         internalForces(steering(iel, k)) = internalForces(steering(iel, k)) + bload(k)
@@ -1053,7 +1053,7 @@ Module AnalysisRunner
                 End If
             Next
 
-            If ResultBuffers.Width = 1 Then
+            If ResultBuffers.UpdateStiffness = 1 Then
                 BoltSegmentSolver.AssembleGlobal(ModelData.LocalElements(iel).GlobalName, kb, stage)
                 StiffnessAssembler.AddMatrixBlock(ndof, km, kb)
                 StiffnessAssembler.ScatterElementVector(kv, km, steering, kdiag, ndof, iel)
@@ -1084,7 +1084,7 @@ Module AnalysisRunner
                             endForces(3, 1) = -Math.Abs(Math.Abs(boltForces(boltCount, 1))) * Math.Cos(angle)
                             endForces(4, 1) = -Math.Abs(Math.Abs(boltForces(boltCount, 1))) * Math.Sin(angle)
                             ' Bolt mappings cover twice the element's unknowns.
-                            Select Case SimulationState.[Variant]
+                            Select Case SimulationState.ElementType
                                 Case 1
                                     boltDofs = 12
                                 Case 2
@@ -1145,7 +1145,7 @@ Module AnalysisRunner
         ' keep their earlier value.
         For iel = 1 To nels
             SimulationState.Label = ModelData.StrengthMaterialTypes(ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType).FailureCriteria
-            If SimulationState.Label = StringTable.GetString(24237) Or SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.Height = 1 Then
+            If SimulationState.Label = StringTable.GetString(24237) Or SimulationState.Label = StringTable.GetString(24253) And ResultBuffers.VonMisesReturnAlgorithm = 1 Then
                 For k = 1 To ndof
                     If steering(iel, k) <> 0 Then
                         residual(steering(iel, k)) = externalLoads(steering(iel, k)) - internalForces(steering(iel, k))
@@ -1156,12 +1156,12 @@ Module AnalysisRunner
 
         ' Structural stiffness is added only when kv is being rebuilt. Yielded bolts and
         ' geosynthetics are left out, and liners of active stages always go in.
-        If ResultBuffers.Width = 1 Then
+        If ResultBuffers.UpdateStiffness = 1 Then
             boltIndex = 0
             For iel = 1 To UBound(ModelData.BoltElementTypes)
                 If ModelData.BoltElementTypes(iel).ModelType = StringTable.GetString(22847) And ModelData.BoltElementTypes(iel).Stage <= stage And Not ModelData.BoltElementTypes(iel).Yielded Then
                     boltIndex += 1
-                    Select Case SimulationState.[Variant]
+                    Select Case SimulationState.ElementType
                         Case 1
                             ElementGeometry.ComputeProperties(kBolt, iel)
                             StiffnessAssembler.ScatterElementVector(kv, kBolt, SimulationState.Matrix, kdiag, 12, boltIndex)
@@ -1270,7 +1270,7 @@ Module AnalysisRunner
 
     ''' <summary>
     ''' Copies source into slot stage of target. The element count to copy arrives as nels, and the
-    ''' caller passes Dimension.
+    ''' caller passes NumberOfElements.
     ''' </summary>
     Public Sub CopyLayerState(ByRef source(,,) As Double, ByRef target(,,,) As Double, ByRef nip As Integer, ByRef nels As Integer, ByRef stage As Integer)
         Dim point As Short
@@ -1585,8 +1585,8 @@ Module AnalysisRunner
         Dim stage As Short
 
         ' ReDim without Preserve clears GroundWaterTable2 first.
-        ReDim ModelData.GroundWaterTable2(SimulationState.CellCount + 2, ModelData.GroundWaterTable2.GetLength(1))
-        mode = SimulationState.[Variant]
+        ReDim ModelData.GroundWaterTable2(SimulationState.NumberOfNodes + 2, ModelData.GroundWaterTable2.GetLength(1))
+        mode = SimulationState.ElementType
         Select Case mode
             Case 1
                 nod = 3
@@ -1631,12 +1631,12 @@ Module AnalysisRunner
                         Dim distance As Double = Math.Abs(lineA * xs(k) + lineB * ys(k) + lineC) / Math.Sqrt(lineA ^ 2 + lineB ^ 2)
                         slope = Math.Abs(ModelData.GroundwaterTypes(found + 1).x - ModelData.GroundwaterTypes(found).x) / Math.Sqrt((ModelData.GroundwaterTypes(found + 1).x - ModelData.GroundwaterTypes(found).x) ^ 2 + (ModelData.GroundwaterTypes(found + 1).Y - ModelData.GroundwaterTypes(found).Y) ^ 2)
                         depth = distance / slope * GeometryUtils.ClassifySegmentSide(xs(k), ys(k), ModelData.GroundwaterTypes(found).x, ModelData.GroundwaterTypes(found).Y, ModelData.GroundwaterTypes(found + 1).x, ModelData.GroundwaterTypes(found + 1).Y)
-                        ' A negative signed depth gives zero pressure. Otherwise pressure = −Shift
-                        ' × depth; for example, Shift 10 and depth 6 give −60.
+                        ' A negative signed depth gives zero pressure. Otherwise pressure = −UnitWeightPoreWater
+                        ' × depth; for example, UnitWeightPoreWater 10 and depth 6 give −60.
                         If depth < 0 Then
                             pressure = 0
                         Else
-                            pressure = -SimulationState.Shift * depth
+                            pressure = -SimulationState.UnitWeightPoreWater * depth
                         End If
                         ModelData.GroundWaterTable2(ModelData.NodeTypes(ModelData.ElementTypes(iel).Nodes(k)).Name + 1, 0) = ModelData.NodeTypes(ModelData.ElementTypes(iel).Nodes(k)).Name
                         ModelData.GroundWaterTable2(ModelData.NodeTypes(ModelData.ElementTypes(iel).Nodes(k)).Name + 1, stage) = pressure
@@ -1668,31 +1668,31 @@ Module AnalysisRunner
         Dim flows(), vx(), vy(), vmag() As Double
         Dim inflow, outflow As Double
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
-                ReDim steering(SimulationState.Dimension, 6)
+                ReDim steering(SimulationState.NumberOfElements, 6)
                 nodeDim = 1
-                ReDim ModelData.GaussStresses1(SimulationState.Dimension, ModelData.GaussStresses1.GetLength(1) - 1)
-                ReDim ModelData.GaussStresses1(CInt(3.0 * SimulationState.Dimension), ModelData.GaussStresses1.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses1(SimulationState.NumberOfElements, ModelData.GaussStresses1.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses1(CInt(3.0 * SimulationState.NumberOfElements), ModelData.GaussStresses1.GetLength(1) - 1)
             Case 2
-                ReDim steering(SimulationState.Dimension, 12)
+                ReDim steering(SimulationState.NumberOfElements, 12)
                 nodeDim = 3
-                ReDim ModelData.GaussStresses1(CInt(4.0 * SimulationState.Dimension), ModelData.GaussStresses1.GetLength(1) - 1)
-                ReDim ModelData.GaussStresses2(CInt(6.0 * SimulationState.Dimension), ModelData.GaussStresses2.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses1(CInt(4.0 * SimulationState.NumberOfElements), ModelData.GaussStresses1.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses2(CInt(6.0 * SimulationState.NumberOfElements), ModelData.GaussStresses2.GetLength(1) - 1)
             Case 3
-                ReDim steering(SimulationState.Dimension, 8)
+                ReDim steering(SimulationState.NumberOfElements, 8)
                 nodeDim = 4
-                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.Dimension), ModelData.GaussStresses1.GetLength(1) - 1)
-                ReDim ModelData.GaussStresses2(CInt(4.0 * SimulationState.Dimension), ModelData.GaussStresses2.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.NumberOfElements), ModelData.GaussStresses1.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses2(CInt(4.0 * SimulationState.NumberOfElements), ModelData.GaussStresses2.GetLength(1) - 1)
             Case 4
-                ReDim steering(SimulationState.Dimension, 16)
-                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.Dimension), ModelData.GaussStresses1.GetLength(1) - 1)
-                ReDim ModelData.GaussStresses2(CInt(8.0 * SimulationState.Dimension), ModelData.GaussStresses2.GetLength(1) - 1)
+                ReDim steering(SimulationState.NumberOfElements, 16)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.NumberOfElements), ModelData.GaussStresses1.GetLength(1) - 1)
+                ReDim ModelData.GaussStresses2(CInt(8.0 * SimulationState.NumberOfElements), ModelData.GaussStresses2.GetLength(1) - 1)
                 nodeDim = 4
         End Select
 
         For stage = 1 To UBound(ModelData.StagedTypes)
-            ReDim ModelData.NodeNums(SimulationState.CellCount)
+            ReDim ModelData.NodeNums(SimulationState.NumberOfNodes)
             ExcavationStageSolver.BuildLocalNumbering(stage, nn, nels)
             ReDim nodeMap(nn)
             ' There is one unknown per node, numbered in node order. Fixed heads are imposed
@@ -1701,12 +1701,12 @@ Module AnalysisRunner
             BuildNodeIndex(nn, neq, nodeMap)
             ReDim heads(neq)
             ReDim flows(neq)
-            ReDim vx(SimulationState.CellCount)
-            ReDim vy(SimulationState.CellCount)
-            ReDim vmag(SimulationState.CellCount)
+            ReDim vx(SimulationState.NumberOfNodes)
+            ReDim vy(SimulationState.NumberOfNodes)
+            ReDim vmag(SimulationState.NumberOfNodes)
             SimulationState.Cap = CShort(UBound(ModelData.FixedPotentials))
             ReDim kdiag(neq)
-            StiffnessAssembler.AssembleGlobalSystem(nodeDim, SimulationState.Rank, nels, neq, kv, kdiag, heads, steering, nodeMap, unusedMap, SimulationState.IsLocked, stage, Nothing)
+            StiffnessAssembler.AssembleGlobalSystem(nodeDim, SimulationState.PlaneState, nels, neq, kv, kdiag, heads, steering, nodeMap, unusedMap, SimulationState.SteadyState, stage, Nothing)
             ' The copy is taken before AccumulateDistributedLoads adds to the diagonal and before
             ' factorisation overwrites kv. The later product with the solved heads therefore uses
             ' the plain assembled matrix.
@@ -1724,22 +1724,22 @@ Module AnalysisRunner
             MatrixSolvers.SolveCholeskyBand(kv, heads, kdiag, neq)
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(Integer.MaxValue)
             SolveBandedSystem(kvCopy, heads, flows, kdiag)
-            ReDim ModelData.Displacements2(SimulationState.CellCount + 10 - 1, ModelData.Displacements2.GetLength(1) - 1)
+            ReDim ModelData.Displacements2(SimulationState.NumberOfNodes + 10 - 1, ModelData.Displacements2.GetLength(1) - 1)
             ' nodeDim is passed as the integration-point count for velocities: 1, 3, 4 or 4 by
             ' variant.
-            BuildElementStiffness(SimulationState.[Variant], nels, SimulationState.CellCount, nodeDim, heads, vx, vy, vmag)
+            BuildElementStiffness(SimulationState.ElementType, nels, SimulationState.NumberOfNodes, nodeDim, heads, vx, vy, vmag)
             ' Seven columns per stage, so stage 2 writes columns 8 to 14.
             column = 7 * stage - 7
 
-            For i = 1 To SimulationState.CellCount
+            For i = 1 To SimulationState.NumberOfNodes
                 ModelData.Displacements2(i + 1, 0) = i
                 ' A LocalName of 0 reaches nodeMap(0), which stays 0, so the row is zeroed. Column
-                ' 3 is Shift × (y − head) and column 4 is head − y; for example, head 12 at y 5
-                ' with Shift 10 gives −70 and 7.
+                ' 3 is UnitWeightPoreWater × (y − head) and column 4 is head − y; for example, head 12 at y 5
+                ' with UnitWeightPoreWater 10 gives −70 and 7.
                 If nodeMap(ModelData.NodeNums(i).LocalName) <> 0 Then
                     ModelData.Displacements2(i + 1, 1 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName))
                     ModelData.Displacements2(i + 1, 2 + column) = flows(nodeMap(ModelData.NodeNums(i).LocalName))
-                    ModelData.Displacements2(i + 1, 3 + column) = SimulationState.Shift * (-heads(nodeMap(ModelData.NodeNums(i).LocalName)) + ModelData.NodeTypes(i).Y)
+                    ModelData.Displacements2(i + 1, 3 + column) = SimulationState.UnitWeightPoreWater * (-heads(nodeMap(ModelData.NodeNums(i).LocalName)) + ModelData.NodeTypes(i).Y)
                     ModelData.Displacements2(i + 1, 4 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName)) - ModelData.NodeTypes(i).Y
                     ModelData.Displacements2(i + 1, 5 + column) = vx(i)
                     ModelData.Displacements2(i + 1, 6 + column) = vy(i)
@@ -1766,10 +1766,10 @@ Module AnalysisRunner
                     outflow += flows(i)
                 End If
             Next
-            ModelData.Displacements2(SimulationState.CellCount + 2, 1 + column) = StringTable.GetString(22742)
-            ModelData.Displacements2(SimulationState.CellCount + 2, 2 + column) = inflow
-            ModelData.Displacements2(SimulationState.CellCount + 3, 1 + column) = StringTable.GetString(22733)
-            ModelData.Displacements2(SimulationState.CellCount + 3, 2 + column) = outflow
+            ModelData.Displacements2(SimulationState.NumberOfNodes + 2, 1 + column) = StringTable.GetString(22742)
+            ModelData.Displacements2(SimulationState.NumberOfNodes + 2, 2 + column) = inflow
+            ModelData.Displacements2(SimulationState.NumberOfNodes + 3, 1 + column) = StringTable.GetString(22733)
+            ModelData.Displacements2(SimulationState.NumberOfNodes + 3, 2 + column) = outflow
         Next
     End Sub
 
@@ -1888,15 +1888,15 @@ Module AnalysisRunner
                     perm(i, j) = 0
                 Next
             Next
-            ' saturated is read unless XScale is 4, so a caller that omits it must have XScale 4.
-            ' Flagged elements use full permeability. Otherwise, Phase 1 divides it by Diagnostics
-            ' and any other Phase uses zero.
-            If SimulationState.XScale = 4 OrElse saturated(iel) = 1 Then
+            ' saturated is read unless AnalysisStrategy is 4, so a caller that omits it must have AnalysisStrategy 4.
+            ' Flagged elements use full permeability. Otherwise, AirType 1 divides it by PenaltySeepage
+            ' and any other AirType uses zero.
+            If SimulationState.AnalysisStrategy = 4 OrElse saturated(iel) = 1 Then
                 perm(1, 1) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(iel).MaterialType).Permeability_X
                 perm(2, 2) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(iel).MaterialType).Permeability_Y
-            ElseIf SimulationState.Phase = 1 Then
-                perm(1, 1) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(iel).MaterialType).Permeability_X / SimulationState.Diagnostics
-                perm(2, 2) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(iel).MaterialType).Permeability_Y / SimulationState.Diagnostics
+            ElseIf SimulationState.AirType = 1 Then
+                perm(1, 1) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(iel).MaterialType).Permeability_X / SimulationState.PenaltySeepage
+                perm(2, 2) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(iel).MaterialType).Permeability_Y / SimulationState.PenaltySeepage
             Else
                 perm(1, 1) = 0
                 perm(2, 2) = 0
@@ -2040,7 +2040,7 @@ Module AnalysisRunner
     ''' <summary>
     ''' Unconfined steady flow per stage. It solves for heads, marks nodes whose head is below their
     ''' elevation as dry and elements with all nodes dry as inactive. It repeats until the dry count
-    ''' settles twice or Step cycles pass.
+    ''' settles twice or FreeSurfaceIterations cycles pass.
     ''' </summary>
     Public Sub RunIterations()
         Dim nels As Integer
@@ -2061,31 +2061,31 @@ Module AnalysisRunner
         Dim pass, cycle As Short
         Dim inflow, outflow As Double
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
-                ReDim steering(SimulationState.Dimension, 6)
+                ReDim steering(SimulationState.NumberOfElements, 6)
                 nodeDim = 1
-                ReDim ModelData.GaussStresses1(SimulationState.Dimension - 1, ModelData.CountAs)
-                ReDim ModelData.GaussStresses2(CInt(3.0 * SimulationState.Dimension), ModelData.CountAu)
+                ReDim ModelData.GaussStresses1(SimulationState.NumberOfElements - 1, ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(3.0 * SimulationState.NumberOfElements), ModelData.CountAu)
             Case 2
-                ReDim steering(SimulationState.Dimension, 12)
+                ReDim steering(SimulationState.NumberOfElements, 12)
                 nodeDim = 3
-                ReDim ModelData.GaussStresses1(CInt(4.0 * SimulationState.Dimension - 1), ModelData.CountAs)
-                ReDim ModelData.GaussStresses2(CInt(6.0 * SimulationState.Dimension - 1), ModelData.CountAu)
+                ReDim ModelData.GaussStresses1(CInt(4.0 * SimulationState.NumberOfElements - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(6.0 * SimulationState.NumberOfElements - 1), ModelData.CountAu)
             Case 3
-                ReDim steering(SimulationState.Dimension, 8)
+                ReDim steering(SimulationState.NumberOfElements, 8)
                 nodeDim = 4
-                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.Dimension - 1), ModelData.CountAs)
-                ReDim ModelData.GaussStresses2(CInt(4.0 * SimulationState.Dimension - 1), ModelData.CountAu)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.NumberOfElements - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(4.0 * SimulationState.NumberOfElements - 1), ModelData.CountAu)
             Case 4
-                ReDim steering(SimulationState.Dimension, 16)
-                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.Dimension - 1), ModelData.CountAs)
-                ReDim ModelData.GaussStresses2(CInt(8.0 * SimulationState.Dimension - 1), ModelData.CountAu)
+                ReDim steering(SimulationState.NumberOfElements, 16)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * SimulationState.NumberOfElements - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(8.0 * SimulationState.NumberOfElements - 1), ModelData.CountAu)
                 nodeDim = 4
         End Select
 
         For stage = 1 To UBound(ModelData.StagedTypes)
-            ReDim ModelData.NodeNums(SimulationState.CellCount)
+            ReDim ModelData.NodeNums(SimulationState.NumberOfNodes)
             ExcavationStageSolver.BuildLocalNumbering(stage, nn, nels)
             ReDim nodeMap(nn)
             neq = 1 * nn
@@ -2103,9 +2103,9 @@ Module AnalysisRunner
             For i = 1 To nn
                 nodeFlags(i) = 1
             Next
-            ReDim vx(SimulationState.CellCount)
-            ReDim vy(SimulationState.CellCount)
-            ReDim vmag(SimulationState.CellCount)
+            ReDim vx(SimulationState.NumberOfNodes)
+            ReDim vy(SimulationState.NumberOfNodes)
+            ReDim vmag(SimulationState.NumberOfNodes)
             changes = 0
             For i = 1 To neq
                 heads(i) = 0
@@ -2121,7 +2121,7 @@ Module AnalysisRunner
                     heads(i) = 0
                 Next
                 previousChanges = changes
-                SetupElementNodes(nodeDim, SimulationState.Rank, nels, neq, kv, kdiag, heads, steering, nodeMap, unusedMap, SimulationState.IsLocked, stage, elementFlags)
+                SetupElementNodes(nodeDim, SimulationState.PlaneState, nels, neq, kv, kdiag, heads, steering, nodeMap, unusedMap, SimulationState.SteadyState, stage, elementFlags)
                 If cycle = 1 Then
                     ' The matrix is copied only on the first cycle, so the flows computed after
                     ' the loop use the matrix assembled with every element flagged wet, not the
@@ -2131,13 +2131,13 @@ Module AnalysisRunner
                 End If
                 ExcavationStageSolver.AccumulateUniformLoads(UBound(ModelData.SinkLoads), nodeMap, heads, stage)
                 ApplyBoundaryConditions(SimulationState.Cap, kdiag, kv, nodeMap, heads, stage, pass, nodeFlags)
-                ' Phase 2 uses the local skyline routines, which return zero for unknowns with a
-                ' zero pivot. Phase 1 uses MatrixSolvers.
-                If SimulationState.Phase = 2 Then
+                ' AirType 2 uses the local skyline routines, which return zero for unknowns with a
+                ' zero pivot. AirType 1 uses MatrixSolvers.
+                If SimulationState.AirType = 2 Then
                     FactorCholesky(kv, neq, kdiag)
                     SolveCholesky(kv, heads, neq, kdiag)
                 End If
-                If SimulationState.Phase = 1 Then
+                If SimulationState.AirType = 1 Then
                     MatrixSolvers.FactorCholeskyBand(kv, kdiag, neq)
                     DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
                     MatrixSolvers.SolveCholeskyBand(kv, heads, kdiag, neq)
@@ -2145,7 +2145,7 @@ Module AnalysisRunner
                 End If
                 ' The cycle cap is checked before remapping, so dryness from the last solve is not
                 ' recorded.
-                If cycle >= SimulationState.[Step] Then
+                If cycle >= SimulationState.FreeSurfaceIterations Then
                     Exit Do
                 End If
                 MapDegreesOfFreedom(nodeMap, heads, nels, changes, elementFlags, nodeFlags, nn)
@@ -2161,16 +2161,16 @@ Module AnalysisRunner
             Loop
 
             SolveBandedSystem(kvCopy, heads, flows, kdiag)
-            ReDim ModelData.Displacements2(SimulationState.CellCount + 10 - 1, ModelData.Displacements2.GetLength(1) - 1)
-            BuildElementStiffness(SimulationState.[Variant], nels, SimulationState.CellCount, nodeDim, heads, vx, vy, vmag, elementFlags)
+            ReDim ModelData.Displacements2(SimulationState.NumberOfNodes + 10 - 1, ModelData.Displacements2.GetLength(1) - 1)
+            BuildElementStiffness(SimulationState.ElementType, nels, SimulationState.NumberOfNodes, nodeDim, heads, vx, vy, vmag, elementFlags)
             column = 7 * stage - 7
 
-            For i = 1 To SimulationState.CellCount
+            For i = 1 To SimulationState.NumberOfNodes
                 ModelData.Displacements2(i + 1, 0) = i
                 If nodeMap(ModelData.NodeNums(i).LocalName) <> 0 Then
                     ModelData.Displacements2(i + 1, 1 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName))
                     ModelData.Displacements2(i + 1, 2 + column) = flows(nodeMap(ModelData.NodeNums(i).LocalName))
-                    ModelData.Displacements2(i + 1, 3 + column) = SimulationState.Shift * (-heads(nodeMap(ModelData.NodeNums(i).LocalName)) + ModelData.NodeTypes(i).Y)
+                    ModelData.Displacements2(i + 1, 3 + column) = SimulationState.UnitWeightPoreWater * (-heads(nodeMap(ModelData.NodeNums(i).LocalName)) + ModelData.NodeTypes(i).Y)
                     ModelData.Displacements2(i + 1, 4 + column) = heads(nodeMap(ModelData.NodeNums(i).LocalName)) - ModelData.NodeTypes(i).Y
                     ModelData.Displacements2(i + 1, 5 + column) = vx(i)
                     ModelData.Displacements2(i + 1, 6 + column) = vy(i)
@@ -2199,10 +2199,10 @@ Module AnalysisRunner
                     outflow += flows(i)
                 End If
             Next
-            ModelData.Displacements2(SimulationState.CellCount + 2, 1 + column) = StringTable.GetString(22689)
-            ModelData.Displacements2(SimulationState.CellCount + 2, 2 + column) = inflow
-            ModelData.Displacements2(SimulationState.CellCount + 3, 1 + column) = StringTable.GetString(22680)
-            ModelData.Displacements2(SimulationState.CellCount + 3, 2 + column) = outflow
+            ModelData.Displacements2(SimulationState.NumberOfNodes + 2, 1 + column) = StringTable.GetString(22689)
+            ModelData.Displacements2(SimulationState.NumberOfNodes + 2, 2 + column) = inflow
+            ModelData.Displacements2(SimulationState.NumberOfNodes + 3, 1 + column) = StringTable.GetString(22680)
+            ModelData.Displacements2(SimulationState.NumberOfNodes + 3, 2 + column) = outflow
         Next
     End Sub
 
@@ -2219,7 +2219,7 @@ Module AnalysisRunner
         Dim last As Integer
         Dim i, iel, total As Integer
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ndof = 6
                 nod = 3
@@ -2295,13 +2295,13 @@ Module AnalysisRunner
                 coord(i, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).Nodes(i)).x
                 coord(i, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).Nodes(i)).Y
             Next
-            ElementMatrixBuilder.BuildElementMatrices(SimulationState.[Variant], elementType, ModelData.LocalElements(iel).GlobalName, coord, km, flags(iel))
+            ElementMatrixBuilder.BuildElementMatrices(SimulationState.ElementType, elementType, ModelData.LocalElements(iel).GlobalName, coord, km, flags(iel))
             StiffnessAssembler.ScatterElementVector(kv, km, steering, kdiag, ndof, iel)
         Next
     End Sub
 
     ''' <summary>
-    ''' Fixes heads by penalty: Diagnostics is added to the diagonal, and the load is set to the new
+    ''' Fixes heads by penalty: PenaltySeepage is added to the diagonal, and the load is set to the new
     ''' diagonal × value. For example, a diagonal of 5 + 1e20 with value 12 gives a load near 1.2e21
     ''' and a head near 12. kv is rebuilt every cycle, so the penalty does not pile up.
     ''' </summary>
@@ -2317,7 +2317,7 @@ Module AnalysisRunner
                 value = ModelData.FixedPotentials(k).Val_Renamed
                 If pass = 1 Then
                     If ModelData.FixedPotentials(k).Tip <= pass Then
-                        kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) = kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) + SimulationState.Diagnostics
+                        kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) = kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) + SimulationState.PenaltySeepage
                         loads(nodeMap(ModelData.NodeNums(node).LocalName)) = kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) * value
                     End If
                 End If
@@ -2325,7 +2325,7 @@ Module AnalysisRunner
                     ' And binds tighter than Or here: Tip 1 always applies, and Tip 2 applies only
                     ' where flags(node) is 1.
                     If ModelData.FixedPotentials(k).Tip = 1 Or ModelData.FixedPotentials(k).Tip = 2 And flags(node) = 1 Then
-                        kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) = kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) + SimulationState.Diagnostics
+                        kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) = kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) + SimulationState.PenaltySeepage
                         loads(nodeMap(ModelData.NodeNums(node).LocalName)) = kv(kdiag(nodeMap(ModelData.NodeNums(node).LocalName))) * value
                     End If
                 End If
@@ -2436,7 +2436,7 @@ Module AnalysisRunner
         Dim iel As Integer
         Dim dryCount As Short
         changes = 0
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 nod = 3
             Case 2

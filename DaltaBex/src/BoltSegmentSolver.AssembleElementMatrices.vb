@@ -3,7 +3,7 @@ Partial Module BoltSegmentSolver
     ''' For every active anchor, interpolates values at its two ends inside their host soil elements
     ''' and passes the results on. flag = 1 goes to AssembleFrameElement and any other flag to
     ''' ComputeElementEndForces. An anchor is active when ModelType is StringTable.a(22963) and Stage is at most
-    ''' serv. SimulationState.[Variant] selects the element shape functions: 1 three-node
+    ''' serv. SimulationState.ElementType selects the element shape functions: 1 three-node
     ''' triangle, 2 six-node triangle, 3 four-node quadrilateral, 4 eight-node quadrilateral. Any
     ''' other value matches no case and nothing is passed on.
     ''' </summary>
@@ -32,7 +32,7 @@ Partial Module BoltSegmentSolver
             Y1 = ModelData.BoltElementTypes(Last).Y(1)
             XI2 = ModelData.BoltElementTypes(Last).x(2)
             Y2 = ModelData.BoltElementTypes(Last).Y(2)
-            Select Case SimulationState.[Variant]
+            Select Case SimulationState.ElementType
                 Case 1
                     ' And evaluates both sides. Stage <= serv keeps an anchor active in every
                     ' stage from its installation stage on.

@@ -68,7 +68,7 @@ Partial Module BoltSegmentSolver
             ' The variants handled are 1 (3-node triangle), 2 (6-node triangle), 3 (4-node
             ' quadrilateral) and 8-node quadrilateral (4). There is no Case Else, so any other
             ' variant skips every segment without touching results.
-            Select Case SimulationState.[Variant]
+            Select Case SimulationState.ElementType
                 Case 1
                     ' Rows 1 and 2 of shapeMatrix give the x and y components at endpoint 1, and
                     ' rows 3 and 4 give them at endpoint 2. Columns alternate x, y for each node

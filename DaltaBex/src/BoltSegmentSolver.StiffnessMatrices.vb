@@ -158,14 +158,14 @@ Partial Friend Module BoltSegmentSolver
 
                 FillTrussStiffness(Segments(i).YoungModulus, Segments(i).area, Segments(i).lung, alfa, ris)
 
-                meod = SimulationState.[Variant]
+                meod = SimulationState.ElementType
                 Select Case meod
 
                     Case 1
                         ' pianoSelezionato is passed on as the index of the host element.
                         BuildLinearTriangle(ris, Rsm, pianoSelezionato, X1, Y1, X2, Y2)
                         ' Every branch returns, so only the first segment that passes the test is
-                        ' assembled into Rsm. A Variant other than 1 to 4 leaves Rsm all zero.
+                        ' assembled into Rsm. A ElementType other than 1 to 4 leaves Rsm all zero.
                         Return
                     Case 2
                         BuildQuadraticTriangle(ris, Rsm, pianoSelezionato, X1, Y1, X2, Y2)

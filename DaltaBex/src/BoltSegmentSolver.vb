@@ -5,7 +5,7 @@ Partial Friend Module BoltSegmentSolver
     ''' <summary>
     ''' Evaluates the shape functions of the two plane elements of shell ShellIndex, the first at
     ''' (XMedio1, YMedio1) and the second at (XMedio2, YMedio2). It then writes Pᵀ · InputMatrix · P
-    ''' into ResultMatrix. SimulationState.Variant chooses the element: 1 three-node triangle, 2 six-node
+    ''' into ResultMatrix. SimulationState.ElementType chooses the element: 1 three-node triangle, 2 six-node
     ''' triangle, 3 four-node quadrilateral, 4 eight-node quadrilateral. Any other value leaves
     ''' ResultMatrix untouched. Arrays are used from index 1, and the scalar arguments are ByRef but
     ''' only read. The points must be in the same x–y coordinates as the nodes.
@@ -48,7 +48,7 @@ Partial Friend Module BoltSegmentSolver
         Dim j As Short
 #End Region
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ReDim ProjectionMatrix(4, 12)
                 ReDim TransposedProjectionMatrix(12, 4)

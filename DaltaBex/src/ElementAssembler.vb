@@ -5,8 +5,8 @@ Module ElementAssembler
     ''' <summary>
     ''' Averages per-element values, extrapolated to nodes, over the elements of regions marked
     ''' "Inactive" in stage Intervallo, then writes them back per element node into GaussStresses2 and
-    ''' Strains2. Mode 1 averages over all such elements at a node; Mode 2 averages per node and
-    ''' material. Any other Mode only writes the row labels.
+    ''' Strains2. AverageInterfaces 1 averages over all such elements at a node; AverageInterfaces 2 averages per node and
+    ''' material. Any other AverageInterfaces only writes the row labels.
     ''' </summary>
     Public Sub AssembleElements(ByRef ElemType As Short, ByRef SnapIndex As Integer, ByRef Intervallo As Short, Optional ByRef IntervalloOffset As Short = 0)
 
@@ -45,7 +45,7 @@ Module ElementAssembler
 
                 ' This stage shift must match the ct1 shift in EvaluateShapeValues, or the input
                 ' columns read and the output columns written refer to different stages.
-                If SimulationState.XScale = 8 Or SimulationState.XScale = 10 Then
+                If SimulationState.AnalysisStrategy = 8 Or SimulationState.AnalysisStrategy = 10 Then
                     nvar = (6 * (Intervallo + IntervalloOffset - 1)) - 6
                 Else
                     nvar = (6 * Intervallo) - 6
@@ -54,7 +54,7 @@ Module ElementAssembler
                 Nmax = 8
                 nvar = (7 * Intervallo) - 7
         End Select
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 NODIEL = 3
                 ReDim eps1(NODIEL, Nmax)
@@ -76,13 +76,13 @@ Module ElementAssembler
         ' inizializza At(num_nodi,numvar,nummat)=0
         ' inizializza UnAt(num_nodi,numvar,nummat)=0
         ' num_nodi = numero di nodi nella mesh elastica
-        If ResultBuffers.Mode = 2 Then
+        If ResultBuffers.AverageInterfaces = 2 Then
             ' Material indices in ElementTypes must lie within 1 to UBound(MaterialTypes, 1), or
             ' the accumulation below goes out of range.
-            ReDim UnAtmk(SimulationState.CellCount, UBound(ModelData.MaterialTypes, 1))
-            ReDim UnAtm(SimulationState.CellCount, Nmax, UBound(ModelData.MaterialTypes, 1))
-            ReDim UnAtmN(SimulationState.CellCount, Nmax, UBound(ModelData.MaterialTypes, 1))
-            For i = 1 To SimulationState.CellCount
+            ReDim UnAtmk(SimulationState.NumberOfNodes, UBound(ModelData.MaterialTypes, 1))
+            ReDim UnAtm(SimulationState.NumberOfNodes, Nmax, UBound(ModelData.MaterialTypes, 1))
+            ReDim UnAtmN(SimulationState.NumberOfNodes, Nmax, UBound(ModelData.MaterialTypes, 1))
+            For i = 1 To SimulationState.NumberOfNodes
                 For j = 1 To UBound(ModelData.MaterialTypes, 1)
                     For k = 1 To Nmax
                         UnAtm(i, k, j) = 0
@@ -93,11 +93,11 @@ Module ElementAssembler
             Next i
         End If
 
-        If ResultBuffers.Mode = 1 Then
-            ReDim UnAtCount(SimulationState.CellCount)
-            ReDim UnAt(SimulationState.CellCount, Nmax)
-            ReDim UnAtN(SimulationState.CellCount, Nmax)
-            For i = 1 To SimulationState.CellCount
+        If ResultBuffers.AverageInterfaces = 1 Then
+            ReDim UnAtCount(SimulationState.NumberOfNodes)
+            ReDim UnAt(SimulationState.NumberOfNodes, Nmax)
+            ReDim UnAtN(SimulationState.NumberOfNodes, Nmax)
+            For i = 1 To SimulationState.NumberOfNodes
                 For k = 1 To Nmax
                     UnAt(i, k) = 0
                     UnAtN(i, k) = 0
@@ -108,10 +108,10 @@ Module ElementAssembler
         ' loop sugli elementi
         cont = 1
         'fine inizializzazione######################################################
-        For Elem = 1 To SimulationState.Dimension 'loop elementi
+        For Elem = 1 To SimulationState.NumberOfElements 'loop elementi
             If ModelData.StagedTypes(Intervallo).Region(ModelData.ElementTypes(Elem).RegionType) = "Inactive" Then
 
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
 
                         ' Column 0 of each element row holds the label "element,node". Rows run
@@ -173,7 +173,7 @@ Module ElementAssembler
                 ' labels written above.
                 EvaluateShapeValues(ElemType, SnapIndex, Elem, eps1, gam1, Intervallo, IntervalloOffset)
 
-                If ResultBuffers.Mode = 1 Then
+                If ResultBuffers.AverageInterfaces = 1 Then
                     For n = 1 To NODIEL
                         nodo = ModelData.ElementTypes(Elem).Nodes(n)
                         For k = 1 To Nmax
@@ -187,7 +187,7 @@ Module ElementAssembler
                         UnAtCount(nodo) = UnAtCount(nodo) + 1
                     Next n
                 End If
-                If ResultBuffers.Mode = 2 Then
+                If ResultBuffers.AverageInterfaces = 2 Then
                     For n = 1 To NODIEL
                         nodo = ModelData.ElementTypes(Elem).Nodes(n)
                         For k = 1 To Nmax
@@ -210,9 +210,9 @@ Module ElementAssembler
         ' An entry whose count is zero divides 0 by 0 and becomes NaN. The write pass below reads
         ' only the node and material pairs of inactive elements, and each of those was counted at
         ' least once, so no NaN reaches the tables.
-        If ResultBuffers.Mode = 2 Then     '*** determina il valore parametrico medio su ogni nodo    *****
+        If ResultBuffers.AverageInterfaces = 2 Then     '*** determina il valore parametrico medio su ogni nodo    *****
 
-            For i = 1 To SimulationState.CellCount      '*** Pesi = numero degli elementi da cui arriva il contributo  *****
+            For i = 1 To SimulationState.NumberOfNodes      '*** Pesi = numero degli elementi da cui arriva il contributo  *****
                 For j = 1 To UBound(ModelData.MaterialTypes, 1)
                     For k = 1 To Nmax
                         If k <> Nmax - 1 Then
@@ -225,8 +225,8 @@ Module ElementAssembler
         End If
         ' Nodes touched by no inactive element get a count of zero and turn to NaN here. They are
         ' never read back when the tables are written.
-        If ResultBuffers.Mode = 1 Then
-            For i = 1 To SimulationState.CellCount
+        If ResultBuffers.AverageInterfaces = 1 Then
+            For i = 1 To SimulationState.NumberOfNodes
                 For k = 1 To Nmax
                     If k <> Nmax - 1 Then
                         UnAt(i, k) = UnAt(i, k) / UnAtCount(i)
@@ -238,11 +238,11 @@ Module ElementAssembler
 
         '*** scrive i parametri all'interno degli elementi finiti       *****
 
-        If ResultBuffers.Mode = 2 Then
+        If ResultBuffers.AverageInterfaces = 2 Then
             ' The row layout must repeat the one used for the labels in the first element loop,
             ' including advancing cont for active elements.
             cont = 1
-            For Elem = 1 To SimulationState.Dimension
+            For Elem = 1 To SimulationState.NumberOfElements
                 If ModelData.StagedTypes(Intervallo).Region(ModelData.ElementTypes(Elem).RegionType) = "Inactive" Then
                     For i = 1 To Nmax
                         If i <> Nmax - 1 Then
@@ -266,9 +266,9 @@ Module ElementAssembler
         End If
 
 
-        If ResultBuffers.Mode = 1 Then
+        If ResultBuffers.AverageInterfaces = 1 Then
             cont = 1
-            For Elem = 1 To SimulationState.Dimension
+            For Elem = 1 To SimulationState.NumberOfElements
                 If ModelData.StagedTypes(Intervallo).Region(ModelData.ElementTypes(Elem).RegionType) = "Inactive" Then
                     For i = 1 To Nmax
                         If i <> Nmax - 1 Then
@@ -324,7 +324,7 @@ Module ElementAssembler
 
             Case 2
                 Nmax = 7
-                If SimulationState.XScale = 8 Or SimulationState.XScale = 10 Then
+                If SimulationState.AnalysisStrategy = 8 Or SimulationState.AnalysisStrategy = 10 Then
                     ct1 = (7 * (nodo + nodo1 - 1)) - 7
                 Else
                     ct1 = (7 * nodo) - 7
@@ -338,10 +338,10 @@ Module ElementAssembler
 
         FrmAnalysisEventManager.RaiseProgressBar1MaxChanged(ele)
 
-        ' Source rows: ct+1 to ct+NCORNER. Variant 2 steps 4 rows per element for 3 values, so
+        ' Source rows: ct+1 to ct+NCORNER. ElementType 2 steps 4 rows per element for 3 values, so
         ' element 1 uses rows 2 to 4. Variants 3 and 4 step 5 rows for 4 values, so rows 2 to 5.
-        ' Variant 1 uses row reg+1.
-        Select Case SimulationState.[Variant]
+        ' ElementType 1 uses row reg+1.
+        Select Case SimulationState.ElementType
             Case 1
                 NCORNER = 1
                 NODIEL = 3
@@ -380,7 +380,7 @@ Module ElementAssembler
             Next j
         Next i
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ' There is one value per element, so each of the three nodes gets that same value.
                 For i = 1 To NODIEL

@@ -2,7 +2,7 @@ Partial Friend Module ElementMath
 	''' <summary>
 	''' Builds a four-row interpolation matrix for one bolt element. Rows 1 and 2 give the x and y
 	''' of end 1 from the nodes of PlaneElement(1), and rows 3 and 4 give end 2 from
-	''' PlaneElement(2). SimulationState.Variant picks the plane element shape: 1 is a three-node
+	''' PlaneElement(2). SimulationState.ElementType picks the plane element shape: 1 is a three-node
 	''' triangle, 2 a six-node triangle, 3 a four-node quad and 4 an eight-node quad. Any other
 	''' value leaves Dt untouched.
 	''' </summary>
@@ -19,7 +19,7 @@ Partial Friend Module ElementMath
 		Dim xi As Double = ModelData.BoltElementTypes(elemento).x(2)
 		Dim yi As Double = ModelData.BoltElementTypes(elemento).Y(2)
 		Dim ASsupporto(,) As Double
-		Select Case SimulationState.Variant
+		Select Case SimulationState.ElementType
 			Case 1 '5,13
 				ReDim Jacob(4, 12), JacobInv(12, 4)
 				For i = 1 To 4

@@ -4,7 +4,7 @@ Partial Module ElementMath
     ''' <summary>
     ''' Builds the shape-function matrix at both end points of a beam segment lying in a plane
     ''' element. It then passes pointValues (x1, y1, x2, y2 components) through its transpose into
-    ''' nodalValues. The element type is taken from SimulationState.[Variant] rather than from
+    ''' nodalValues. The element type is taken from SimulationState.ElementType rather than from
     ''' the element itself.
     ''' </summary>
     Public Sub BuildElementMatrices(ByRef elementNo As Integer, ByRef pointValues As Double(,), ByRef nodalValues As Double(,))
@@ -21,7 +21,7 @@ Partial Module ElementMath
 
         ' Mode 1 is the 3-node triangle, 2 the 6-node triangle, 3 the 4-node quadrilateral and 4
         ' the 8-node quadrilateral. Any other value leaves nodalValues untouched.
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ReDim shapeMatrix(4, 6)
                 ReDim shapeTransposed(6, 4)

@@ -17,21 +17,21 @@ Partial Module ElementMath
         Dim gaussCount, convergedFlag, iteration, extraDofs, localNode, currentStage, stepIndex, boltCount As Short
         Dim i As Integer, j As Short
 
-        Select Case SimulationState.Variant
+        Select Case SimulationState.ElementType
             ' Gauss points per element are 1, 3, 4 and 4 for variants 1 to 4. The elementDofs
             ' widths 6, 12, 8 and 16 follow the variant.
-            Case 1 : gaussCount = 1 : ReDim elementDofs(SimulationState.Dimension, 6) : ReDim elementState(SimulationState.Dimension, gaussCount) : ReDim gaussStresses(4, SimulationState.Dimension, gaussCount) : ReDim gaussStrains(4, SimulationState.Dimension, gaussCount)
-            Case 2 : gaussCount = 3 : ReDim elementDofs(SimulationState.Dimension, 12) : ReDim elementState(SimulationState.Dimension, gaussCount) : ReDim gaussStresses(4, SimulationState.Dimension, gaussCount) : ReDim gaussStrains(4, SimulationState.Dimension, gaussCount)
-            Case 3 : gaussCount = 4 : ReDim elementDofs(SimulationState.Dimension, 8) : ReDim elementState(SimulationState.Dimension, gaussCount) : ReDim gaussStresses(4, SimulationState.Dimension, gaussCount) : ReDim gaussStrains(4, SimulationState.Dimension, gaussCount)
-            Case 4 : gaussCount = 4 : ReDim elementDofs(SimulationState.Dimension, 16) : ReDim elementState(SimulationState.Dimension, gaussCount) : ReDim gaussStresses(4, SimulationState.Dimension, gaussCount) : ReDim gaussStrains(4, SimulationState.Dimension, gaussCount)
+            Case 1 : gaussCount = 1 : ReDim elementDofs(SimulationState.NumberOfElements, 6) : ReDim elementState(SimulationState.NumberOfElements, gaussCount) : ReDim gaussStresses(4, SimulationState.NumberOfElements, gaussCount) : ReDim gaussStrains(4, SimulationState.NumberOfElements, gaussCount)
+            Case 2 : gaussCount = 3 : ReDim elementDofs(SimulationState.NumberOfElements, 12) : ReDim elementState(SimulationState.NumberOfElements, gaussCount) : ReDim gaussStresses(4, SimulationState.NumberOfElements, gaussCount) : ReDim gaussStrains(4, SimulationState.NumberOfElements, gaussCount)
+            Case 3 : gaussCount = 4 : ReDim elementDofs(SimulationState.NumberOfElements, 8) : ReDim elementState(SimulationState.NumberOfElements, gaussCount) : ReDim gaussStresses(4, SimulationState.NumberOfElements, gaussCount) : ReDim gaussStrains(4, SimulationState.NumberOfElements, gaussCount)
+            Case 4 : gaussCount = 4 : ReDim elementDofs(SimulationState.NumberOfElements, 16) : ReDim elementState(SimulationState.NumberOfElements, gaussCount) : ReDim gaussStresses(4, SimulationState.NumberOfElements, gaussCount) : ReDim gaussStrains(4, SimulationState.NumberOfElements, gaussCount)
         End Select
 
         ' This first count covers every cell, for the full-mesh arrays. It is replaced by the
         ' stage's own node count further down.
-        dofCount = 2 * SimulationState.CellCount
+        dofCount = 2 * SimulationState.NumberOfNodes
         ReDim flows(dofCount) : FiniteElementKernels.ClearVector(flows, dofCount)
         ReDim nodalValues(dofCount) : FiniteElementKernels.ClearVector(nodalValues, dofCount)
-        FiniteElementKernels.AssembleElementMatrices(gaussStresses, gaussStrains, gaussCount, SimulationState.Dimension)
+        FiniteElementKernels.AssembleElementMatrices(gaussStresses, gaussStrains, gaussCount, SimulationState.NumberOfElements)
         For i = 1 To UBound(elementState, 1)
             For j = 1 To UBound(elementState, 2) : elementState(i, j) = 0 : Next
         Next
@@ -49,8 +49,8 @@ Partial Module ElementMath
         ReDim linerDisplacements(UBound(ModelData.LinerElementTypes, 1), 6)
         For i = 1 To UBound(ModelData.LinerElementTypes, 1) : linerLoads(i, 1) = 0 : linerLoads(i, 2) = 0 : linerStresses(i, 1) = 0 : linerStresses(i, 2) = 0 : linerStresses(i, 3) = 0 : linerStresses(i, 4) = 0 : Next
         ModelData.GaussStresses3 = Nothing : ModelData.Displacements4 = Nothing
-        currentStage = ResultBuffers.Iteration
-        If SimulationState.Variant = 1 Or SimulationState.Variant = 2 Then
+        currentStage = ResultBuffers.StageStart
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             BoltSegmentSolver.Initialize()
         Else
             ElementGeometry.Initialize()
@@ -64,7 +64,7 @@ Partial Module ElementMath
         ' Rows run to segment count + 1, and there are 6 columns per staged type plus one.
         ModelData.Displacements4 = New Object(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1) {}
         ModelData.GaussStresses3 = New Object(UBound(BoltSegmentSolver.Segments, 1) + 2 - 1, 6 * UBound(ModelData.StagedTypes, 1) + 1 - 1) {}
-        ModelData.NodeNums = New DaltaBex.Strutture.NodeNum_Type(SimulationState.CellCount) {}
+        ModelData.NodeNums = New DaltaBex.Strutture.NodeNum_Type(SimulationState.NumberOfNodes) {}
 
         ExcavationStageSolver.BuildLocalNumbering(currentStage, nodeCount, elementCount)
         ReDim nodeMap(nodeCount)
@@ -72,7 +72,7 @@ Partial Module ElementMath
         ReDim stageStresses(4, gaussCount, elementCount)
         ' From here on, dofCount counts only nodes active in the current stage.
         dofCount = 2 * nodeCount
-        ExcavationStageSolver.ClearFixedDisplacements(nodeCount, SimulationState.MinGrade, nodeMap, dofMap, currentStage)
+        ExcavationStageSolver.ClearFixedDisplacements(nodeCount, SimulationState.NumberOfFixedNodes, nodeMap, dofMap, currentStage)
         ExcavationStageSolver.AssignDofIndices(nodeCount, dofCount, nodeMap, dofMap)
         ' Epoch receives only the node unknowns, before the liner unknowns are added.
         SimulationState.Epoch = dofCount
@@ -108,20 +108,20 @@ Partial Module ElementMath
         FiniteElementKernels.ClearVector(loads, dofCount)
         FiniteElementKernels.ClearVector(previousDisplacements, dofCount)
         ReDim columnPointers(dofCount)
-        SimulationState.Rank = 3
-        StiffnessAssembler.AssembleGlobalSystem(gaussCount, SimulationState.Rank, elementCount, dofCount, stiffness, columnPointers, loads, elementDofs, nodeMap, dofMap, SimulationState.IsLocked, currentStage, elementState)
-        ExcavationStageSolver.ApplyExcavationLoads(currentStage, gaussCount, SimulationState.Rank, nodeMap, dofMap, gaussStresses, loads)
-        ExcavationStageSolver.AccumulateStageLoads(SimulationState.Temperature, nodeMap, dofMap, loads, currentStage)
+        SimulationState.PlaneState = 3
+        StiffnessAssembler.AssembleGlobalSystem(gaussCount, SimulationState.PlaneState, elementCount, dofCount, stiffness, columnPointers, loads, elementDofs, nodeMap, dofMap, SimulationState.SteadyState, currentStage, elementState)
+        ExcavationStageSolver.ApplyExcavationLoads(currentStage, gaussCount, SimulationState.PlaneState, nodeMap, dofMap, gaussStresses, loads)
+        ExcavationStageSolver.AccumulateStageLoads(SimulationState.NumberOfLoads, nodeMap, dofMap, loads, currentStage)
         ' Traction forces are added only when two result buffers exist and the stage action
         ' matches.
-        If ResultBuffers.Count = 2 And ModelData.StagedConstructionSeismic(currentStage).Action = StringTable.a(22603) Then
-            ExcavationStageSolver.AssembleTractionForces(ResultBuffers.Index, currentStage, ResultBuffers.Sequence, nodeMap, dofMap, loads)
+        If ResultBuffers.SeismicForceEvaluation = 2 And ModelData.StagedConstructionSeismic(currentStage).Action = StringTable.a(22603) Then
+            ExcavationStageSolver.AssembleTractionForces(ResultBuffers.NumberOfModes, currentStage, ResultBuffers.SeismicModalShape, nodeMap, dofMap, loads)
         End If
-        ExcavationStageSolver.AccumulateElementStresses(SimulationState.Flux, nodeMap, dofMap, loads, currentStage)
+        ExcavationStageSolver.AccumulateElementStresses(SimulationState.NumberOfDistributedLoads, nodeMap, dofMap, loads, currentStage)
         ' Stage forces and point loads alter the stiffness, so they must precede factoring.
-        StiffnessAssembler.ApplyStageForces(SimulationState.Pressure, columnPointers, stiffness, nodeMap, dofMap, currentStage)
-        If SimulationState.Density <> 0 Then
-            StiffnessAssembler.ApplyPointLoads(SimulationState.Density, columnPointers, stiffness, nodeMap, dofMap, loads, currentStage)
+        StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, columnPointers, stiffness, nodeMap, dofMap, currentStage)
+        If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
+            StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, columnPointers, stiffness, nodeMap, dofMap, loads, currentStage)
         End If
         ' The stiffness is factored once per stage, and each iteration only back-substitutes with
         ' a new right-hand side. Every stiffness change must therefore come before this call, and
@@ -129,21 +129,21 @@ Partial Module ElementMath
         MatrixSolvers.FactorCholeskyBand(stiffness, columnPointers, dofCount)
         DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
 
-        ' Example: Mass = 4 gives increments of 0.25, so initialFactor 0.5 yields 0.5, 0.75, 1.0.
-        ' With Mass = 0 the Double division gives infinity instead of throwing.
-        factorIncrement = 1 / SimulationState.Mass
+        ' Example: LoadIncrement = 4 gives increments of 0.25, so initialFactor 0.5 yields 0.5, 0.75, 1.0.
+        ' With LoadIncrement = 0 the Double division gives infinity instead of throwing.
+        factorIncrement = 1 / SimulationState.LoadIncrement
         ' Slot 0 seeds step 1, which copies it unchanged. In bracket mode the seed is only used
         ' when Lift exceeds 0.999.
-        If Not SimulationState.IsDirty Then loadFactors(0) = initialFactor Else loadFactors(0) = SimulationState.Lift * 10
+        If Not SimulationState.AdjustLoadFactor Then loadFactors(0) = initialFactor Else loadFactors(0) = SimulationState.Lift * 10
         DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar4MaxChanged(stepCount)
-        If SimulationState.IsDirty Then
+        If SimulationState.AdjustLoadFactor Then
             factorStep = 10 * SimulationState.Lift
             lowerFactor = -factorStep
             upperFactor = 0
             currentFactor = 0
         End If
         For stepIndex = 1 To stepCount
-            If SimulationState.IsDirty Then
+            If SimulationState.AdjustLoadFactor Then
                 If SimulationState.Lift > 0.999 Then
                     If stepIndex > 1 Then
                         loadFactors(stepIndex) = loadFactors(stepIndex - 1) + factorIncrement
@@ -205,7 +205,7 @@ Partial Module ElementMath
                 ' Inside the loop the bolt and segment routines run with Stage = 2. After the loop
                 ' they are called once more with Stage = 1 and no totals.
                 SimulationState.Stage = 2
-                CopyMappedValues(nodalValues, linerDisplacements, displacements, SimulationState.CellCount, nodeMap, dofMap, currentStage)
+                CopyMappedValues(nodalValues, linerDisplacements, displacements, SimulationState.NumberOfNodes, nodeMap, dofMap, currentStage)
                 BoltSegmentSolver.BuildElementMatrices(currentStage, nodalValues, segmentForces, SimulationState.Stage, segmentForcesTotal)
                 BoltSegmentSolver.AssembleElementMatrices(currentStage, nodalValues, boltForces, SimulationState.Stage, boltForcesTotal)
                 BoltSegmentSolver.ComputeStageEndForces(UBound(ModelData.GeosyntheticElementTypes, 1), currentStage, displacements, geoForces, geoForcesTotal)
@@ -223,23 +223,23 @@ Partial Module ElementMath
             Else
                 ' A plain load run stops at the first step that hits maxIterations. The bracket
                 ' search keeps going, because a failed step is what narrows the bracket.
-                ModelData.NonlinearReport(stepIndex, 3) = StringTable.a(22780) : If Not SimulationState.IsDirty Then Exit For
+                ModelData.NonlinearReport(stepIndex, 3) = StringTable.a(22780) : If Not SimulationState.AdjustLoadFactor Then Exit For
             End If
             ' The bracket search ends once upper and lower differ by less than Lift, so Lift sets
             ' the precision of the limit factor.
-            If SimulationState.IsDirty AndAlso upperFactor - lowerFactor < SimulationState.Lift Then Exit For
+            If SimulationState.AdjustLoadFactor AndAlso upperFactor - lowerFactor < SimulationState.Lift Then Exit For
         Next
 
-        AccumulateFlows(flows, displacements, SimulationState.CellCount, nodeMap, dofMap, currentStage, linerLoads, linerStresses)
-        CopyMappedValues(nodalValues, linerDisplacements, displacements, SimulationState.CellCount, nodeMap, dofMap, currentStage)
-        FillIndexTable(SimulationState.CellCount, nodeMap, dofMap, flows, currentStage)
+        AccumulateFlows(flows, displacements, SimulationState.NumberOfNodes, nodeMap, dofMap, currentStage, linerLoads, linerStresses)
+        CopyMappedValues(nodalValues, linerDisplacements, displacements, SimulationState.NumberOfNodes, nodeMap, dofMap, currentStage)
+        FillIndexTable(SimulationState.NumberOfNodes, nodeMap, dofMap, flows, currentStage)
         SimulationState.Stage = 1
         BoltSegmentSolver.BuildElementMatrices(currentStage, nodalValues, segmentForces, SimulationState.Stage, Nothing)
         BoltSegmentSolver.AssembleElementMatrices(currentStage, nodalValues, boltForces, SimulationState.Stage, Nothing)
         BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes, 1), flows, currentStage, linerLoads, linerStresses, displacements, linerResults)
         BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes, 1), flows, currentStage, displacements, geoForces)
-        WriteElementStresses(SimulationState.Variant, elementCount, gaussCount, gaussStresses, gaussStrains, currentStage)
-        ElementAssembler.AssembleElements(SimulationState.Rank, SimulationState.Dimension, currentStage, 0)
+        WriteElementStresses(SimulationState.ElementType, elementCount, gaussCount, gaussStresses, gaussStrains, currentStage)
+        ElementAssembler.AssembleElements(SimulationState.PlaneState, SimulationState.NumberOfElements, currentStage, 0)
         ' Releases the stress array once results are written.
         gaussStresses = Nothing
     End Sub

@@ -82,7 +82,7 @@ Partial Module ElementMath
         '===================================================================================================
 
         ' Define the number of nodes and degrees of freedom depending on the type of element
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             ' Modes 1 to 4 are the only ones handled. Any other value leaves the node,
             ' degree-of-freedom and Gauss point counts at zero, so the plane-element loops do
             ' nothing.
@@ -114,7 +114,7 @@ Partial Module ElementMath
         ReDim BTMatrix(NoDofE, NoStress)
 
         ' Define the Gauss quadrature depending on the type of element
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 NumberGaussPoints = 1
                 ReDim XC(NumberGaussPoints, 2)
@@ -152,8 +152,8 @@ Partial Module ElementMath
 
             ' For example, coefficient 1 = 200 and coefficient 2 = 0.25 give 4 * 1.25 / 600 =
             ' 0.00833.
-            Compliance = 4 * (1 + SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType)) / (3 * SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType))
-            FiniteElementKernels.BuildElasticityMatrixAxisymmetric(ElasticMatrix, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType))
+            Compliance = 4 * (1 + SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType)) / (3 * SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType))
+            FiniteElementKernels.BuildElasticityMatrixAxisymmetric(ElasticMatrix, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType))
 
             ' Obtain the displacements of the element
             For Ni = 1 To NoDofE
@@ -175,7 +175,7 @@ Partial Module ElementMath
             For Ni = 1 To NumberGaussPoints
 
                 ' Calculate the Shape Functions
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
                         FiniteElementKernels.ComputeLinearShapeDerivatives(FD, Fp, XC, Ni)
                     Case 2
@@ -229,7 +229,7 @@ Partial Module ElementMath
                 If FailCriterion = StringTable.Lookup(23010) Then
                     ' For example, DeviatoricStress 10 and coefficient 5 equal to 4 give 10 -
                     ' 6.928 = 3.07, which is at or beyond yield.
-                    YieldFunction = DeviatoricStress - Sqrt(3) * SimulationState.Grid(5, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType)
+                    YieldFunction = DeviatoricStress - Sqrt(3) * SimulationState.MaterialProperties(5, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType)
 
                     ' In this branch the trial stress is rebuilt with BarAForce added rather than
                     ' subtracted. The whole stress, not a correction, is then copied to
@@ -271,7 +271,7 @@ Partial Module ElementMath
                 ElseIf FailCriterion = StringTable.Lookup(23005) Then
                     ' The check below reads YieldFunction after this call, which receives
                     ' coefficients 7 and 6 and the three invariants.
-                    RotateStressComponents(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), SimulationState.Grid(6, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), MeanStress, DeviatoricStress, LodeAngle, YieldFunction)
+                    RotateStressComponents(SimulationState.MaterialProperties(7, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), SimulationState.MaterialProperties(6, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), MeanStress, DeviatoricStress, LodeAngle, YieldFunction)
 
                     If ElemCountBar = 1 Or ElemCountBeam = ElemCountArch Then
                         ' Unlike the criterion above, this rebuild has no BarAForce term.
@@ -283,7 +283,7 @@ Partial Module ElementMath
                     ElseIf YieldFunction >= 0 Then
                         ' Coefficient 8 enters only through these factors, which set the P, Q and
                         ' Theta weights of the plastic matrix.
-                        ComputeShearFactors(SimulationState.Grid(8, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), DeviatoricStress, LodeAngle, Coef1, Coef2, Coef3)
+                        ComputeShearFactors(SimulationState.MaterialProperties(8, ModelData.ElementTypes(ModelData.LocalElements(ElemCount).GlobalName).MaterialType), DeviatoricStress, LodeAngle, Coef1, Coef2, Coef3)
                         BuildQuadShapeMatrices(Stresses, DerivativeP, DerivativeQ, DerivativeTheta)
                         For Row = 1 To NoStress
                             For Col = 1 To NoStress
@@ -303,7 +303,7 @@ Partial Module ElementMath
                 If YieldFunction >= 0 Then
                     ' Only points at or beyond yield add to the element force vector.
                     StiffnessAssembler.MultiplyMatrixVector(BTMatrix, StressCorrection, NoDofE, NoStress, BTSigma)
-                    If SimulationState.[Variant] = 3 Or SimulationState.[Variant] = 4 Then
+                    If SimulationState.ElementType = 3 Or SimulationState.ElementType = 4 Then
                         ' Modes 3 and 4 use the full product. Modes 1 and 2 halve it, since the
                         ' reference triangle has half the area of the reference square.
                         IntegrationWeight = DetXJ * WXC(Ni)
@@ -404,7 +404,7 @@ Partial Module ElementMath
                             LocalForces(3, 1) = -Abs(Abs(ArchForce(ShellCount, 1))) * Cos(Angle)
                             LocalForces(4, 1) = -Abs(Abs(ArchForce(ShellCount, 1))) * Sin(Angle)
 
-                            Select Case SimulationState.[Variant]
+                            Select Case SimulationState.ElementType
                                 Case 1
                                     ShellDof = 12
                                 Case 2

@@ -35,8 +35,8 @@ Partial Module ElementMath
         Dim bMatrix(,) As Double, bTranspose(,) As Double, gaussPoints(,) As Double
 
         ' Two degrees of freedom per node, so dofCount is always twice nodeCount. Any other
-        ' Variant leaves both at zero, and no integration point is then processed.
-        Select Case SimulationState.[Variant]
+        ' ElementType leaves both at zero, and no integration point is then processed.
+        Select Case SimulationState.ElementType
             Case 1
                 nodeCount = 3
                 dofCount = 6
@@ -65,7 +65,7 @@ Partial Module ElementMath
 
         ' Triangle variants (1, 2) and quadrilateral variants (3, 4) fill their rules from
         ' different tables. Variants 3 and 4 share the same four-point rule.
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 gaussCount = 1
                 ReDim gaussPoints(gaussCount, 2)
@@ -93,12 +93,12 @@ Partial Module ElementMath
             ' The same constant converts degrees to radians and back, so an unreduced angle comes
             ' back unchanged.
             piValue = 3.1415926
-            tanPhi = Tan(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) * piValue / 180)
-            tanPsi = Tan(SimulationState.Grid(8, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) * piValue / 180)
-            ' Limit 1 or 3 reduces friction through its tangent. For example, 30° with
+            tanPhi = Tan(SimulationState.MaterialProperties(7, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) * piValue / 180)
+            tanPsi = Tan(SimulationState.MaterialProperties(8, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) * piValue / 180)
+            ' WaterInfluence 1 or 3 reduces friction through its tangent. For example, 30° with
             ' reductionFactor 1.5 gives tan 0.577 / 1.5 = 0.385, so phi is about 21.1°.
             ' reductionFactor must be nonzero in these modes.
-            If ResultBuffers.Limit = 1 Or ResultBuffers.Limit = 3 Then
+            If ResultBuffers.WaterInfluence = 1 Or ResultBuffers.WaterInfluence = 3 Then
                 phi = Atan(tanPhi / reductionFactor) * 180 / piValue
                 psi = Atan(tanPsi / reductionFactor) * 180 / piValue
             Else
@@ -106,23 +106,23 @@ Partial Module ElementMath
                 psi = Atan(tanPsi) * 180 / piValue
             End If
             sinPhi = Sin(phi * piValue / 180)
-            ' Step factor for the plastic strain increment, built from Grid rows 1 and 2 (the
+            ' Step factor for the plastic strain increment, built from MaterialProperties rows 1 and 2 (the
             ' values passed to the elasticity matrix) and the reduced phi. Because it is computed
             ' after the reduction, it changes with reductionFactor.
-            plasticFactor = 4 * (1 + SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType)) *
-                (1 - 2 * SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType)) /
-                (SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) *
-                (1 - 2 * SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) + sinPhi ^ 2))
-            ' Limit 1 or 2 divides cohesion by reductionFactor. So Limit 1 reduces both strength
+            plasticFactor = 4 * (1 + SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType)) *
+                (1 - 2 * SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType)) /
+                (SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) *
+                (1 - 2 * SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) + sinPhi ^ 2))
+            ' WaterInfluence 1 or 2 divides cohesion by reductionFactor. So WaterInfluence 1 reduces both strength
             ' terms, 2 only cohesion, 3 only friction.
-            If ResultBuffers.Limit = 1 Or ResultBuffers.Limit = 2 Then
-                cohesion = SimulationState.Grid(6, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) / reductionFactor
+            If ResultBuffers.WaterInfluence = 1 Or ResultBuffers.WaterInfluence = 2 Then
+                cohesion = SimulationState.MaterialProperties(6, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType) / reductionFactor
             Else
-                cohesion = SimulationState.Grid(6, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType)
+                cohesion = SimulationState.MaterialProperties(6, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType)
             End If
             FiniteElementKernels.BuildElasticityMatrixAxisymmetric(elasticMatrix,
-                SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType),
-                SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType))
+                SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType),
+                SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType))
 
             ' A dofMap entry of zero marks a restrained freedom; its displacement is taken as
             ' zero.
@@ -140,7 +140,7 @@ Partial Module ElementMath
             Next
 
             For idx = 1 To gaussCount
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
                         FiniteElementKernels.ComputeLinearShapeDerivatives(shapeDeriv, shapeValues, gaussPoints, idx)
                     Case 2
@@ -179,10 +179,10 @@ Partial Module ElementMath
 
                 Select Case SimulationState.Label
                     Case StringTable.GetString(22672)
-                        ' Yield is reached when devStress reaches Sqrt(3) times Grid row 5. Since
+                        ' Yield is reached when devStress reaches Sqrt(3) times MaterialProperties row 5. Since
                         ' yieldValue >= 0 is required below, devStress is at least that value
                         ' before coef2 divides by it.
-                        yieldValue = devStress - Sqrt(3) * SimulationState.Grid(5, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType)
+                        yieldValue = devStress - Sqrt(3) * SimulationState.MaterialProperties(5, ModelData.ElementTypes(ModelData.LocalElements(elem).GlobalName).MaterialType)
                         ' When calcMode is 1 or on the last iteration, plastic strain is not
                         ' updated. The full stress is integrated instead, turning the residual
                         ' into internal force rather than a plastic correction.
@@ -245,7 +245,7 @@ Partial Module ElementMath
                 ' pass every point contributes.
                 If yieldValue >= 0 Or (calcMode = 1 Or iteration = lastIteration) Then
                     StiffnessAssembler.MultiplyMatrixVector(bTranspose, stressCorrection, dofCount, stressComp, bTimesSigma)
-                    If SimulationState.[Variant] = 3 Or SimulationState.[Variant] = 4 Then
+                    If SimulationState.ElementType = 3 Or SimulationState.ElementType = 4 Then
                         ' Triangle variants take an extra 0.5 on detJ * weight; quadrilaterals do
                         ' not.
                         factor = detJ * weights(idx)
@@ -333,7 +333,7 @@ Partial Module ElementMath
                             endForces(4, 1) = -Abs(Abs(shellForces(shellIndex, 1))) * Sin(angle)
                             ' Shell loads span twice the element's freedoms, so nodalLoads is
                             ' resized for them.
-                            Select Case SimulationState.[Variant]
+                            Select Case SimulationState.ElementType
                                 Case 1
                                     shellDofCount = 12
                                 Case 2

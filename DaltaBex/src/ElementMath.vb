@@ -141,39 +141,39 @@ e_u:
         Dim extraDofs As Short
         Dim linerNode As Short
 
-        ' Variant fixes Gauss points and element dof width: 1 gives 1 and 6, 2 gives 3 and 12, 3
+        ' ElementType fixes Gauss points and element dof width: 1 gives 1 and 6, 2 gives 3 and 12, 3
         ' gives 4 and 8, 4 gives 4 and 16. Any other value leaves these arrays unallocated and
         ' gaussPoints 0.
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 gaussPoints = 1
-                ReDim stressState(4, SimulationState.Dimension, gaussPoints)
-                ReDim stressPrev(4, SimulationState.Dimension, gaussPoints)
-                ReDim plasticState(SimulationState.Dimension, gaussPoints)
-                ReDim elementDofs(SimulationState.Dimension, 6)
+                ReDim stressState(4, SimulationState.NumberOfElements, gaussPoints)
+                ReDim stressPrev(4, SimulationState.NumberOfElements, gaussPoints)
+                ReDim plasticState(SimulationState.NumberOfElements, gaussPoints)
+                ReDim elementDofs(SimulationState.NumberOfElements, 6)
             Case 2
                 gaussPoints = 3
-                ReDim stressState(4, SimulationState.Dimension, gaussPoints)
-                ReDim stressPrev(4, SimulationState.Dimension, gaussPoints)
-                ReDim plasticState(SimulationState.Dimension, gaussPoints)
-                ReDim elementDofs(SimulationState.Dimension, 12)
+                ReDim stressState(4, SimulationState.NumberOfElements, gaussPoints)
+                ReDim stressPrev(4, SimulationState.NumberOfElements, gaussPoints)
+                ReDim plasticState(SimulationState.NumberOfElements, gaussPoints)
+                ReDim elementDofs(SimulationState.NumberOfElements, 12)
             Case 3
                 gaussPoints = 4
-                ReDim stressState(4, SimulationState.Dimension, gaussPoints)
-                ReDim stressPrev(4, SimulationState.Dimension, gaussPoints)
-                ReDim plasticState(SimulationState.Dimension, gaussPoints)
-                ReDim elementDofs(SimulationState.Dimension, 8)
+                ReDim stressState(4, SimulationState.NumberOfElements, gaussPoints)
+                ReDim stressPrev(4, SimulationState.NumberOfElements, gaussPoints)
+                ReDim plasticState(SimulationState.NumberOfElements, gaussPoints)
+                ReDim elementDofs(SimulationState.NumberOfElements, 8)
             Case 4
                 gaussPoints = 4
-                ReDim stressState(4, SimulationState.Dimension, gaussPoints)
-                ReDim stressPrev(4, SimulationState.Dimension, gaussPoints)
-                ReDim plasticState(SimulationState.Dimension, gaussPoints)
-                ReDim elementDofs(SimulationState.Dimension, 16)
+                ReDim stressState(4, SimulationState.NumberOfElements, gaussPoints)
+                ReDim stressPrev(4, SimulationState.NumberOfElements, gaussPoints)
+                ReDim plasticState(SimulationState.NumberOfElements, gaussPoints)
+                ReDim elementDofs(SimulationState.NumberOfElements, 16)
         End Select
 
         ' These totals are indexed by global node through 2*i-1 and 2*i, so they span all cells
         ' and carry across stages.
-        dofCount = 2 * SimulationState.CellCount
+        dofCount = 2 * SimulationState.NumberOfNodes
         ReDim nodalTotals(dofCount)
         FiniteElementKernels.ClearVector(nodalTotals, dofCount)
         ReDim nodalValues(dofCount)
@@ -185,7 +185,7 @@ e_u:
             Next j
         Next i
 
-        FiniteElementKernels.AssembleElementMatrices(stressState, stressPrev, gaussPoints, SimulationState.Dimension)
+        FiniteElementKernels.AssembleElementMatrices(stressState, stressPrev, gaussPoints, SimulationState.NumberOfElements)
 
         ReDim linerForces(UBound(ModelData.LinerElementTypes, 1), 6)
         For i = 1 To UBound(ModelData.LinerElementTypes, 1)
@@ -233,7 +233,7 @@ e_u:
         ModelData.Displacements4 = Nothing
         continueStages = True
 
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             BoltSegmentSolver.Initialize()
         Else
             ElementGeometry.Initialize()
@@ -261,7 +261,7 @@ e_u:
             ReDim Preserve ModelData.Displacements4(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
             ReDim Preserve ModelData.GaussStresses3(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
             ' NodeNums is reset before BuildLocalNumbering, and a LocalName of 0 is tested below.
-            ModelData.NodeNums = New NodeNum_Type(SimulationState.CellCount) {}
+            ModelData.NodeNums = New NodeNum_Type(SimulationState.NumberOfNodes) {}
 
             ExcavationStageSolver.BuildLocalNumbering(stageIndex, activeNodeCount, activeElementCount)
             ReDim Spost_N(activeNodeCount)
@@ -269,7 +269,7 @@ e_u:
             ReDim stressIncrement(4, gaussPoints, activeElementCount)
             ' Two dofs per active node. Epoch records this count before the liner dofs are added.
             dofCount = 2 * activeNodeCount
-            ExcavationStageSolver.ClearFixedDisplacements(activeNodeCount, SimulationState.MinGrade, Spost_N, Spost_J, stageIndex)
+            ExcavationStageSolver.ClearFixedDisplacements(activeNodeCount, SimulationState.NumberOfFixedNodes, Spost_N, Spost_J, stageIndex)
             ExcavationStageSolver.AssignDofIndices(activeNodeCount, dofCount, Spost_N, Spost_J)
             SimulationState.Epoch = dofCount
             ExcavationStageSolver.BuildGlobalDofMap(SimulationState.Epoch, Spost_N, Spost_J)
@@ -304,8 +304,8 @@ e_u:
             FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(N_iter_max)
             FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
 
-            ' Without Density, pointLoads has a single element.
-            If SimulationState.Density <> 0 Then
+            ' Without NumberOfPrescribedDisplacements, pointLoads has a single element.
+            If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
                 ReDim pointLoads(dofCount)
                 FiniteElementKernels.ClearVector(pointLoads, dofCount)
             Else
@@ -315,15 +315,15 @@ e_u:
             FiniteElementKernels.ClearVector(residual, dofCount)
             FiniteElementKernels.ClearVector(previousIncrement, dofCount)
             ReDim columnHeights(dofCount)
-            SimulationState.Rank = 3
-            StiffnessAssembler.AssembleGlobalSystem(gaussPoints, SimulationState.Rank, activeElementCount, dofCount, stiffness, columnHeights, residual, elementDofs, Spost_N, Spost_J, SimulationState.IsLocked, stageIndex, plasticState)
-            ExcavationStageSolver.ApplyExcavationLoads(stageIndex, gaussPoints, SimulationState.Rank, Spost_N, Spost_J, stressState, residual)
+            SimulationState.PlaneState = 3
+            StiffnessAssembler.AssembleGlobalSystem(gaussPoints, SimulationState.PlaneState, activeElementCount, dofCount, stiffness, columnHeights, residual, elementDofs, Spost_N, Spost_J, SimulationState.SteadyState, stageIndex, plasticState)
+            ExcavationStageSolver.ApplyExcavationLoads(stageIndex, gaussPoints, SimulationState.PlaneState, Spost_N, Spost_J, stressState, residual)
             ' The copy keeps the excavation loads, because residual is cleared at the start of
             ' every step.
             FiniteElementKernels.CopyVectorRange(residual, initialLoads, dofCount)
-            StiffnessAssembler.ApplyStageForces(SimulationState.Pressure, columnHeights, stiffness, Spost_N, Spost_J, stageIndex)
-            If SimulationState.Density <> 0 Then
-                StiffnessAssembler.ApplyPointLoads(SimulationState.Density, columnHeights, stiffness, Spost_N, Spost_J, pointLoads, stageIndex)
+            StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, columnHeights, stiffness, Spost_N, Spost_J, stageIndex)
+            If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
+                StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, columnHeights, stiffness, Spost_N, Spost_J, pointLoads, stageIndex)
             End If
             UBound(stiffness, 1)
             ' The band matrix is factored once per stage, after assembly and the stage and
@@ -332,21 +332,21 @@ e_u:
             MatrixSolvers.FactorCholeskyBand(stiffness, columnHeights, dofCount)
 
             loadFactor = 0.0#
-            ' With XScale 6 every stage runs Mass steps. With XScale 2, stages before
-            ' ResultBuffers.Iteration run Mass steps, that stage runs N_passi, and later stages
-            ' run none. Any other XScale keeps the previous stage's count, or 0 on the first
+            ' With AnalysisStrategy 6 every stage runs LoadIncrement steps. With AnalysisStrategy 2, stages before
+            ' ResultBuffers.StageStart run LoadIncrement steps, that stage runs N_passi, and later stages
+            ' run none. Any other AnalysisStrategy keeps the previous stage's count, or 0 on the first
             ' stage.
-            If SimulationState.XScale = 6 Then
-                stepCount = CShort(SimulationState.Mass)
+            If SimulationState.AnalysisStrategy = 6 Then
+                stepCount = CShort(SimulationState.LoadIncrement)
             End If
-            If SimulationState.XScale = 2 Then
-                If stageIndex < ResultBuffers.Iteration Then
-                    stepCount = CShort(SimulationState.Mass)
+            If SimulationState.AnalysisStrategy = 2 Then
+                If stageIndex < ResultBuffers.StageStart Then
+                    stepCount = CShort(SimulationState.LoadIncrement)
                 End If
-                If stageIndex = ResultBuffers.Iteration Then
+                If stageIndex = ResultBuffers.StageStart Then
                     stepCount = CShort(N_passi)
                 End If
-                If stageIndex > ResultBuffers.Iteration Then
+                If stageIndex > ResultBuffers.StageStart Then
                     stepCount = 0
                 End If
             End If
@@ -361,19 +361,19 @@ e_u:
                 End If
 
                 If stepIndex >= 1 Then
-                    ' With IsDirty, each step after the first scales the previous stepFactor by
+                    ' With AdjustLoadFactor, each step after the first scales the previous stepFactor by
                     ' the square root of Slot over the previous step's iteration count. For
                     ' example, Slot 8 after a 2-iteration step doubles it. Otherwise the step is a
-                    ' constant 1/Mass, so Mass 10 gives 0.1 per step.
-                    If SimulationState.IsDirty Then
+                    ' constant 1/LoadIncrement, so LoadIncrement 10 gives 0.1 per step.
+                    If SimulationState.AdjustLoadFactor Then
                         exponent = 0.5!
                         If stepIndex > 1 Then
                             stepFactor = (SimulationState.Slot / iteration) ^ exponent * stepFactor
                         Else
-                            stepFactor = 1 / SimulationState.Mass
+                            stepFactor = 1 / SimulationState.LoadIncrement
                         End If
                     Else
-                        stepFactor = 1 / SimulationState.Mass
+                        stepFactor = 1 / SimulationState.LoadIncrement
                     End If
                     loadFactor = loadFactor + stepFactor
                     FrmAnalysisEventManager.RaiseProgressBar4ValChanged(stepIndex)
@@ -391,11 +391,11 @@ e_u:
                     FrmAnalysisEventManager.RaiseLabel3TextChanged(StringTable.GetString(23697) & iteration & StringTable.GetString(23693) & Math.Round(convergenceError, 7))
                     FiniteElementKernels.ClearVector(increment, dofCount)
                     IndexHelper(increment, initialLoads, dofCount, stepFactor)
-                    AccumulateLoads(SimulationState.Temperature, SimulationState.Density, Spost_N, Spost_J, increment, pointLoads, stepFactor, stageIndex)
-                    If ResultBuffers.Count = 2 And ModelData.StagedConstructionSeismic(stageIndex).Action = StringTable.a(22603) Then
-                        AddStiffnessTerms(ResultBuffers.Index, stageIndex, ResultBuffers.Sequence, Spost_N, Spost_J, increment, stepFactor)
+                    AccumulateLoads(SimulationState.NumberOfLoads, SimulationState.NumberOfPrescribedDisplacements, Spost_N, Spost_J, increment, pointLoads, stepFactor, stageIndex)
+                    If ResultBuffers.SeismicForceEvaluation = 2 And ModelData.StagedConstructionSeismic(stageIndex).Action = StringTable.a(22603) Then
+                        AddStiffnessTerms(ResultBuffers.NumberOfModes, stageIndex, ResultBuffers.SeismicModalShape, Spost_N, Spost_J, increment, stepFactor)
                     End If
-                    ApplyElementFluxes(SimulationState.Flux, Spost_N, Spost_J, increment, stageIndex, stepFactor)
+                    ApplyElementFluxes(SimulationState.NumberOfDistributedLoads, Spost_N, Spost_J, increment, stageIndex, stepFactor)
                     FiniteElementKernels.SumVectorsSkipNaN(increment, residual, increment, dofCount)
                     MatrixSolvers.SolveCholeskyBand(stiffness, increment, columnHeights, dofCount)
                     CheckConvergence(increment, previousIncrement, dofCount, Toll, converged, convergenceError)
@@ -414,25 +414,25 @@ e_u:
                     ' stage end Stage is 1 and Nothing is passed instead.
                     ' The yield checks see the stage's increment so far, as the end of the stage writes it.
                     FiniteElementKernels.SumVectorsSkipNaN(stageIncrement, increment, stageIncrementSoFar, dofCount)
-                    CopyMappedValues(nodalValues, linerResults, stageIncrementSoFar, SimulationState.CellCount, Spost_N, Spost_J, stageIndex)
+                    CopyMappedValues(nodalValues, linerResults, stageIncrementSoFar, SimulationState.NumberOfNodes, Spost_N, Spost_J, stageIndex)
                     BoltSegmentSolver.BuildElementMatrices(stageIndex, nodalValues, segmentForces, SimulationState.Stage, segmentForcesPrev)
                     BoltSegmentSolver.AssembleElementMatrices(stageIndex, nodalValues, boltForces, SimulationState.Stage, boltForcesPrev)
                     BoltSegmentSolver.ComputeStageEndForces(UBound(ModelData.GeosyntheticElementTypes, 1), stageIndex, stageIncrementSoFar, geoForces, geoForcesPrev)
                     ComputeStageForces(stageIndex, increment, activeElementCount, elementDofs, stressState, stressPrev, converged, iteration, N_iter_max, residual, stressIncrement, plasticState, segmentForcesPrev, boltForcesPrev, geoForcesPrev)
-                    ' Exit For leaves the step loop, not just the Do loop, so with YScale 2 stage
+                    ' Exit For leaves the step loop, not just the Do loop, so with GeoStaticStress 2 stage
                     ' 1 ends after its first iteration and skips AccumulateFlows and the table
                     ' row.
-                    If SimulationState.YScale = 2 And stageIndex = 1 Then
+                    If SimulationState.GeoStaticStress = 2 And stageIndex = 1 Then
                         Exit For
                     End If
                 Loop Until converged = 1 Or iteration = N_iter_max
 
                 FiniteElementKernels.SumVectorsSkipNaN(stageIncrement, increment, stageIncrement, dofCount)
-                AccumulateFlows(nodalTotals, increment, SimulationState.CellCount, Spost_N, Spost_J, stageIndex, linerDisp, linerLoads)
-                ' With IsPaused, totals from stage 1 are discarded, so later stages start from
+                AccumulateFlows(nodalTotals, increment, SimulationState.NumberOfNodes, Spost_N, Spost_J, stageIndex, linerDisp, linerLoads)
+                ' With ResetDisplacementsToZero, totals from stage 1 are discarded, so later stages start from
                 ' zero.
-                If SimulationState.IsPaused And stageIndex = 1 Then
-                    FiniteElementKernels.ClearVector(nodalTotals, 2 * SimulationState.CellCount)
+                If SimulationState.ResetDisplacementsToZero And stageIndex = 1 Then
+                    FiniteElementKernels.ClearVector(nodalTotals, 2 * SimulationState.NumberOfNodes)
                 End If
                 FindMaxAbsValue(nodalTotals, dofCount, maxValue)
 
@@ -464,15 +464,15 @@ e_u:
                 End If
             Next stepIndex
 
-            CopyMappedValues(nodalValues, linerResults, stageIncrement, SimulationState.CellCount, Spost_N, Spost_J, stageIndex)
-            FillIndexTable(SimulationState.CellCount, Spost_N, Spost_J, nodalTotals, stageIndex)
+            CopyMappedValues(nodalValues, linerResults, stageIncrement, SimulationState.NumberOfNodes, Spost_N, Spost_J, stageIndex)
+            FillIndexTable(SimulationState.NumberOfNodes, Spost_N, Spost_J, nodalTotals, stageIndex)
             SimulationState.Stage = 1
             BoltSegmentSolver.BuildElementMatrices(stageIndex, nodalValues, segmentForces, SimulationState.Stage, Nothing)
             BoltSegmentSolver.AssembleElementMatrices(stageIndex, nodalValues, boltForces, SimulationState.Stage, Nothing)
             BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes, 1), nodalTotals, stageIndex, linerDisp, linerLoads, stageIncrement, linerForces)
             BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes, 1), nodalTotals, stageIndex, stageIncrement, geoForces)
-            WriteElementStresses(SimulationState.[Variant], activeElementCount, gaussPoints, stressState, stressPrev, stageIndex)
-            ElementAssembler.AssembleElements(SimulationState.Rank, SimulationState.Dimension, stageIndex, 0)
+            WriteElementStresses(SimulationState.ElementType, activeElementCount, gaussPoints, stressState, stressPrev, stageIndex)
+            ElementAssembler.AssembleElements(SimulationState.PlaneState, SimulationState.NumberOfElements, stageIndex, 0)
             If Not continueStages Then Exit For
         Next stageIndex
 

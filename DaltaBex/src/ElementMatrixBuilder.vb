@@ -48,13 +48,13 @@ Module ElementMatrixBuilder
         Next kg
 
         ' With IPlane = 1 the permeabilities are used as given. Otherwise they are divided by
-        ' SimulationState.Diagnostics only in phase 1, and any other phase yields an all-zero EK.
+        ' SimulationState.PenaltySeepage only in phase 1, and any other phase yields an all-zero EK.
         If (IPlane = 1) Then
             C_K(1, 1) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(i).MaterialType).Permeability_X
             C_K(2, 2) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(i).MaterialType).Permeability_Y
-        ElseIf (SimulationState.Phase = 1) Then
-            C_K(1, 1) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(i).MaterialType).Permeability_X / SimulationState.Diagnostics
-            C_K(2, 2) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(i).MaterialType).Permeability_Y / SimulationState.Diagnostics
+        ElseIf (SimulationState.AirType = 1) Then
+            C_K(1, 1) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(i).MaterialType).Permeability_X / SimulationState.PenaltySeepage
+            C_K(2, 2) = ModelData.HydraulicMaterialTypes(ModelData.ElementTypes(i).MaterialType).Permeability_Y / SimulationState.PenaltySeepage
         Else
             C_K(1, 1) = 0
             C_K(2, 2) = 0

@@ -31,12 +31,12 @@ Module ExcavationStageSolver
         TotalNodes = CShort(ModelData.TableY(1, 1))
         TotalElements = CShort(ModelData.TableY(2, 1))
         ReDim NodalCoordinates(2, TotalNodes)
-        ReDim ExcludedElements(SimulationState.Dimension)
+        ReDim ExcludedElements(SimulationState.NumberOfElements)
         ReDim UnusedNodes(TotalNodes)
         ReDim LocalNodeNumbers(TotalNodes)
-        ElementOrder = SimulationState.[Variant]
+        ElementOrder = SimulationState.ElementType
 
-        ' Variant picks the element family: 1 is three-node, 2 six-node, 3 four-node and 4
+        ' ElementType picks the element family: 1 is three-node, 2 six-node, 3 four-node and 4
         ' eight-node. Any other value leaves NodesPerElement at 0, so no connectivity is read.
         Select Case ElementOrder
             Case 1
@@ -68,7 +68,7 @@ Module ExcavationStageSolver
         For OuterIndex = 1 To UBound(ModelData.StagedTypes)
             If OuterIndex = CurrentStage Then
                 ExcludedRegionCount = 0
-                For InnerIndex = 1 To SimulationState.NodeCount
+                For InnerIndex = 1 To SimulationState.NumberOfRegions
                     If ModelData.StagedTypes(OuterIndex).Region(InnerIndex) = StringTable.GetString(34092) Then
                         ExcludedRegionCount = ExcludedRegionCount + 1
                         ReDim Preserve ExcludedRegions(ExcludedRegionCount)
@@ -78,7 +78,7 @@ Module ExcavationStageSolver
             End If
         Next
 
-        For OuterIndex = 1 To SimulationState.Dimension
+        For OuterIndex = 1 To SimulationState.NumberOfElements
             ' An element is excluded if its RegionType matches any collected region. With none
             ' collected, the inner loop is skipped and the flag keeps its default False.
             For RegionIndex = 1 To UBound(ExcludedRegions)
@@ -122,12 +122,12 @@ Module ExcavationStageSolver
             End If
         Next
 
-        ' With no live node, the map falls back to identity over CellCount.
+        ' With no live node, the map falls back to identity over NumberOfNodes.
         If LiveNodes <> 0 Then
             ActiveNodeCount = LiveNodes
         Else
-            ActiveNodeCount = SimulationState.CellCount
-            For OuterIndex = 1 To SimulationState.CellCount
+            ActiveNodeCount = SimulationState.NumberOfNodes
+            For OuterIndex = 1 To SimulationState.NumberOfNodes
                 ModelData.NodeNums(OuterIndex).LocalName = OuterIndex
                 ModelData.NodeNums(OuterIndex).GlobalName = OuterIndex
             Next
@@ -153,9 +153,9 @@ Module ExcavationStageSolver
         If LiveElements <> 0 Then
             ActiveElementCount = LiveElements
         Else
-            ' With no live element, all Dimension elements are taken with identity numbering.
+            ' With no live element, all NumberOfElements elements are taken with identity numbering.
             ' Eight node slots are copied whatever the element family.
-            ActiveElementCount = SimulationState.Dimension
+            ActiveElementCount = SimulationState.NumberOfElements
             ReDim Preserve ModelData.LocalElements(ActiveElementCount)
             For OuterIndex = 1 To ActiveElementCount
                 ModelData.LocalElements(OuterIndex).GlobalName = OuterIndex
@@ -296,8 +296,8 @@ Module ExcavationStageSolver
         ' ColumnOffset. For example, DOFNumber 1, NodeX 3 and AxialElementCount 2 give offset 6,
         ' so columns 7 and 8. CShort throws OverflowException above 32767.
         ColumnOffset = CShort(2 * DOFNumber - 2 + 2 * NodeX * (AxialElementCount - 1))
-        For NodeCounter = 1 To SimulationState.CellCount
-            ' Solid node n sits in row n + 2 of SeismicForces. Every node from 1 to CellCount is read
+        For NodeCounter = 1 To SimulationState.NumberOfNodes
+            ' Solid node n sits in row n + 2 of SeismicForces. Every node from 1 to NumberOfNodes is read
             ' and placed through its LocalName.
             ForceX = ModelData.SeismicForces(NodeCounter + 2, 1 + ColumnOffset)
             ForceY = ModelData.SeismicForces(NodeCounter + 2, 2 + ColumnOffset)
@@ -338,7 +338,7 @@ Module ExcavationStageSolver
             If ModelData.DistributedLoads(ElementCounter).StageStart <= CurrentStage And ModelData.DistributedLoads(ElementCounter).StageEnd >= CurrentStage Then
                 ActiveElement = ModelData.DistributedLoads(ElementCounter).Name
                 If ModelData.StagedTypes(CurrentStage).Region(ModelData.ElementTypes(ActiveElement).RegionType) = StringTable.GetString(24066) Then
-                    ElementFamilyType = SimulationState.[Variant]
+                    ElementFamilyType = SimulationState.ElementType
                     Select Case ElementFamilyType
                         Case 1
                             ' NODE1 and NODE2 must both be nodes of this element. The positions
@@ -378,14 +378,14 @@ Module ExcavationStageSolver
                             CoSeno2 = NormalX / NormalLength
                             SinSeno2 = NormalY / NormalLength
                             ' For linear edges, each end node gets half of L·t·q1 plus a share of
-                            ' q2 − q1, all scaled by Grid(3, material). With q1 = q2 = q, L = 2
+                            ' q2 − q1, all scaled by MaterialProperties(3, material). With q1 = q2 = q, L = 2
                             ' and t = 1, each end gets q before that factor. In VB, 1 / 6 and 1 /
                             ' 3 are floating-point divisions, not zero.
                             ElementAreaMB = 0.5 * SideLength * ModelData.MaterialTypes(ModelData.ElementTypes(ActiveElement).MaterialType).Thickness
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 2 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 2 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 2 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 2 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
                         Case 2
                             For NodeSecondCounter = 1 To 6
                                 If ModelData.ElementTypes(ActiveElement).Nodes(NodeSecondCounter) = ModelData.DistributedLoads(ElementCounter).NODE1 Then
@@ -420,15 +420,15 @@ Module ExcavationStageSolver
                             SinSeno2 = NormalY / NormalLength
                             ' Quadratic edges use the full L·t: corners take 1/6 and the midside
                             ' 2/3 of the q1 part. With L = 3, t = 1 and a uniform load of 6, the
-                            ' corners get 3 each and the midside 12, totalling 18 before the Grid
+                            ' corners get 3 each and the midside 12, totalling 18 before the MaterialProperties
                             ' factor.
                             ElementAreaMB = SideLength * ModelData.MaterialTypes(ModelData.ElementTypes(ActiveElement).MaterialType).Thickness
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + 1 / 6 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + 1 / 6 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + 1 / 6 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + 1 / 6 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) + 2 / 3 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) + 2 / 3 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + 1 / 6 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + 1 / 6 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + 1 / 6 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + 1 / 6 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) + 2 / 3 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) + 2 / 3 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
                         Case 3
                             For NodeSecondCounter = 1 To 4
                                 If ModelData.ElementTypes(ActiveElement).Nodes(NodeSecondCounter) = ModelData.DistributedLoads(ElementCounter).NODE1 Then
@@ -458,10 +458,10 @@ Module ExcavationStageSolver
                             CoSeno2 = NormalX / NormalLength
                             SinSeno2 = NormalY / NormalLength
                             ElementAreaMB = 0.5 * SideLength * ModelData.MaterialTypes(ModelData.ElementTypes(ActiveElement).MaterialType).Thickness
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
                         Case 4
                             For NodeSecondCounter = 1 To 8
                                 If ModelData.ElementTypes(ActiveElement).Nodes(NodeSecondCounter) = ModelData.DistributedLoads(ElementCounter).NODE1 Then
@@ -494,12 +494,12 @@ Module ExcavationStageSolver
                             CoSeno2 = NormalX / NormalLength
                             SinSeno2 = NormalY / NormalLength
                             ElementAreaMB = SideLength * ModelData.MaterialTypes(ModelData.ElementTypes(ActiveElement).MaterialType).Thickness
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + 1 / 6 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + 1 / 6 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + 1 / 6 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + 1 / 6 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) + 2 / 3 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
-                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) + 2 / 3 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.Grid(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + 1 / 6 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeFirstCounter)).LocalName)) + 1 / 6 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + 1 / 6 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(NodeThirdCounter)).LocalName)) + 1 / 6 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 6 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) = TotalForceVector(MassNodeX(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) + 2 / 3 * ElementAreaMB * CoSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * CoSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
+                            TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) = TotalForceVector(MassNodeY(ModelData.NodeNums(ModelData.ElementTypes(ActiveElement).Nodes(MidsideCounter)).LocalName)) + 2 / 3 * ElementAreaMB * SinSeno2 * ModelData.DistributedLoads(ElementCounter).q1 * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType) + 1 / 3 * ElementAreaMB * SinSeno2 * (ModelData.DistributedLoads(ElementCounter).q2 - ModelData.DistributedLoads(ElementCounter).q1) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ActiveElement).MaterialType)
                     End Select
                 End If
             End If
@@ -523,7 +523,7 @@ Module ExcavationStageSolver
         Dim NodeCoordinates(,) As Double
         Dim ElementForces() As Double
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 NodesPerElement = 3
                 ReDim NodeCoordinates(3, 2)
@@ -545,7 +545,7 @@ Module ExcavationStageSolver
         RemovedNodeNumber = 0
         ' A node shared by several excavated elements appears once per element in RemovedLoads, so
         ' its contributions add up.
-        For ElementCounter = 1 To SimulationState.Dimension
+        For ElementCounter = 1 To SimulationState.NumberOfElements
             If ModelData.StagedTypes(CurrentStage).Region(ModelData.ElementTypes(ElementCounter).RegionType) = StringTable.GetString(34266) Then
                 For LocalNode = 1 To NodesPerElement
                     NodeCoordinates(LocalNode, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ElementCounter).Nodes(LocalNode)).x
@@ -604,7 +604,7 @@ Module ExcavationStageSolver
         Dim StressRow(,) As Double
 
         MatrixSize = 2
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ReDim LocalDerivatives(2, 3)
                 ReDim GlobalDerivatives(2, 3)
@@ -638,7 +638,7 @@ Module ExcavationStageSolver
         ReDim StrainOperator(StressComponents, DofCount)
         ReDim StressRow(1, StressComponents)
 
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             ' Triangles take their rule from FiniteElementKernels and quadrilaterals from
             ' GaussTables. GaussPoints and GaussWeights were sized from GaussPointCount.
             FiniteElementKernels.SetQuadratureRule(GaussPoints, GaussWeights, GaussPointCount)
@@ -660,7 +660,7 @@ Module ExcavationStageSolver
                 StressRow(1, Counter) = Stresses(Counter, ElementIndex, GaussIndex)
             Next
 
-            Select Case SimulationState.[Variant]
+            Select Case SimulationState.ElementType
                 Case 1
                     FiniteElementKernels.ComputeLinearShapeDerivatives(LocalDerivatives, ShapeValues, GaussPoints, GaussIndex)
                 Case 2
@@ -688,10 +688,10 @@ Module ExcavationStageSolver
                     FiniteElementKernels.TransposeStrainMatrix(StrainOperator, GlobalDerivatives, NodesPerElement)
                     LoadFactor = 1
                 Case 3
-                    ' With LoadMode 3 and XScale 1, ComputeLoadVector builds the operator.
+                    ' With LoadMode 3 and AnalysisStrategy 1, ComputeLoadVector builds the operator.
                     ' LoadFactor is not assigned here on this path, so it keeps whatever that call
                     ' or an earlier Gauss point left.
-                    If SimulationState.XScale = 1 Then
+                    If SimulationState.AnalysisStrategy = 1 Then
                         FiniteElementKernels.ComputeLoadVector(StrainOperator, GlobalDerivatives, ShapeValues, NodeCoordinates, LoadFactor, NodesPerElement)
                     Else
                         FiniteElementKernels.TransposeStrainMatrix(StrainOperator, GlobalDerivatives, NodesPerElement)
@@ -703,8 +703,8 @@ Module ExcavationStageSolver
             ' per element dof.
             FiniteElementKernels.MultiplyMatrices(StressRow, StrainOperator, WeightedStress, 1, StressComponents, DofCount)
 
-            If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
-                ' Triangle families (Variant 1 and 2) take an extra factor 0.5 on each weight;
+            If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
+                ' Triangle families (ElementType 1 and 2) take an extra factor 0.5 on each weight;
                 ' quadrilaterals use the weights as given.
                 IntegrationWeight = 0.5 * Determinant * GaussWeights(GaussIndex) * LoadFactor
             Else

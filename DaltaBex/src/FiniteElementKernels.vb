@@ -20,7 +20,7 @@ Module FiniteElementKernels
         ' Variants 1 and 2 are the 3- and 6-node triangles and use the area-coordinate rule.
         ' Variants 3 and 4 are the 4- and 8-node quadrilaterals and use the GaussTables rule.
         ' Every integrator below makes the same split.
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             SetQuadratureRule(gaussPoints, gaussWeights, gaussCount)
         Else
             GaussTables.FillGaussRule(gaussPoints, gaussWeights, gaussCount)
@@ -28,9 +28,9 @@ Module FiniteElementKernels
 
         For elem = 1 To elementCount
             For gp = 1 To gaussCount
-                ' In Visual Basic And binds tighter than Or, so this reads XScale = 3 Or XScale =
-                ' 2 Or (XScale = 1 And YScale = 1). YScale is tested only when XScale = 1.
-                If SimulationState.XScale = 3 Or SimulationState.XScale = 2 Or SimulationState.XScale = 1 And SimulationState.YScale = 1 Then
+                ' In Visual Basic And binds tighter than Or, so this reads AnalysisStrategy = 3 Or AnalysisStrategy =
+                ' 2 Or (AnalysisStrategy = 1 And GeoStaticStress = 1). GeoStaticStress is tested only when AnalysisStrategy = 1.
+                If SimulationState.AnalysisStrategy = 3 Or SimulationState.AnalysisStrategy = 2 Or SimulationState.AnalysisStrategy = 1 And SimulationState.GeoStaticStress = 1 Then
                     stress(1, elem, gp) = 0
                     stress(2, elem, gp) = 0
                     stress(3, elem, gp) = 0
@@ -43,7 +43,7 @@ Module FiniteElementKernels
 
                 ' Only elements that pass the region test below get nonzero stress. Every other
                 ' point this block reaches stays at zero.
-                If SimulationState.YScale = 2 And (SimulationState.XScale = 3 Or SimulationState.XScale = 2 Or SimulationState.XScale = 1 Or SimulationState.XScale = 6) Then
+                If SimulationState.GeoStaticStress = 2 And (SimulationState.AnalysisStrategy = 3 Or SimulationState.AnalysisStrategy = 2 Or SimulationState.AnalysisStrategy = 1 Or SimulationState.AnalysisStrategy = 6) Then
                     stress(1, elem, gp) = 0
                     stress(2, elem, gp) = 0
                     stress(3, elem, gp) = 0
@@ -53,11 +53,11 @@ Module FiniteElementKernels
                     strain(3, elem, gp) = 0
                     strain(4, elem, gp) = 0
 
-                    ' The region is looked up in the stage indexed by ResultBuffers.Iteration, not
+                    ' The region is looked up in the stage indexed by ResultBuffers.StageStart, not
                     ' in a stage passed in.
-                    If ModelData.StagedTypes(ResultBuffers.Iteration).Region(ModelData.ElementTypes(elem).RegionType) = StringTable.a(23993) Then
+                    If ModelData.StagedTypes(ResultBuffers.StageStart).Region(ModelData.ElementTypes(elem).RegionType) = StringTable.a(23993) Then
                         dims = 2
-                        Select Case SimulationState.[Variant]
+                        Select Case SimulationState.ElementType
                             Case 1
                                 nodeCount = 3
                                 ReDim shapeValues(3)
@@ -394,9 +394,9 @@ Module FiniteElementKernels
                     TransposeStrainMatrix(strainMatrix, globalDeriv, nodeCount)
                     radiusFactor = 1
                 Case 3
-                    ' Only when XScale = 1 does model 3 get the hoop row and the radius weighting.
+                    ' Only when AnalysisStrategy = 1 does model 3 get the hoop row and the radius weighting.
                     ' Otherwise row 4 of B stays zero and the fourth component adds nothing.
-                    If SimulationState.XScale = 1 Then
+                    If SimulationState.AnalysisStrategy = 1 Then
                         ComputeLoadVector(strainMatrix, globalDeriv, shapeValues, nodeCoords, radiusFactor, nodeCount)
                     Else
                         TransposeStrainMatrix(strainMatrix, globalDeriv, nodeCount)
@@ -647,7 +647,7 @@ Module FiniteElementKernels
         Dim gaussWeights(gaussCount) As Double
 
         dims = 2
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ReDim localDeriv(2, 3)
                 ReDim shapeValues(3)
@@ -670,7 +670,7 @@ Module FiniteElementKernels
                 dofCount = 16
         End Select
 
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             SetQuadratureRule(gaussPoints, gaussWeights, gaussCount)
         Else
             GaussTables.FillGaussRule(gaussPoints, gaussWeights, gaussCount)
@@ -681,7 +681,7 @@ Module FiniteElementKernels
         Next
 
         For i = 1 To gaussCount
-            Select Case SimulationState.[Variant]
+            Select Case SimulationState.ElementType
                 Case 1
                     ComputeLinearShapeDerivatives(localDeriv, shapeValues, gaussPoints, i)
                 Case 2
@@ -695,7 +695,7 @@ Module FiniteElementKernels
             MultiplyMatrices(localDeriv, nodeCoords, jacobian, dims, nodeCount, dims)
             InvertMatrix2x2(jacobian, invJacobian, detJ)
 
-            If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+            If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
                 factor = 0.5 * detJ * gaussWeights(i)
             Else
                 factor = detJ * gaussWeights(i)
@@ -703,12 +703,12 @@ Module FiniteElementKernels
 
             For j = 2 To dofCount Step 2
                 ' For the stage whose action matches table entry 24121, vertical load is scaled by
-                ' (1 - ResultBuffers.Total). Horizontal entries also receive
-                ' -ResultBuffers.Elapsed times the same integral. Other stages get only the plain
+                ' (1 - ResultBuffers.PseudoVerticalAccelerationFactor). Horizontal entries also receive
+                ' -ResultBuffers.PseudoHorizontalAccelerationFactor times the same integral. Other stages get only the plain
                 ' vertical load.
                 If ModelData.StagedConstructionSeismic(stage).Action = StringTable.a(24121) Then
                     ' j is even, so j / 2 is the exact node number; dof 6 belongs to node 3.
-                    loads(j) = loads(j) + shapeValues(CInt(j / 2)) * factor * (1 - ResultBuffers.Total)
+                    loads(j) = loads(j) + shapeValues(CInt(j / 2)) * factor * (1 - ResultBuffers.PseudoVerticalAccelerationFactor)
                 Else
                     loads(j) = loads(j) + shapeValues(CInt(j / 2)) * factor
                 End If
@@ -718,7 +718,7 @@ Module FiniteElementKernels
                 For j = 1 To dofCount Step 2
                     ' j is odd, so j / 2 + 0.5 is a whole number; dof 5 gives 2.5 + 0.5 = node 3.
                     nodeIndex = CShort(j / 2 + 0.5)
-                    loads(j) = loads(j) + shapeValues(nodeIndex) * factor * -ResultBuffers.Elapsed
+                    loads(j) = loads(j) + shapeValues(nodeIndex) * factor * -ResultBuffers.PseudoHorizontalAccelerationFactor
                 Next
             End If
         Next
@@ -752,7 +752,7 @@ Module FiniteElementKernels
         dims = 2
         strainCount = 4
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ReDim localDeriv(2, 3)
                 ReDim globalDeriv(2, 3)
@@ -786,7 +786,7 @@ Module FiniteElementKernels
         ReDim pressureStrain(1, dofCount)
         ReDim accumulated(dofCount)
 
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             SetQuadratureRule(gaussPoints, gaussWeights, gaussCount)
         Else
             GaussTables.FillGaussRule(gaussPoints, gaussWeights, gaussCount)
@@ -805,7 +805,7 @@ Module FiniteElementKernels
                 pressureRow(1, j) = 0
             Next
 
-            Select Case SimulationState.[Variant]
+            Select Case SimulationState.ElementType
                 Case 1
                     ComputeLinearShapeDerivatives(localDeriv, shapeValues, gaussPoints, i)
                 Case 2
@@ -834,7 +834,7 @@ Module FiniteElementKernels
             ' pressureStrain is fully overwritten by the product, so it needs no reset per point.
             MultiplyMatrices(pressureRow, strainMatrix, pressureStrain, 1, strainCount, dofCount)
 
-            If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+            If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
                 factor = 0.5 * detJ * gaussWeights(i) * radiusFactor
             Else
                 factor = detJ * gaussWeights(i) * radiusFactor
@@ -864,7 +864,7 @@ Module FiniteElementKernels
 
         ReDim gaussWeights(gaussCount)
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ReDim localDeriv(2, 3)
                 ReDim shapeValues(3)
@@ -883,14 +883,14 @@ Module FiniteElementKernels
                 nodeCount = 4
         End Select
 
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             SetQuadratureRule(gaussPoints, gaussWeights, gaussCount)
         Else
             GaussTables.FillGaussRule(gaussPoints, gaussWeights, gaussCount)
         End If
 
         For gp = 1 To gaussCount
-            Select Case SimulationState.[Variant]
+            Select Case SimulationState.ElementType
                 Case 1
                     ComputeLinearShapeDerivatives(localDeriv, shapeValues, gaussPoints, gp)
                 Case 2
@@ -917,10 +917,10 @@ Module FiniteElementKernels
         Dim highest As Single = 0
         Dim y7, y5, y3, y1, y2, y4, y6, y8 As Double
 
-        ' Scans elements 1..SimulationState.Dimension.
-        For elem = 1 To SimulationState.Dimension
+        ' Scans elements 1..SimulationState.NumberOfElements.
+        For elem = 1 To SimulationState.NumberOfElements
             If ModelData.StagedTypes(stage).Region(ModelData.ElementTypes(elem).RegionType) = StringTable.a(24125) Then
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
                         y1 = ModelData.NodeTypes(ModelData.ElementTypes(elem).Nodes(1)).Y
                         If y1 > highest Then highest = CSng(y1)
@@ -1015,7 +1015,7 @@ Module FiniteElementKernels
         Dim pointCoords(2) As Double
         Dim stage As Short
 
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             SetQuadratureRule(gaussPoints, gaussWeights, gaussCount)
         Else
             GaussTables.FillGaussRule(gaussPoints, gaussWeights, gaussCount)
@@ -1024,9 +1024,9 @@ Module FiniteElementKernels
         For stage = 1 To UBound(ModelData.StagedTypes, 1)
             For elem = 1 To elementCount
                 For gp = 1 To gaussCount
-                    ' As above, And binds before Or, so YScale is tested only together with XScale
+                    ' As above, And binds before Or, so GeoStaticStress is tested only together with AnalysisStrategy
                     ' = 1.
-                    If SimulationState.XScale = 3 Or SimulationState.XScale = 2 Or SimulationState.XScale = 1 And SimulationState.YScale = 1 Then
+                    If SimulationState.AnalysisStrategy = 3 Or SimulationState.AnalysisStrategy = 2 Or SimulationState.AnalysisStrategy = 1 And SimulationState.GeoStaticStress = 1 Then
                         stress(1, elem, gp, stage) = 0
                         stress(2, elem, gp, stage) = 0
                         stress(3, elem, gp, stage) = 0
@@ -1037,7 +1037,7 @@ Module FiniteElementKernels
                         strain(4, elem, gp, stage) = 0
                     End If
 
-                    If SimulationState.YScale = 2 And (SimulationState.XScale = 3 Or SimulationState.XScale = 2 Or SimulationState.XScale = 1 Or SimulationState.XScale = 6) Then
+                    If SimulationState.GeoStaticStress = 2 And (SimulationState.AnalysisStrategy = 3 Or SimulationState.AnalysisStrategy = 2 Or SimulationState.AnalysisStrategy = 1 Or SimulationState.AnalysisStrategy = 6) Then
                         stress(1, elem, gp, stage) = 0
                         stress(2, elem, gp, stage) = 0
                         stress(3, elem, gp, stage) = 0
@@ -1049,7 +1049,7 @@ Module FiniteElementKernels
 
                         If ModelData.StagedTypes(stage).Region(ModelData.ElementTypes(elem).RegionType) = StringTable.a(24094) Then
                             dims = 2
-                            Select Case SimulationState.[Variant]
+                            Select Case SimulationState.ElementType
                                 Case 1
                                     nodeCount = 3
                                     ReDim shapeValues(3)

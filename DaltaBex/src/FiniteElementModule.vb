@@ -21,7 +21,7 @@ Module FiniteElementModule
         Dim linerNode As Short
         Dim stage As Short
         Dim modalForces() As Double
-        Dim shift As Double = SimulationState.Offset
+        Dim shift As Double = SimulationState.PenaltyMass
         Dim scale() As Double
         Dim diagonal() As Double
         Dim massDiagonal() As Double
@@ -38,26 +38,26 @@ Module FiniteElementModule
         Dim shifted() As Double
         Dim skyline() As Double
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ' Connectivity holds two equation numbers per element node, so 3, 6, 4 or 8 nodes
                 ' give 6, 12, 8 or 16 columns.
-                ReDim connectivity(SimulationState.Dimension, 6)
+                ReDim connectivity(SimulationState.NumberOfElements, 6)
                 gaussPoints = 1
             Case 2
-                ReDim connectivity(SimulationState.Dimension, 12)
+                ReDim connectivity(SimulationState.NumberOfElements, 12)
                 gaussPoints = 3
             Case 3
-                ReDim connectivity(SimulationState.Dimension, 8)
+                ReDim connectivity(SimulationState.NumberOfElements, 8)
                 gaussPoints = 4
             Case 4
-                ReDim connectivity(SimulationState.Dimension, 16)
+                ReDim connectivity(SimulationState.NumberOfElements, 16)
                 gaussPoints = 4
         End Select
 
         ' This count covers every cell and only sizes the per-node vectors. The per-stage count is
         ' set again from the local node count.
-        equationCount = 2 * SimulationState.CellCount
+        equationCount = 2 * SimulationState.NumberOfNodes
         ReDim displacements(equationCount)
         ReDim modalForces(equationCount)
 
@@ -76,7 +76,7 @@ Module FiniteElementModule
             Next
         End If
 
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             BoltSegmentSolver.Initialize()
         Else
             ElementGeometry.Initialize()
@@ -85,17 +85,17 @@ Module FiniteElementModule
         For stage = firstStage To lastStage
             ' Both vectors are sized once for every cell and reused for every stage, so they are
             ' cleared at the start of each stage.
-            FiniteElementKernels.ClearVector(displacements, 2 * SimulationState.CellCount)
-            FiniteElementKernels.ClearVector(modalForces, 2 * SimulationState.CellCount)
+            FiniteElementKernels.ClearVector(displacements, 2 * SimulationState.NumberOfNodes)
+            FiniteElementKernels.ClearVector(modalForces, 2 * SimulationState.NumberOfNodes)
             DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseTextChanged(StringTable.a(24514) & CStr(stage))
             ' ReDim without Preserve clears every LocalName, so numbers from the previous stage
             ' cannot carry into this one.
-            ReDim ModelData.NodeNums(SimulationState.CellCount)
+            ReDim ModelData.NodeNums(SimulationState.NumberOfNodes)
             ExcavationStageSolver.BuildLocalNumbering(stage, nodeCount, elementCount)
             ReDim dofX(nodeCount)
             ReDim dofY(nodeCount)
             equationCount = 2 * nodeCount
-            ExcavationStageSolver.ClearFixedDisplacements(nodeCount, SimulationState.MinGrade, dofX, dofY, stage)
+            ExcavationStageSolver.ClearFixedDisplacements(nodeCount, SimulationState.NumberOfFixedNodes, dofX, dofY, stage)
             ExcavationStageSolver.AssignDofIndices(nodeCount, equationCount, dofX, dofY)
             ' Set before the liner equations are added, so Epoch counts only the 2 * nodeCount
             ' soil-node equations.
@@ -135,7 +135,7 @@ Module FiniteElementModule
             ReDim columnHeights(equationCount)
 
             BuildMatrices(gaussPoints, elementCount, equationCount, stiffness, mass, diagonal, columnHeights, connectivity, dofX, dofY, stage, massType, bandwidth)
-            StiffnessAssembler.ApplyNodalLoads(SimulationState.Pressure, stiffness, dofX, dofY)
+            StiffnessAssembler.ApplyNodalLoads(SimulationState.NumberOfSprings, stiffness, dofX, dofY)
 
             ' Sized only after BuildMatrices, because the last cumulative column height is the
             ' total profile length.
@@ -193,7 +193,7 @@ Module FiniteElementModule
             ' The flag is set to 1 before the call and must be cleared by the solver on success.
             errorFlag = 1
             DaltaBex.Solver.FrmAnalysisModalEventManager.RaiseValChanged(2)
-            MatrixSolvers.TridiagonalEigenvalues(diagonal, modeVector, tolerance, errorFlag, equationCount, ResultBuffers.Weight)
+            MatrixSolvers.TridiagonalEigenvalues(diagonal, modeVector, tolerance, errorFlag, equationCount, ResultBuffers.MaxIterationsTimeStep)
             ' This Exit For leaves the stage loop itself, so this stage and every later stage get
             ' no mode shapes, periods or forces.
             If errorFlag = 1 Then Exit For
@@ -231,13 +231,13 @@ Module FiniteElementModule
                 ' vector is zero, the maximum is 0 and the divisions in VectorOps give NaN or
                 ' Infinity instead of an error.
                 FindMaxAbs(modeVector, maxDisplacement)
-                ElementMatrices(displacements, linerRotations, linerDisplacements, modeVector, SimulationState.CellCount, dofX, dofY, stage)
-                VectorOps(SimulationState.CellCount, dofX, dofY, displacements, linerRotations, linerDisplacements, maxDisplacement, idx, stage, diagonal)
+                ElementMatrices(displacements, linerRotations, linerDisplacements, modeVector, SimulationState.NumberOfNodes, dofX, dofY, stage)
+                VectorOps(SimulationState.NumberOfNodes, dofX, dofY, displacements, linerRotations, linerDisplacements, maxDisplacement, idx, stage, diagonal)
                 ' The eigenvalue is omega squared and 6.2831854 is 2 pi, so T = 2 pi / omega.
                 ' Example: an eigenvalue of 100 gives omega = 10 rad/s and T of about 0.628 s.
                 period = 6.2831854 / Math.Sqrt(diagonal(idx))
-                ComputeStrainEnergy(massDiagonal, period, displacements, dofX, dofY, SimulationState.CellCount, modalForces)
-                WriteNodeLocations(SimulationState.CellCount, dofX, dofY, modalForces, idx, stage)
+                ComputeStrainEnergy(massDiagonal, period, displacements, dofX, dofY, SimulationState.NumberOfNodes, modalForces)
+                WriteNodeLocations(SimulationState.NumberOfNodes, dofX, dofY, modalForces, idx, stage)
             Next
         Next
     End Sub
@@ -329,7 +329,7 @@ Module FiniteElementModule
 
         SimulationState.Reserve = Nothing
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 dofCount = 6
                 nodesPerElement = 3
@@ -393,7 +393,7 @@ Module FiniteElementModule
             End If
         Next
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 ReDim boltConnectivity(boltCount, 12)
             Case 2
@@ -409,7 +409,7 @@ Module FiniteElementModule
             If ModelData.BoltElementTypes(element).ModelType = StringTable.a(24097) And ModelData.BoltElementTypes(element).Stage <= stage Then
                 boltCount += 1
 
-                If SimulationState.[Variant] = 1 Then
+                If SimulationState.ElementType = 1 Then
                     ' A bolt row lists the equations of both plane elements it joins, first
                     ' PlaneElement(1) and then PlaneElement(2), two per node.
                     boltConnectivity(boltCount, 1) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(1)).LocalName)
@@ -430,7 +430,7 @@ Module FiniteElementModule
                     End If
                 End If
 
-                If SimulationState.[Variant] = 2 Then
+                If SimulationState.ElementType = 2 Then
                     boltConnectivity(boltCount, 1) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(1)).LocalName)
                     boltConnectivity(boltCount, 2) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(1)).LocalName)
                     boltConnectivity(boltCount, 3) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(2)).LocalName)
@@ -461,7 +461,7 @@ Module FiniteElementModule
                     End If
                 End If
 
-                If SimulationState.[Variant] = 3 Then
+                If SimulationState.ElementType = 3 Then
                     boltConnectivity(boltCount, 1) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(1)).LocalName)
                     boltConnectivity(boltCount, 2) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(1)).LocalName)
                     boltConnectivity(boltCount, 3) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(2)).LocalName)
@@ -484,7 +484,7 @@ Module FiniteElementModule
                     End If
                 End If
 
-                If SimulationState.[Variant] = 4 Then
+                If SimulationState.ElementType = 4 Then
                     boltConnectivity(boltCount, 1) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(1)).LocalName)
                     boltConnectivity(boltCount, 2) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(1)).LocalName)
                     boltConnectivity(boltCount, 3) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(1)).Nodes(2)).LocalName)
@@ -609,12 +609,12 @@ Module FiniteElementModule
                 coordinates(node, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).Nodes(node)).x
                 coordinates(node, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).Nodes(node)).Y
             Next
-            FiniteElementKernels.ProcessElementMaterial(SimulationState.[Variant], gaussPoints, ModelData.LocalElements(element).GlobalName, SimulationState.Rank, coordinates, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), elementStiffness)
+            FiniteElementKernels.ProcessElementMaterial(SimulationState.ElementType, gaussPoints, ModelData.LocalElements(element).GlobalName, SimulationState.PlaneState, coordinates, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType), elementStiffness)
             BoltSegmentSolver.AssembleGlobal(ModelData.LocalElements(element).GlobalName, extraStiffness, stage)
             StiffnessAssembler.AddMatrixBlock(dofCount, elementStiffness, extraStiffness)
             ' Row 4 of the material grid (unit weight) divided by 10 is the density of the element mass, as in
             ' StructuralSolver.BuildConnectivityMatrices.
-            FormElementStiffness(SimulationState.[Variant], gaussPoints, element, coordinates, SimulationState.Grid(4, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType) / 10, elementMass, massType)
+            FormElementStiffness(SimulationState.ElementType, gaussPoints, element, coordinates, SimulationState.MaterialProperties(4, ModelData.ElementTypes(ModelData.LocalElements(element).GlobalName).MaterialType) / 10, elementMass, massType)
             Select Case massType
                 Case 1
                     AssembleStiffness(mass, elementMass, connectivity, element)
@@ -654,7 +654,7 @@ Module FiniteElementModule
         For element = 1 To UBound(ModelData.BoltElementTypes)
             If ModelData.BoltElementTypes(element).ModelType = StringTable.a(24097) And ModelData.BoltElementTypes(element).Stage <= stage Then
                 boltIndex += 1
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
                         ElementGeometry.ComputeProperties(boltStiffness, element)
                         Select Case massType
@@ -1123,10 +1123,10 @@ Module FiniteElementModule
         Dim linerIndex As Integer
         Dim idx As Integer
         Dim lastLiner As Integer
-        ' Each mode takes two columns and each stage takes 2 * ResultBuffers.Index columns after
+        ' Each mode takes two columns and each stage takes 2 * ResultBuffers.NumberOfModes columns after
         ' column 0. Node rows start at row 3. Example: Index 5, stage 2, mode 3 gives offset 14,
-        ' so columns 15 and 16. Modes beyond ResultBuffers.Index land in the next stage's columns.
-        Dim offset As Short = 2 * mode - 2 + 2 * ResultBuffers.Index * (stage - 1)
+        ' so columns 15 and 16. Modes beyond ResultBuffers.NumberOfModes land in the next stage's columns.
+        Dim offset As Short = 2 * mode - 2 + 2 * ResultBuffers.NumberOfModes * (stage - 1)
 
         For idx = 1 To nodeCount
             ModelData.ModalShapes(idx + 2, 0) = idx
@@ -1141,7 +1141,7 @@ Module FiniteElementModule
 
         ' Liners use six columns per mode in the same pattern: x, y and rotation of end 1, then
         ' the same for end 2.
-        offset = 6 * mode - 6 + 6 * ResultBuffers.Index * (stage - 1)
+        offset = 6 * mode - 6 + 6 * ResultBuffers.NumberOfModes * (stage - 1)
         linerIndex = 0
         lastLiner = UBound(ModelData.LinerElementTypes)
         For idx = 1 To lastLiner
@@ -1282,7 +1282,7 @@ Module FiniteElementModule
     ''' </summary>
     Public Sub WriteNodeLocations(ByRef nodeCount As Integer, ByRef dofX() As Integer, ByRef dofY() As Integer, ByRef forces() As Double, ByRef mode As Integer, ByRef stage As Integer)
         Dim node As Integer
-        Dim offset As Short = 2 * mode - 2 + 2 * ResultBuffers.Index * (stage - 1)
+        Dim offset As Short = 2 * mode - 2 + 2 * ResultBuffers.NumberOfModes * (stage - 1)
 
         For node = 1 To nodeCount
             ModelData.SeismicForces(node + 2, 0) = node

@@ -17,7 +17,7 @@ Module LinearSolver
         '* scheme.                                                                                         *
         '*-------------------------------------------------------------------------------------------------*
         '* INPUT:  A -=> Matrix A in the Creole form                                                       *
-        '*         N -=> Dimension of the problem                                                          *
+        '*         N -=> NumberOfElements of the problem                                                          *
         '*        Ij -=> Pointer to the degrees of freedom on the main diagonal                            *
         Dim i As Integer, j As Integer, js As Integer, k As Integer
         Dim kk As Integer, nn As Integer, mi As Integer
@@ -67,7 +67,7 @@ Module LinearSolver
         '*-------------------------------------------------------------------------------------------------*
         '* INPUT:  A -=> Cholesky factorization matrix                                                     *
         '*         b -=> The vector of the constant terms                                                  *
-        '*         N -=> Dimension of the problem                                                          *
+        '*         N -=> NumberOfElements of the problem                                                          *
         '*        Ij -=> Pointer to the degrees of freedom on the main diagonal                            *
         Dim i As Integer, js As Integer, ks As Integer
         Dim ih As Integer, k As Integer, nn As Integer

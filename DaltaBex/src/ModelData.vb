@@ -56,7 +56,7 @@ Module ModelData
     Public TableList As List(Of Object(,))
     Public PrescribedAccelerations As PrescribedAccelerations_Type()
     Public AbsorbentBoundaries As AbsorbentBoundary_Type()
-    Public LoadsSecondary As Loads_Type()
+    Public DynamicLoads As Loads_Type()
 
     ''' <summary>
     ''' Friend limits this reset to the same assembly. Afterwards every array and list here is
@@ -117,6 +117,6 @@ Module ModelData
         TableList = Nothing
         PrescribedAccelerations = Nothing
         AbsorbentBoundaries = Nothing
-        LoadsSecondary = Nothing
+        DynamicLoads = Nothing
     End Sub
 End Module

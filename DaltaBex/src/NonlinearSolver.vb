@@ -40,45 +40,45 @@ Module NonlinearSolver
         Dim OldTable(,), NewTable(,) As Object
         Dim Row, Col As Integer
 
-        ' Variant sets the quadrature points per element (MaxQP) and the element DOFs (PointsD,
-        ' two per node). Any other Variant leaves the stress arrays unallocated and PointsD at
+        ' ElementType sets the quadrature points per element (MaxQP) and the element DOFs (PointsD,
+        ' two per node). Any other ElementType leaves the stress arrays unallocated and PointsD at
         ' zero.
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 MaxQP = 1
                 PointsD = 6
-                ReDim Stresses(4, SimulationState.Dimension, MaxQP)
-                ReDim StressesOld(4, SimulationState.Dimension, MaxQP)
-                ReDim YieldState(SimulationState.Dimension, MaxQP)
+                ReDim Stresses(4, SimulationState.NumberOfElements, MaxQP)
+                ReDim StressesOld(4, SimulationState.NumberOfElements, MaxQP)
+                ReDim YieldState(SimulationState.NumberOfElements, MaxQP)
             Case 2
                 MaxQP = 3
                 PointsD = 12
-                ReDim Stresses(4, SimulationState.Dimension, MaxQP)
-                ReDim StressesOld(4, SimulationState.Dimension, MaxQP)
-                ReDim YieldState(SimulationState.Dimension, MaxQP)
+                ReDim Stresses(4, SimulationState.NumberOfElements, MaxQP)
+                ReDim StressesOld(4, SimulationState.NumberOfElements, MaxQP)
+                ReDim YieldState(SimulationState.NumberOfElements, MaxQP)
             Case 3
                 MaxQP = 4
                 PointsD = 8
-                ReDim Stresses(4, SimulationState.Dimension, MaxQP)
-                ReDim StressesOld(4, SimulationState.Dimension, MaxQP)
-                ReDim YieldState(SimulationState.Dimension, MaxQP)
+                ReDim Stresses(4, SimulationState.NumberOfElements, MaxQP)
+                ReDim StressesOld(4, SimulationState.NumberOfElements, MaxQP)
+                ReDim YieldState(SimulationState.NumberOfElements, MaxQP)
             Case 4
                 MaxQP = 4
                 PointsD = 16
-                ReDim Stresses(4, SimulationState.Dimension, MaxQP)
-                ReDim StressesOld(4, SimulationState.Dimension, MaxQP)
-                ReDim YieldState(SimulationState.Dimension, MaxQP)
+                ReDim Stresses(4, SimulationState.NumberOfElements, MaxQP)
+                ReDim StressesOld(4, SimulationState.NumberOfElements, MaxQP)
+                ReDim YieldState(SimulationState.NumberOfElements, MaxQP)
         End Select
-        ReDim ElementDofs(SimulationState.Dimension, PointsD)
+        ReDim ElementDofs(SimulationState.NumberOfElements, PointsD)
         ' This first sizing covers every cell with two displacement components. NumDofs is
         ' recomputed from the active nodes further down.
-        NumDofs = 2 * SimulationState.CellCount
+        NumDofs = 2 * SimulationState.NumberOfNodes
         ReDim NodeDisplacements(NumDofs)
         FiniteElementKernels.ClearVector(NodeDisplacements, NumDofs)
         ReDim NodeValues(NumDofs)
         FiniteElementKernels.ClearVector(NodeValues, NumDofs)
         ReDim TotalDisplacements(NumDofs)
-        FiniteElementKernels.AssembleElementMatrices(Stresses, StressesOld, MaxQP, SimulationState.Dimension)
+        FiniteElementKernels.AssembleElementMatrices(Stresses, StressesOld, MaxQP, SimulationState.NumberOfElements)
         ' These arrays are used from index 1; index 0 is never touched.
         For i = 1 To UBound(YieldState, 1)
             For j = 1 To UBound(YieldState, 2)
@@ -130,8 +130,8 @@ Module NonlinearSolver
         ModelData.Displacements4 = Nothing
         ' Index 0 holds the starting factor. Indices 1 to StepCount hold one factor per step.
         ReDim LoadFactors(StepCount + 1)
-        CurrentStage = ResultBuffers.Iteration
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        CurrentStage = ResultBuffers.StageStart
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             BoltSegmentSolver.Initialize()
         Else
             ElementGeometry.Initialize()
@@ -154,7 +154,7 @@ Module NonlinearSolver
         ' ModelData.StagedTypes.
         ReDim ModelData.Displacements4(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
         ReDim ModelData.GaussStresses3(UBound(BoltSegmentSolver.Segments, 1) + 1, 6 * UBound(ModelData.StagedTypes, 1))
-        ReDim ModelData.NodeNums(SimulationState.CellCount)
+        ReDim ModelData.NodeNums(SimulationState.NumberOfNodes)
         ' The local numbering must exist before the bucket arrays can be sized and DOFs assigned.
         ' The next calls rely on this order.
         ExcavationStageSolver.BuildLocalNumbering(CurrentStage, ActiveNodes, ActiveElements)
@@ -163,7 +163,7 @@ Module NonlinearSolver
         ' Two DOFs per active node. This replaces the whole-mesh count used above for the
         ' displacement vectors.
         NumDofs = 2 * ActiveNodes
-        ExcavationStageSolver.ClearFixedDisplacements(ActiveNodes, SimulationState.MinGrade, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
+        ExcavationStageSolver.ClearFixedDisplacements(ActiveNodes, SimulationState.NumberOfFixedNodes, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
         ExcavationStageSolver.AssignDofIndices(ActiveNodes, NumDofs, ResultBuffers.Buckets, ResultBuffers.Indices)
         ' Epoch keeps the soil DOF count from before the extra liner DOFs are added below.
         SimulationState.Epoch = NumDofs
@@ -196,33 +196,33 @@ Module NonlinearSolver
         ReDim ExternalForces(NumDofs)
         DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MaxChanged(MaxIterations)
         DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3MinChanged(0)
-        ' ExtraLoads is allocated only when Density is nonzero.
-        If SimulationState.Density <> 0 Then
+        ' ExtraLoads is allocated only when NumberOfPrescribedDisplacements is nonzero.
+        If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
             ReDim ExtraLoads(NumDofs)
             FiniteElementKernels.ClearVector(ExtraLoads, NumDofs)
         End If
         ReDim ColumnHeights(NumDofs)
-        SimulationState.Rank = 3
-        StiffnessAssembler.AssembleGlobalSystem(MaxQP, SimulationState.Rank, ActiveElements, NumDofs, StiffnessProfile, ColumnHeights, Residual, ElementDofs, ResultBuffers.Buckets, ResultBuffers.Indices, SimulationState.IsLocked, CurrentStage, YieldState)
-        ExcavationStageSolver.ApplyExcavationLoads(CurrentStage, MaxQP, SimulationState.Rank, ResultBuffers.Buckets, ResultBuffers.Indices, Stresses, Residual)
+        SimulationState.PlaneState = 3
+        StiffnessAssembler.AssembleGlobalSystem(MaxQP, SimulationState.PlaneState, ActiveElements, NumDofs, StiffnessProfile, ColumnHeights, Residual, ElementDofs, ResultBuffers.Buckets, ResultBuffers.Indices, SimulationState.SteadyState, CurrentStage, YieldState)
+        ExcavationStageSolver.ApplyExcavationLoads(CurrentStage, MaxQP, SimulationState.PlaneState, ResultBuffers.Buckets, ResultBuffers.Indices, Stresses, Residual)
         ' This snapshot of the excavation loads is taken once, before any step. Every step seeds
         ' its external load and its first right-hand side from it.
         FiniteElementKernels.CopyVectorRange(Residual, InitialLoads, NumDofs)
         ' Stage forces and point loads change the stiffness profile, so they must be applied
         ' before the factorization.
-        StiffnessAssembler.ApplyStageForces(SimulationState.Pressure, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
-        If SimulationState.Density <> 0 Then
-            StiffnessAssembler.ApplyPointLoads(SimulationState.Density, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, ExtraLoads, CurrentStage)
+        StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
+        If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
+            StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, ExtraLoads, CurrentStage)
         End If
         ' The factorization runs in place. From here on StiffnessProfile holds the factor used by
         ' SolveCholeskyBand, not the stiffness.
         MatrixSolvers.FactorCholeskyBand(StiffnessProfile, ColumnHeights, NumDofs)
-        ' This is the fixed increment per step; for example, Mass = 20 gives 0.05. A zero Mass
+        ' This is the fixed increment per step; for example, LoadIncrement = 20 gives 0.05. A zero LoadIncrement
         ' makes it infinite.
-        StepIncrement = 1 / SimulationState.Mass
-        ' The starting factor is Bias normally and ten times Lift in bracketing mode.
-        If Not SimulationState.IsDirty Then
-            LoadFactors(0) = SimulationState.Bias
+        StepIncrement = 1 / SimulationState.LoadIncrement
+        ' The starting factor is InitialSafetyFactor normally and ten times Lift in bracketing mode.
+        If Not SimulationState.AdjustLoadFactor Then
+            LoadFactors(0) = SimulationState.InitialSafetyFactor
         Else
             LoadFactors(0) = SimulationState.Lift * 10
         End If
@@ -231,14 +231,14 @@ Module NonlinearSolver
         ' then bisects between the last converged factor (LowerFactor) and the failed one
         ' (UpperFactor). Starting from LowerFactor = -FactorStep and TrialFactor = 0 makes the
         ' first step try exactly FactorStep.
-        If SimulationState.IsDirty Then
+        If SimulationState.AdjustLoadFactor Then
             FactorStep = 10 * SimulationState.Lift
             LowerFactor = -FactorStep
             UpperFactor = 0
             TrialFactor = 0
         End If
         For iStep = 1 To StepCount
-            If SimulationState.IsDirty Then
+            If SimulationState.AdjustLoadFactor Then
                 ' A Lift near 1 or above falls back to fixed increments of StepIncrement.
                 If SimulationState.Lift > 0.999 Then
                     If iStep > 1 Then
@@ -279,8 +279,8 @@ Module NonlinearSolver
             FiniteElementKernels.ClearVector(DeltaDisp, NumDofs)
             FiniteElementKernels.ClearVector(ExternalForces, NumDofs)
             ' These two vectors span the whole mesh (two entries per cell), not NumDofs.
-            FiniteElementKernels.ClearVector(TotalDisplacements, 2 * SimulationState.CellCount)
-            FiniteElementKernels.ClearVector(NodeDisplacements, 2 * SimulationState.CellCount)
+            FiniteElementKernels.ClearVector(TotalDisplacements, 2 * SimulationState.NumberOfNodes)
+            FiniteElementKernels.ClearVector(NodeDisplacements, 2 * SimulationState.NumberOfNodes)
             For i = 1 To UBound(ModelData.GeosyntheticElementTypes, 1)
                 ModelData.GeosyntheticElementTypes(i).Yielded = False
             Next i
@@ -294,18 +294,18 @@ Module NonlinearSolver
             ' side of the first solve, so iteration 1 solves for the full load.
             ElementMath.IndexHelper(ExternalForces, InitialLoads, NumDofs, 1)
             ElementMath.IndexHelper(DeltaDisp, InitialLoads, NumDofs, 1)
-            ElementMath.AccumulateLoads(SimulationState.Temperature, SimulationState.Density, ResultBuffers.Buckets, ResultBuffers.Indices, ExternalForces, ExtraLoads, 1, CurrentStage)
-            ElementMath.AccumulateLoads(SimulationState.Temperature, SimulationState.Density, ResultBuffers.Buckets, ResultBuffers.Indices, DeltaDisp, ExtraLoads, 1, CurrentStage)
-            ' Seismic terms are added only when Count is 2 and this stage's action matches the
+            ElementMath.AccumulateLoads(SimulationState.NumberOfLoads, SimulationState.NumberOfPrescribedDisplacements, ResultBuffers.Buckets, ResultBuffers.Indices, ExternalForces, ExtraLoads, 1, CurrentStage)
+            ElementMath.AccumulateLoads(SimulationState.NumberOfLoads, SimulationState.NumberOfPrescribedDisplacements, ResultBuffers.Buckets, ResultBuffers.Indices, DeltaDisp, ExtraLoads, 1, CurrentStage)
+            ' Seismic terms are added only when SeismicForceEvaluation is 2 and this stage's action matches the
             ' table entry.
-            If ResultBuffers.Count = 2 And ModelData.StagedConstructionSeismic(CurrentStage).Action = StringTable.GetString(24330) Then
-                ElementMath.AddStiffnessTerms(ResultBuffers.Index, CurrentStage, ResultBuffers.Sequence, ResultBuffers.Buckets, ResultBuffers.Indices, DeltaDisp, 1)
-                ElementMath.AddStiffnessTerms(ResultBuffers.Index, CurrentStage, ResultBuffers.Sequence, ResultBuffers.Buckets, ResultBuffers.Indices, ExternalForces, 1)
+            If ResultBuffers.SeismicForceEvaluation = 2 And ModelData.StagedConstructionSeismic(CurrentStage).Action = StringTable.GetString(24330) Then
+                ElementMath.AddStiffnessTerms(ResultBuffers.NumberOfModes, CurrentStage, ResultBuffers.SeismicModalShape, ResultBuffers.Buckets, ResultBuffers.Indices, DeltaDisp, 1)
+                ElementMath.AddStiffnessTerms(ResultBuffers.NumberOfModes, CurrentStage, ResultBuffers.SeismicModalShape, ResultBuffers.Buckets, ResultBuffers.Indices, ExternalForces, 1)
             End If
-            ElementMath.ApplyElementFluxes(SimulationState.Flux, ResultBuffers.Buckets, ResultBuffers.Indices, ExternalForces, CurrentStage, 1)
-            ElementMath.ApplyElementFluxes(SimulationState.Flux, ResultBuffers.Buckets, ResultBuffers.Indices, DeltaDisp, CurrentStage, 1)
+            ElementMath.ApplyElementFluxes(SimulationState.NumberOfDistributedLoads, ResultBuffers.Buckets, ResultBuffers.Indices, ExternalForces, CurrentStage, 1)
+            ElementMath.ApplyElementFluxes(SimulationState.NumberOfDistributedLoads, ResultBuffers.Buckets, ResultBuffers.Indices, DeltaDisp, CurrentStage, 1)
             Iter = 0
-            FiniteElementKernels.AssembleElementMatrices(Stresses, StressesOld, MaxQP, SimulationState.Dimension)
+            FiniteElementKernels.AssembleElementMatrices(Stresses, StressesOld, MaxQP, SimulationState.NumberOfElements)
             ' The loop ends with Iter = MaxIterations when it never converges. The status column
             ' and the bracketing logic both read that value as failure.
             Do
@@ -323,20 +323,20 @@ Module NonlinearSolver
                 MatrixSolvers.SolveCholeskyBand(StiffnessProfile, DeltaDisp, ColumnHeights, NumDofs)
                 FiniteElementKernels.ClearVector(Residual, NumDofs)
                 FiniteElementKernels.ClearVector(InternalForces, NumDofs)
-                ' With Width = 1 the stiffness is rebuilt every iteration: it is cleared here,
-                ' refilled by RunState, then refactored below. With any other Width the factor
+                ' With UpdateStiffness = 1 the stiffness is rebuilt every iteration: it is cleared here,
+                ' refilled by RunState, then refactored below. With any other UpdateStiffness the factor
                 ' from before the loop is reused.
-                If ResultBuffers.Width = 1 Then
+                If ResultBuffers.UpdateStiffness = 1 Then
                     FiniteElementKernels.ClearVector(StiffnessProfile, UBound(StiffnessProfile, 1))
                 End If
                 ' Stage 2 marks the per-iteration pass. The final pass after the step loop uses 1
                 ' and passes Nothing for the incremental force arrays.
                 SimulationState.Stage = 2
-                ElementMath.AccumulateFlows(NodeDisplacements, DeltaDisp, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage, LinerForces, LinerMoments)
+                ElementMath.AccumulateFlows(NodeDisplacements, DeltaDisp, SimulationState.NumberOfNodes, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage, LinerForces, LinerMoments)
                 ' The copy length is clamped to the smaller upper bound of the two vectors,
                 ' because DeltaDisp is sized by NumDofs and TotalDisplacements by the mesh.
                 ' Example: 100 cells and NumDofs = 150 give a length of 150.
-                CopyCount = 2 * SimulationState.CellCount
+                CopyCount = 2 * SimulationState.NumberOfNodes
                 If TotalDisplacements.Count() - 1 < CopyCount Then
                     CopyCount = TotalDisplacements.Count() - 1
                 End If
@@ -344,18 +344,18 @@ Module NonlinearSolver
                     CopyCount = DeltaDisp.Count() - 1
                 End If
                 FiniteElementKernels.SumVectorsSkipNaN(TotalDisplacements, DeltaDisp, TotalDisplacements, CopyCount)
-                ElementMath.CopyMappedValues(NodeValues, LinerMap, TotalDisplacements, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
+                ElementMath.CopyMappedValues(NodeValues, LinerMap, TotalDisplacements, SimulationState.NumberOfNodes, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
                 BoltSegmentSolver.BuildElementMatrices(CurrentStage, NodeValues, SegmentForcesTotal, SimulationState.Stage, SegmentForces)
                 BoltSegmentSolver.AssembleElementMatrices(CurrentStage, NodeValues, BoltForcesTotal, SimulationState.Stage, BoltForces)
                 BoltSegmentSolver.ComputeStageEndForces(UBound(ModelData.GeosyntheticElementTypes, 1), CurrentStage, TotalDisplacements, GeoForcesTotal, GeoForces)
                 ' RunState updates Stresses and the member yield flags and fills InternalForces.
-                ' When Width = 1 it also scatters the new stiffness.
+                ' When UpdateStiffness = 1 it also scatters the new stiffness.
                 RunState(CurrentStage, StiffnessProfile, ColumnHeights, DeltaDisp, ActiveElements, ElementDofs, Stresses, Converged, Iter, MaxIterations, InternalForces, LoadFactors(iStep), YieldState, SegmentForces, BoltForces, GeoForces)
-                StiffnessAssembler.ApplyStageForces(SimulationState.Pressure, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
-                If SimulationState.Density <> 0 Then
-                    StiffnessAssembler.ApplyPointLoads(SimulationState.Density, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, ExtraLoads, CurrentStage)
+                StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
+                If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
+                    StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, ExtraLoads, CurrentStage)
                 End If
-                If ResultBuffers.Width = 1 Then
+                If ResultBuffers.UpdateStiffness = 1 Then
                     MatrixSolvers.FactorCholeskyBand(StiffnessProfile, ColumnHeights, NumDofs)
                 End If
                 ' Residual is external minus internal force, set only at DOFs that active elements
@@ -405,34 +405,34 @@ Module NonlinearSolver
                 ModelData.NonlinearReport(iStep, 3) = StringTable.GetString(24545)
             Else
                 ModelData.NonlinearReport(iStep, 3) = StringTable.GetString(24548)
-                If Not SimulationState.IsDirty Then
+                If Not SimulationState.AdjustLoadFactor Then
                     Exit For
                 End If
             End If
             ' The search stops once the bracket is narrower than Lift. With Lift = 0.1 the width
             ' goes 1, 0.5, 0.25, 0.125, 0.0625, so it ends after the fourth halving.
-            If SimulationState.IsDirty AndAlso UpperFactor - LowerFactor < SimulationState.Lift Then
+            If SimulationState.AdjustLoadFactor AndAlso UpperFactor - LowerFactor < SimulationState.Lift Then
                 Exit For
             End If
         Next iStep
         ' Results below are stored from the last step run. In bracketing mode that may be a trial
         ' that did not converge.
-        ElementMath.CopyMappedValues(NodeValues, LinerMap, TotalDisplacements, SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
-        ElementMath.FillIndexTable(SimulationState.CellCount, ResultBuffers.Buckets, ResultBuffers.Indices, NodeDisplacements, CurrentStage)
+        ElementMath.CopyMappedValues(NodeValues, LinerMap, TotalDisplacements, SimulationState.NumberOfNodes, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
+        ElementMath.FillIndexTable(SimulationState.NumberOfNodes, ResultBuffers.Buckets, ResultBuffers.Indices, NodeDisplacements, CurrentStage)
         ' Stage 1 marks the final storing pass, and Nothing replaces the incremental force arrays.
         SimulationState.Stage = 1
         BoltSegmentSolver.BuildElementMatrices(CurrentStage, NodeValues, SegmentForcesTotal, SimulationState.Stage, Nothing)
         BoltSegmentSolver.AssembleElementMatrices(CurrentStage, NodeValues, BoltForcesTotal, SimulationState.Stage, Nothing)
         BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes, 1), NodeDisplacements, CurrentStage, LinerForces, LinerMoments, TotalDisplacements, LinerResults)
         BoltSegmentSolver.StoreStageDisplacements(UBound(ModelData.GeosyntheticElementTypes, 1), NodeDisplacements, CurrentStage, TotalDisplacements, GeoForcesTotal)
-        ElementMath.WriteElementStresses(SimulationState.[Variant], ActiveElements, MaxQP, Stresses, StressesOld, CurrentStage)
-        ElementAssembler.AssembleElements(SimulationState.Rank, SimulationState.Dimension, CurrentStage, 0)
+        ElementMath.WriteElementStresses(SimulationState.ElementType, ActiveElements, MaxQP, Stresses, StressesOld, CurrentStage)
+        ElementAssembler.AssembleElements(SimulationState.PlaneState, SimulationState.NumberOfElements, CurrentStage, 0)
     End Sub
 
     ''' <summary>
     ''' One equilibrium pass. It integrates stresses from DeltaDisp at every Gauss point of the
     ''' active elements and updates Stresses in place. It adds element forces and yielded-member
-    ''' forces into InternalForces, so the caller must clear that vector first. With Width = 1 it
+    ''' forces into InternalForces, so the caller must clear that vector first. With UpdateStiffness = 1 it
     ''' also scatters element and member stiffness into StiffnessProfile.
     ''' </summary>
     Public Sub RunState(ByRef CurrentStage As Short, ByRef StiffnessProfile() As Double, ByRef ColumnHeights() As Integer, ByRef DeltaDisp() As Double, ByRef ActiveElements As Integer, ByRef ElementDofs(,) As Integer, ByRef Stresses(,,) As Double, ByRef Converged As Short, ByRef Iter As Short, ByRef MaxIterations As Short, ByRef InternalForces() As Double, ByRef LoadFactor As Double, ByRef YieldState(,) As Double, ByRef SegmentForces(,) As Double, ByRef BoltForces(,) As Double, ByRef GeoForces(,) As Double)
@@ -483,8 +483,8 @@ Module NonlinearSolver
         ReDim DevVector(NStress)
         ReDim DFlow(NStress)
         ReDim OuterMatrix(NStress, NStress)
-        ' Nodes and DOFs per element must match the Variant used in AnalysisConfig.
-        Select Case SimulationState.[Variant]
+        ' Nodes and DOFs per element must match the ElementType used in AnalysisConfig.
+        Select Case SimulationState.ElementType
             Case 1
                 NNodes = 3
                 NDof = 6
@@ -513,7 +513,7 @@ Module NonlinearSolver
         ReDim KLocal(NDof, NDof)
         ' Variants 1 and 2 use SetQuadratureRule with 1 and 3 points. Variants 3 and 4 use the
         ' four-point rule from GaussTables. BoltStiffness is twice the element DOF size.
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 NGauss = 1
                 ReDim GaussPoints(NGauss, 2)
@@ -555,19 +555,19 @@ Module NonlinearSolver
             ' This constant is used only for degree conversion. Material column 7 is read in
             ' degrees, and Phi comes out in degrees.
             PiValue = 3.1415926
-            TanPhi = Math.Tan(SimulationState.Grid(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType) * PiValue / 180)
-            ' Offset chooses which strength terms LoadFactor divides: 1 both, 2 cohesion only, 3
+            TanPhi = Math.Tan(SimulationState.MaterialProperties(7, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType) * PiValue / 180)
+            ' PhiCReduction chooses which strength terms LoadFactor divides: 1 both, 2 cohesion only, 3
             ' friction only, anything else neither. Example: 30 degrees with a factor of 1.5 gives
             ' tan 30 = 0.577, divided to 0.385, so Phi is about 21 degrees.
-            If ResultBuffers.Offset = 1 Or ResultBuffers.Offset = 3 Then
+            If ResultBuffers.PhiCReduction = 1 Or ResultBuffers.PhiCReduction = 3 Then
                 Phi = Math.Atan(TanPhi / LoadFactor) * 180 / PiValue
             Else
                 Phi = Math.Atan(TanPhi) * 180 / PiValue
             End If
-            If ResultBuffers.Offset = 1 Or ResultBuffers.Offset = 2 Then
-                Cohesion = SimulationState.Grid(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType) / LoadFactor
+            If ResultBuffers.PhiCReduction = 1 Or ResultBuffers.PhiCReduction = 2 Then
+                Cohesion = SimulationState.MaterialProperties(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType) / LoadFactor
             Else
-                Cohesion = SimulationState.Grid(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                Cohesion = SimulationState.MaterialProperties(6, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
             End If
             ' DOF number 0 marks a component with no equation, and its displacement is taken as
             ' zero.
@@ -584,7 +584,7 @@ Module NonlinearSolver
             Next i
             FiniteElementKernels.ZeroMatrixRange(ElementStiffness, NDof, NDof)
             For i = 1 To NGauss
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
                         FiniteElementKernels.ComputeLinearShapeDerivatives(ShapeDeriv, ShapeValues, GaussPoints, i)
                     Case 2
@@ -606,7 +606,7 @@ Module NonlinearSolver
                 StiffnessAssembler.MultiplyMatrixVector(BMat, ElementDisp, NStress, NDof, StrainInc)
                 ' DMatrix is rebuilt at every Gauss point because the plastic branches overwrite
                 ' it with a reduced matrix.
-                FiniteElementKernels.BuildElasticityMatrixAxisymmetric(DMatrix, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
+                FiniteElementKernels.BuildElasticityMatrixAxisymmetric(DMatrix, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
                 SimulationState.Label = ModelData.StrengthMaterialTypes(ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType).FailureCriteria
                 Criterion = SimulationState.Label
                 ' This branch applies one correction. The elastic trial stress is checked against
@@ -620,7 +620,7 @@ Module NonlinearSolver
                     Sigma(3) = StressInc(3) + Stresses(3, ModelData.LocalElements(iel).GlobalName, i)
                     Sigma(4) = StressInc(4) + Stresses(4, ModelData.LocalElements(iel).GlobalName, i)
                     ElementMath.ComputeStressInvariants(Sigma, MeanStress, DevStress, Lode)
-                    YieldValue = DevStress - Math.Sqrt(3) * SimulationState.Grid(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                    YieldValue = DevStress - Math.Sqrt(3) * SimulationState.MaterialProperties(5, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
                     If YieldValue >= 0 Then
                         AnalysisRunner.ComputeDeviatoricStress(Sigma, DevStress, DevVector)
                         StiffnessAssembler.MultiplyMatrixVector(DMatrix, DevVector, NStress, NStress, DFlow)
@@ -666,10 +666,10 @@ Module NonlinearSolver
                     ElementMath.ComputeStressInvariants(Sigma, MeanStress, DevStress, Lode)
                     ' The elastic matrix is restored before the return and before the final
                     ' tangent is built.
-                    FiniteElementKernels.BuildElasticityMatrixAxisymmetric(DMatrix, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
+                    FiniteElementKernels.BuildElasticityMatrixAxisymmetric(DMatrix, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType))
                     ElementMath.RotateStressComponents(Phi, Cohesion, MeanStress, DevStress, Lode, YieldValue)
-                    ' The correction repeats until YieldValue drops below Theta or more than Span
-                    ' passes have run. For example, Span = 10 allows at most 11 passes.
+                    ' The correction repeats until YieldValue drops below YieldSurfaceReturnErrorTolerance or more than MaxPlasticIterations
+                    ' passes have run. For example, MaxPlasticIterations = 10 allows at most 11 passes.
                     If YieldValue >= 0 Then
                         ReturnStep = 0
                         ReturnIter = 0
@@ -692,7 +692,7 @@ Module NonlinearSolver
                             Sigma(4) = Sigma(4) - DFlow(4) * ReturnStep
                             ElementMath.ComputeStressInvariants(Sigma, MeanStress, DevStress, Lode)
                             ElementMath.RotateStressComponents(Phi, Cohesion, MeanStress, DevStress, Lode, YieldValue)
-                        Loop Until YieldValue < SimulationState.Theta Or ReturnIter > SimulationState.Span
+                        Loop Until YieldValue < SimulationState.YieldSurfaceReturnErrorTolerance Or ReturnIter > SimulationState.MaxPlasticIterations
                         ' The tangent used for stiffness is built at the returned stress.
                         ElementMath.ComputeShearFactors(Phi, DevStress, Lode, FactorA, FactorB, FactorC)
                         ElementMath.BuildQuadShapeMatrices(Sigma, DerivA, DerivB, DerivC)
@@ -710,17 +710,17 @@ Module NonlinearSolver
                 End If
                 ' Variants 1 and 2 carry an extra factor of one half. Material column 3 scales
                 ' both the stiffness and the internal force contributions.
-                If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
-                    WeightFactor = 0.5 * DetJ * Weights(i) * SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
+                    WeightFactor = 0.5 * DetJ * Weights(i) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
                 Else
-                    WeightFactor = DetJ * Weights(i) * SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
+                    WeightFactor = DetJ * Weights(i) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(iel).GlobalName).MaterialType)
                 End If
                 ' This is the B^T D B term for this Gauss point, using DMatrix as it now stands,
                 ' elastic or reduced.
                 FiniteElementKernels.MultiplyMatrices(DMatrix, BMat, DB, NStress, NStress, NDof)
                 FiniteElementKernels.TransposeMatrixCopy(BMatT, BMat, NStress, NDof)
                 FiniteElementKernels.MultiplyMatrices(BMatT, DB, KLocal, NDof, NStress, NDof)
-                If ResultBuffers.Width = 1 Then
+                If ResultBuffers.UpdateStiffness = 1 Then
                     FiniteElementKernels.ScaleMatrixEntries(KLocal, WeightFactor, NDof, NDof)
                     FiniteElementKernels.AddMatrices(ElementStiffness, KLocal, NDof, NDof)
                 End If
@@ -777,7 +777,7 @@ Module NonlinearSolver
                 End If
             Next i
             ' The segment stiffness is combined with the element stiffness before the scatter.
-            If ResultBuffers.Width = 1 Then
+            If ResultBuffers.UpdateStiffness = 1 Then
                 BoltSegmentSolver.AssembleGlobal(ModelData.LocalElements(iel).GlobalName, SegmentStiffness, CurrentStage)
                 StiffnessAssembler.AddMatrixBlock(NDof, ElementStiffness, SegmentStiffness)
                 StiffnessAssembler.ScatterElementVector(StiffnessProfile, ElementStiffness, ElementDofs, ColumnHeights, NDof, iel)
@@ -804,8 +804,8 @@ Module NonlinearSolver
                             AxialForces(2, 1) = Math.Abs(Math.Abs(BoltForces(BoltIndex, 1))) * Math.Sin(Angle)
                             AxialForces(3, 1) = -Math.Abs(Math.Abs(BoltForces(BoltIndex, 1))) * Math.Cos(Angle)
                             AxialForces(4, 1) = -Math.Abs(Math.Abs(BoltForces(BoltIndex, 1))) * Math.Sin(Angle)
-                            ' Bolt end forces span twice the element DOF count of the Variant.
-                            Select Case SimulationState.[Variant]
+                            ' Bolt end forces span twice the element DOF count of the ElementType.
+                            Select Case SimulationState.ElementType
                                 Case 1
                                     BoltDofs = 12
                                 Case 2
@@ -864,12 +864,12 @@ Module NonlinearSolver
 
         ' Yielded bolts and geosynthetics get no stiffness, while liners always do once active.
         ' Each running count selects the row of the DOF table passed to the scatter.
-        If ResultBuffers.Width = 1 Then
+        If ResultBuffers.UpdateStiffness = 1 Then
             BoltCount = 0
             For iel = 1 To UBound(ModelData.BoltElementTypes, 1)
                 If ModelData.BoltElementTypes(iel).ModelType = StringTable.GetString(24256) And ModelData.BoltElementTypes(iel).Stage <= CurrentStage And Not ModelData.BoltElementTypes(iel).Yielded Then
                     BoltCount += 1
-                    Select Case SimulationState.[Variant]
+                    Select Case SimulationState.ElementType
                         Case 1
                             ElementGeometry.ComputeProperties(BoltStiffness, iel)
                             StiffnessAssembler.ScatterElementVector(StiffnessProfile, BoltStiffness, SimulationState.Matrix, ColumnHeights, 12, BoltCount)

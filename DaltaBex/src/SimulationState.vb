@@ -1,44 +1,44 @@
 ''' <summary>
-''' Module-level state shared by the staged analysis. RunStep reads Variant, Dimension, CellCount,
-''' ColumnCount, MinGrade, Rank and the load flags from here.
+''' Module-level state shared by the staged analysis. RunStep reads ElementType, NumberOfElements, NumberOfNodes,
+''' HalfBandWidth, NumberOfFixedNodes, PlaneState and the load flags from here.
 ''' </summary>
 Module SimulationState
 
     Public Stage As Short
-    Public [Variant] As Short
-    Public CellCount As Integer
-    Public Dimension As Integer
-    Public ColumnCount As Integer
-    Public NodeCount As Integer
-    Public MinGrade As Short
-    Public XScale As Short
-    Public YScale As Short
-    Public ZScale As Short
+    Public ElementType As Short
+    Public NumberOfNodes As Integer
+    Public NumberOfElements As Integer
+    Public HalfBandWidth As Integer
+    Public NumberOfRegions As Integer
+    Public NumberOfFixedNodes As Short
+    Public AnalysisStrategy As Short
+    Public GeoStaticStress As Short
+    Public SolutionType As Short
     Public Ratio As Double
     Public Epoch As Integer
     Public Ids() As Integer
     Public Lows() As Integer
     Public Highs() As Integer
-    Public Rank As Short
-    Public IsClosed As Boolean
-    Public Grid(,) As Single
-    Public Pressure As Short
-    Public Temperature As Short
-    Public Density As Short
-    Public IsLocked As Boolean
-    Public Flux As Short
-    Public Diagnostics As Double
-    Public Phase As Short
-    Public IsActive As Boolean
-    Public IsPaused As Boolean
+    Public PlaneState As Short
+    Public GravityLoads As Boolean
+    Public MaterialProperties(,) As Single
+    Public NumberOfSprings As Short
+    Public NumberOfLoads As Short
+    Public NumberOfPrescribedDisplacements As Short
+    Public SteadyState As Boolean
+    Public NumberOfDistributedLoads As Short
+    Public PenaltySeepage As Double
+    Public AirType As Short
+    Public PorePressureEffect As Boolean
+    Public ResetDisplacementsToZero As Boolean
     Public Matrix(,) As Integer
     Public Backup(,) As Integer
     Public Reserve(,) As Integer
-    Public Code As Short
-    Public Velocity As Single
-    Public Drag As Short
-    Public Mass As Double
-    Public IsDirty As Boolean
+    Public NumberOfIncrements As Short
+    Public Tolerance As Single
+    Public MaxIterations As Short
+    Public LoadIncrement As Double
+    Public AdjustLoadFactor As Boolean
     Public Slot As Short
     Public Label As String
     Public Alpha As Double
@@ -47,74 +47,74 @@ Module SimulationState
     Public Delta As Double
     Public Epsilon As Double
     Public Zeta As Double
-    Public Bias As Single
-    Public Theta As Double
-    Public Span As Short
+    Public InitialSafetyFactor As Single
+    Public YieldSurfaceReturnErrorTolerance As Double
+    Public MaxPlasticIterations As Short
     Public Lift As Double
-    Public Shift As Double
-    Public [Step] As Short
+    Public UnitWeightPoreWater As Double
+    Public FreeSurfaceIterations As Short
     Public Cap As Short
     Public Drift As Double
-    Public IsMuted As Boolean
-    Public Offset As Double
-    Public Cursor As Short
-    Public Anchor As Short
-    Public Pivot As Short
-    Public IsRunning As Boolean
-    Public IsSealed As Boolean
-    Public IsHidden As Boolean
-    Public Tier As Short
-    Public Weight As Double
-    Public Scale As Double
-    Public Tag As String
-    Public Margin As Double
-    Public Gain As Double
-    Public Loss As Double
-    Public Quota As Short
+    Public InsertReactions As Boolean
+    Public PenaltyMass As Double
+    Public SeismicInput As Short
+    Public MaterialBedRock As Short
+    Public NumberOfEarthquakes As Short
+    Public RigidBodyDisplacements As Boolean
+    Public RelativeDisplacements As Boolean
+    Public UpdateFrequency As Boolean
+    Public MaxIterationsEla As Short
+    Public ToleranceEla As Double
+    Public ReducingFactorEla As Double
+    Public DampingMethod As String
+    Public FrequencyRatio As Double
+    Public BetaW As Double
+    Public GammaW As Double
+    Public SeismicTypeAnalysis As Short
     Public IsOpen As Boolean
-    Public Queue() As Short
+    Public MonitorisedNodes() As Short
 
     ''' <summary>
-    ''' Clears every field, so Variant becomes 0. RunStep then matches no element case, leaving
-    ''' connectivity unallocated and dofPerNode at 0 until Variant is set again. ResultBuffers and
+    ''' Clears every field, so ElementType becomes 0. RunStep then matches no element case, leaving
+    ''' connectivity unallocated and dofPerNode at 0 until ElementType is set again. ResultBuffers and
     ''' ModelData are not touched.
     ''' </summary>
     Public Sub ResetAll()
         Stage = 0
-        [Variant] = 0
-        CellCount = 0
-        Dimension = 0
-        ColumnCount = 0
-        NodeCount = 0
-        MinGrade = 0
-        XScale = 0
-        YScale = 0
-        ZScale = 0
+        ElementType = 0
+        NumberOfNodes = 0
+        NumberOfElements = 0
+        HalfBandWidth = 0
+        NumberOfRegions = 0
+        NumberOfFixedNodes = 0
+        AnalysisStrategy = 0
+        GeoStaticStress = 0
+        SolutionType = 0
         Ratio = 0
         Epoch = 0
         Ids = Nothing
         Lows = Nothing
         Highs = Nothing
-        Rank = 0
-        IsClosed = False
-        Grid = Nothing
-        Pressure = 0
-        Temperature = 0
-        Density = 0
-        IsLocked = False
-        Flux = 0
-        Diagnostics = 0
-        Phase = 0
-        IsActive = False
-        IsPaused = False
+        PlaneState = 0
+        GravityLoads = False
+        MaterialProperties = Nothing
+        NumberOfSprings = 0
+        NumberOfLoads = 0
+        NumberOfPrescribedDisplacements = 0
+        SteadyState = False
+        NumberOfDistributedLoads = 0
+        PenaltySeepage = 0
+        AirType = 0
+        PorePressureEffect = False
+        ResetDisplacementsToZero = False
         Matrix = Nothing
         Backup = Nothing
         Reserve = Nothing
-        Code = 0
-        Velocity = 0
-        Drag = 0
-        Mass = 0
-        IsDirty = False
+        NumberOfIncrements = 0
+        Tolerance = 0
+        MaxIterations = 0
+        LoadIncrement = 0
+        AdjustLoadFactor = False
         Slot = 0
         Label = Nothing
         Alpha = 0
@@ -123,32 +123,32 @@ Module SimulationState
         Delta = 0
         Epsilon = 0
         Zeta = 0
-        Bias = 0
-        Theta = 0
-        Span = 0
+        InitialSafetyFactor = 0
+        YieldSurfaceReturnErrorTolerance = 0
+        MaxPlasticIterations = 0
         Lift = 0
-        Shift = 0
-        [Step] = 0
+        UnitWeightPoreWater = 0
+        FreeSurfaceIterations = 0
         Cap = 0
         Drift = 0
-        IsMuted = False
-        Offset = 0
-        Cursor = 0
-        Anchor = 0
-        Pivot = 0
-        IsRunning = False
-        IsSealed = False
-        IsHidden = False
-        Tier = 0
-        Weight = 0
-        Scale = 0
-        Tag = Nothing
-        Margin = 0
-        Gain = 0
-        Loss = 0
-        Quota = 0
+        InsertReactions = False
+        PenaltyMass = 0
+        SeismicInput = 0
+        MaterialBedRock = 0
+        NumberOfEarthquakes = 0
+        RigidBodyDisplacements = False
+        RelativeDisplacements = False
+        UpdateFrequency = False
+        MaxIterationsEla = 0
+        ToleranceEla = 0
+        ReducingFactorEla = 0
+        DampingMethod = Nothing
+        FrequencyRatio = 0
+        BetaW = 0
+        GammaW = 0
+        SeismicTypeAnalysis = 0
         IsOpen = False
-        Queue = Nothing
+        MonitorisedNodes = Nothing
     End Sub
 
     ''' <summary>
@@ -177,51 +177,51 @@ Module SimulationState
         Dim boltCount As Short
         Dim flowQuads(,) As Double
 
-        ' Stage and Iteration are fixed at 1 for the whole run. Stage is passed unchanged to the
+        ' Stage and ResultBuffers.StageStart are fixed at 1 for the whole run. Stage is passed unchanged to the
         ' bolt routines on every stage.
         Stage = 1
-        ResultBuffers.Iteration = 1
+        ResultBuffers.StageStart = 1
         ' Element variant sets connectivity width and dofs per node: 1→6/1, 2→12/3, 3→8/4, 4→16/4.
-        ' Table row bounds scale with Dimension, e.g. Variant 2 with Dimension 10 gives GaussStresses1
+        ' Table row bounds scale with NumberOfElements, e.g. ElementType 2 with NumberOfElements 10 gives GaussStresses1
         ' rows 0..41.
-        Select Case [Variant]
+        Select Case ElementType
             Case 1
-                ReDim connectivity(Dimension, 6)
+                ReDim connectivity(NumberOfElements, 6)
                 dofPerNode = 1
-                ReDim ModelData.GaussStresses1(Dimension + 2 - 1, ModelData.CountAs)
-                ReDim ModelData.GaussStresses2(CInt(3.0 * Dimension + 2 - 1), ModelData.CountAu)
-                ReDim ModelData.Strains1(Dimension + 2 - 1, ModelData.CountAt)
-                ReDim ModelData.Strains2(CInt(3.0 * Dimension + 2 - 1), ModelData.CountAv)
+                ReDim ModelData.GaussStresses1(NumberOfElements + 2 - 1, ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(3.0 * NumberOfElements + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.Strains1(NumberOfElements + 2 - 1, ModelData.CountAt)
+                ReDim ModelData.Strains2(CInt(3.0 * NumberOfElements + 2 - 1), ModelData.CountAv)
             Case 2
-                ReDim connectivity(Dimension, 12)
+                ReDim connectivity(NumberOfElements, 12)
                 dofPerNode = 3
-                ReDim ModelData.GaussStresses1(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAs)
-                ReDim ModelData.GaussStresses2(CInt(6.0 * Dimension + 2 - 1), ModelData.CountAu)
-                ReDim ModelData.Strains1(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAt)
-                ReDim ModelData.Strains2(CInt(6.0 * Dimension + 2 - 1), ModelData.CountAv)
+                ReDim ModelData.GaussStresses1(CInt(4.0 * NumberOfElements + 2 - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(6.0 * NumberOfElements + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.Strains1(CInt(4.0 * NumberOfElements + 2 - 1), ModelData.CountAt)
+                ReDim ModelData.Strains2(CInt(6.0 * NumberOfElements + 2 - 1), ModelData.CountAv)
             Case 3
-                ReDim connectivity(Dimension, 8)
+                ReDim connectivity(NumberOfElements, 8)
                 dofPerNode = 4
-                ReDim ModelData.GaussStresses1(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAs)
-                ReDim ModelData.GaussStresses2(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAu)
-                ReDim ModelData.Strains1(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAt)
-                ReDim ModelData.Strains2(CInt(4.0 * Dimension + 2 - 1), ModelData.CountAv)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * NumberOfElements + 2 - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(4.0 * NumberOfElements + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.Strains1(CInt(5.0 * NumberOfElements + 2 - 1), ModelData.CountAt)
+                ReDim ModelData.Strains2(CInt(4.0 * NumberOfElements + 2 - 1), ModelData.CountAv)
             Case 4
-                ReDim connectivity(Dimension, 16)
-                ReDim ModelData.GaussStresses1(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAs)
-                ReDim ModelData.GaussStresses2(CInt(8.0 * Dimension + 2 - 1), ModelData.CountAu)
-                ReDim ModelData.Strains1(CInt(5.0 * Dimension + 2 - 1), ModelData.CountAt)
-                ReDim ModelData.Strains2(CInt(8.0 * Dimension + 2 - 1), ModelData.CountAv)
+                ReDim connectivity(NumberOfElements, 16)
+                ReDim ModelData.GaussStresses1(CInt(5.0 * NumberOfElements + 2 - 1), ModelData.CountAs)
+                ReDim ModelData.GaussStresses2(CInt(8.0 * NumberOfElements + 2 - 1), ModelData.CountAu)
+                ReDim ModelData.Strains1(CInt(5.0 * NumberOfElements + 2 - 1), ModelData.CountAt)
+                ReDim ModelData.Strains2(CInt(8.0 * NumberOfElements + 2 - 1), ModelData.CountAv)
                 dofPerNode = 4
         End Select
 
         ' First index 0..4 is fixed, independent of variant. Only the per-node dimension varies
         ' with dofPerNode.
-        ReDim layerStress(4, Dimension, dofPerNode)
-        ReDim layerStrain(4, Dimension, dofPerNode)
-        ReDim nodeValues(Dimension, dofPerNode)
-        FiniteElementKernels.AssembleElementMatrices(layerStress, layerStrain, dofPerNode, Dimension)
-        For i = 1 To Dimension
+        ReDim layerStress(4, NumberOfElements, dofPerNode)
+        ReDim layerStrain(4, NumberOfElements, dofPerNode)
+        ReDim nodeValues(NumberOfElements, dofPerNode)
+        FiniteElementKernels.AssembleElementMatrices(layerStress, layerStrain, dofPerNode, NumberOfElements)
+        For i = 1 To NumberOfElements
             For j = 1 To dofPerNode
                 nodeValues(i, j) = 0
             Next
@@ -229,7 +229,7 @@ Module SimulationState
 
         ' Two entries per cell for the flow vectors. dofCount is reused per stage below with a
         ' different meaning.
-        dofCount = 2 * CellCount
+        dofCount = 2 * NumberOfNodes
         ReDim flowVector(dofCount)
         FiniteElementKernels.ClearVector(flowVector, dofCount)
         ReDim mappedVector(dofCount)
@@ -278,7 +278,7 @@ Module SimulationState
         ' which Initialize sets up.
         ModelData.GaussStresses3 = Nothing
         ModelData.Displacements4 = Nothing
-        If [Variant] = 1 Or [Variant] = 2 Then
+        If ElementType = 1 Or ElementType = 2 Then
             BoltSegmentSolver.Initialize()
         Else
             ElementGeometry.Initialize()
@@ -301,14 +301,14 @@ Module SimulationState
             DaltaBex.Solver.FrmAnalysisEventManager.RaiseLabel2TextChanged(StringTable.Lookup(24543) & CStr(CInt(stageIndex)))
             ' Reallocated before numbering each stage. The extra-dof count below reads LocalName
             ' from it.
-            ReDim ModelData.NodeNums(CellCount)
+            ReDim ModelData.NodeNums(NumberOfNodes)
 
             ExcavationStageSolver.BuildLocalNumbering(stageIndex, localNodeCount, elementCount)
             ReDim dofStart(localNodeCount)
             ReDim dofEnd(localNodeCount)
             ' Two displacement dofs per numbered node before any liner extras.
             dofCount = 2 * localNodeCount
-            ExcavationStageSolver.ClearFixedDisplacements(localNodeCount, MinGrade, dofStart, dofEnd, stageIndex)
+            ExcavationStageSolver.ClearFixedDisplacements(localNodeCount, NumberOfFixedNodes, dofStart, dofEnd, stageIndex)
             ExcavationStageSolver.AssignDofIndices(localNodeCount, dofCount, dofStart, dofEnd)
             ' Epoch keeps the node-only dof count; the liner extras are added afterwards.
             Epoch = dofCount
@@ -325,7 +325,7 @@ Module SimulationState
                         If localNode = ModelData.LinerElementTypes(j).LNodes(1) Or localNode = ModelData.LinerElementTypes(j).LNodes(2) Then
                             ' VB Or evaluates both sides, so NodeNums(GlobalNode) is indexed even
                             ' when GlobalNode exceeds NodeTypes. GlobalNode must stay within
-                            ' 0..CellCount.
+                            ' 0..NumberOfNodes.
                             If ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) Then
                                 extraDofs = extraDofs + 3
                             Else
@@ -349,27 +349,27 @@ Module SimulationState
             Select Case solverKind
                 Case 1
                     ' Second dimension is the band width, not dofCount.
-                    ReDim stiffness(dofCount, ColumnCount)
-                    StiffnessAssembler.AnalysisState(dofPerNode, Rank, Dimension, dofCount, ColumnCount, stiffness, loadVector, connectivity, dofStart, dofEnd, IsClosed, layerStress, stageIndex)
-                    StiffnessAssembler.ApplyNodalLoads(Pressure, stiffness, dofStart, dofEnd)
-                    ExcavationStageSolver.AccumulateStageLoads(Temperature, dofStart, dofEnd, loadVector, stageIndex)
-                    StiffnessAssembler.ApplyBoundaryPenalties(Density, stiffness, dofStart, dofEnd, loadVector)
-                    MatrixSolvers.ForwardEliminate(ColumnCount, dofCount, stiffness, loadVector)
+                    ReDim stiffness(dofCount, HalfBandWidth)
+                    StiffnessAssembler.AnalysisState(dofPerNode, PlaneState, NumberOfElements, dofCount, HalfBandWidth, stiffness, loadVector, connectivity, dofStart, dofEnd, GravityLoads, layerStress, stageIndex)
+                    StiffnessAssembler.ApplyNodalLoads(NumberOfSprings, stiffness, dofStart, dofEnd)
+                    ExcavationStageSolver.AccumulateStageLoads(NumberOfLoads, dofStart, dofEnd, loadVector, stageIndex)
+                    StiffnessAssembler.ApplyBoundaryPenalties(NumberOfPrescribedDisplacements, stiffness, dofStart, dofEnd, loadVector)
+                    MatrixSolvers.ForwardEliminate(HalfBandWidth, dofCount, stiffness, loadVector)
                     DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar2ValChanged(Integer.MaxValue)
                     DaltaBex.Solver.FrmAnalysisEventManager.RaiseProgressBar3ValChanged(Integer.MaxValue)
                 Case 2
                     ReDim columnHeights(dofCount)
-                    StiffnessAssembler.AssembleGlobalSystem(dofPerNode, Rank, elementCount, dofCount, profile, columnHeights, loadVector, connectivity, dofStart, dofEnd, IsLocked, stageIndex, nodeValues)
-                    StiffnessAssembler.ApplyStageForces(Pressure, columnHeights, profile, dofStart, dofEnd, stageIndex)
-                    ExcavationStageSolver.AccumulateStageLoads(Temperature, dofStart, dofEnd, loadVector, stageIndex)
+                    StiffnessAssembler.AssembleGlobalSystem(dofPerNode, PlaneState, elementCount, dofCount, profile, columnHeights, loadVector, connectivity, dofStart, dofEnd, SteadyState, stageIndex, nodeValues)
+                    StiffnessAssembler.ApplyStageForces(NumberOfSprings, columnHeights, profile, dofStart, dofEnd, stageIndex)
+                    ExcavationStageSolver.AccumulateStageLoads(NumberOfLoads, dofStart, dofEnd, loadVector, stageIndex)
                     ' And evaluates both sides, so StagedConstructionSeismic needs an entry for
-                    ' every stage even when Count is not 2.
-                    If ResultBuffers.Count = 2 And ModelData.StagedConstructionSeismic(stageIndex).Action = StringTable.Lookup(24526) Then
-                        ExcavationStageSolver.AssembleTractionForces(ResultBuffers.Index, stageIndex, ResultBuffers.Sequence, dofStart, dofEnd, loadVector)
+                    ' every stage even when SeismicForceEvaluation is not 2.
+                    If ResultBuffers.SeismicForceEvaluation = 2 And ModelData.StagedConstructionSeismic(stageIndex).Action = StringTable.Lookup(24526) Then
+                        ExcavationStageSolver.AssembleTractionForces(ResultBuffers.NumberOfModes, stageIndex, ResultBuffers.SeismicModalShape, dofStart, dofEnd, loadVector)
                     End If
-                    ExcavationStageSolver.AccumulateElementStresses(Flux, dofStart, dofEnd, loadVector, stageIndex)
-                    StiffnessAssembler.ApplyPointLoads(Density, columnHeights, profile, dofStart, dofEnd, loadVector, stageIndex)
-                    ExcavationStageSolver.ApplyExcavationLoads(stageIndex, dofPerNode, Rank, dofStart, dofEnd, layerStress, loadVector)
+                    ExcavationStageSolver.AccumulateElementStresses(NumberOfDistributedLoads, dofStart, dofEnd, loadVector, stageIndex)
+                    StiffnessAssembler.ApplyPointLoads(NumberOfPrescribedDisplacements, columnHeights, profile, dofStart, dofEnd, loadVector, stageIndex)
+                    ExcavationStageSolver.ApplyExcavationLoads(stageIndex, dofPerNode, PlaneState, dofStart, dofEnd, layerStress, loadVector)
                     ' All load and point-load terms must already be in profile and loadVector.
                     ' ApplyPointLoads alters both, so it has to precede factoring.
                     MatrixSolvers.FactorCholeskyBand(profile, columnHeights, dofCount)
@@ -380,16 +380,16 @@ Module SimulationState
 
             ' After the solve, loadVector is handed on as the stage result for stress recovery and
             ' every call below.
-            StressRecovery.ComputeStresses(Rank, loadVector, dofStart, dofEnd, elementCount, connectivity, layerStress, layerStrain, stageIndex, nodeValues)
-            ElementAssembler.AssembleElements(Rank, Dimension, stageIndex, 0)
+            StressRecovery.ComputeStresses(PlaneState, loadVector, dofStart, dofEnd, elementCount, connectivity, layerStress, layerStrain, stageIndex, nodeValues)
+            ElementAssembler.AssembleElements(PlaneState, NumberOfElements, stageIndex, 0)
             ' On the first stage, a paused run records zero flows instead of accumulating them.
-            If IsPaused And stageIndex = 1 Then
-                FiniteElementKernels.ClearVector(flowVector, 2 * CellCount)
+            If ResetDisplacementsToZero And stageIndex = 1 Then
+                FiniteElementKernels.ClearVector(flowVector, 2 * NumberOfNodes)
             Else
-                ElementMath.AccumulateFlows(flowVector, loadVector, CellCount, dofStart, dofEnd, stageIndex, flowPairs, flowQuads)
+                ElementMath.AccumulateFlows(flowVector, loadVector, NumberOfNodes, dofStart, dofEnd, stageIndex, flowPairs, flowQuads)
             End If
-            ElementMath.CopyMappedValues(mappedVector, mappedValues, loadVector, CellCount, dofStart, dofEnd, stageIndex)
-            ElementMath.FillIndexTable(CellCount, dofStart, dofEnd, flowVector, stageIndex)
+            ElementMath.CopyMappedValues(mappedVector, mappedValues, loadVector, NumberOfNodes, dofStart, dofEnd, stageIndex)
+            ElementMath.FillIndexTable(NumberOfNodes, dofStart, dofEnd, flowVector, stageIndex)
             BoltSegmentSolver.BuildElementMatrices(stageIndex, mappedVector, segmentMatrix, Stage, Nothing)
             BoltSegmentSolver.AssembleElementMatrices(stageIndex, mappedVector, boltMatrix, Stage, Nothing)
             BoltSegmentSolver.StoreStageLoadResults(UBound(ModelData.LinerElementTypes, 1), flowVector, stageIndex, flowPairs, flowQuads, loadVector, stageLoads)

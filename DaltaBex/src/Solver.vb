@@ -64,33 +64,33 @@ Public Class Solver
         ModelData.GravitationalLoads = G_GravitationalLoads
         ModelData.SinkLoads = G_SinkLoads
         ModelData.GroundwaterTypes = G_GWT
-        SimulationState.Grid = Prop
-        SimulationState.CellCount = SimulationState.CellCount
-        SimulationState.Dimension = SimulationState.Dimension
-        SimulationState.NodeCount = NoRegions
-        SimulationState.MinGrade = SimulationState.MinGrade
-        SimulationState.Pressure = SimulationState.Pressure
-        SimulationState.Temperature = SimulationState.Temperature
-        SimulationState.Density = SimulationState.Density
-        SimulationState.ColumnCount = LSB
-        SimulationState.[Variant] = ElementType
-        SimulationState.YScale = GeoStaticStress
-        SimulationState.ZScale = SolutionType
-        SimulationState.Rank = Stare
-        SimulationState.IsClosed = GravityLoads
-        SimulationState.IsLocked = SteadyState
-        SimulationState.Diagnostics = Penalty_Seepage
-        SimulationState.Phase = Air_Type
-        SimulationState.IsActive = PorePressureEffect
-        SimulationState.IsPaused = ResetDisplacementsToZero
-        ResultBuffers.Elapsed = PseudoHorizontalAccelerationFactor
-        ResultBuffers.Total = PseudoVerticalAccelerationFactor
-        ResultBuffers.Count = SeismicForceEvaluation
-        ResultBuffers.Index = NMODES
-        ResultBuffers.Sequence = SeismicModalShape
-        ResultBuffers.Mode = AverageInterfaces
-        ResultBuffers.Level = WaterStrategy
-        ResultBuffers.Limit = WaterInfluence
+        SimulationState.MaterialProperties = Prop
+        SimulationState.NumberOfNodes = SimulationState.NumberOfNodes
+        SimulationState.NumberOfElements = SimulationState.NumberOfElements
+        SimulationState.NumberOfRegions = NoRegions
+        SimulationState.NumberOfFixedNodes = SimulationState.NumberOfFixedNodes
+        SimulationState.NumberOfSprings = SimulationState.NumberOfSprings
+        SimulationState.NumberOfLoads = SimulationState.NumberOfLoads
+        SimulationState.NumberOfPrescribedDisplacements = SimulationState.NumberOfPrescribedDisplacements
+        SimulationState.HalfBandWidth = LSB
+        SimulationState.ElementType = ElementType
+        SimulationState.GeoStaticStress = GeoStaticStress
+        SimulationState.SolutionType = SolutionType
+        SimulationState.PlaneState = Stare
+        SimulationState.GravityLoads = GravityLoads
+        SimulationState.SteadyState = SteadyState
+        SimulationState.PenaltySeepage = Penalty_Seepage
+        SimulationState.AirType = Air_Type
+        SimulationState.PorePressureEffect = PorePressureEffect
+        SimulationState.ResetDisplacementsToZero = ResetDisplacementsToZero
+        ResultBuffers.PseudoHorizontalAccelerationFactor = PseudoHorizontalAccelerationFactor
+        ResultBuffers.PseudoVerticalAccelerationFactor = PseudoVerticalAccelerationFactor
+        ResultBuffers.SeismicForceEvaluation = SeismicForceEvaluation
+        ResultBuffers.NumberOfModes = NMODES
+        ResultBuffers.SeismicModalShape = SeismicModalShape
+        ResultBuffers.AverageInterfaces = AverageInterfaces
+        ResultBuffers.WaterStrategy = WaterStrategy
+        ResultBuffers.WaterInfluence = WaterInfluence
 
         ' When Stare is 3, each stage gets one extra column in these four counts. Example:
         ' UBound(G_StageConstruction) = 3 gives CountAs = 24 instead of 21.
@@ -109,55 +109,55 @@ Public Class Solver
         ' CountAw is the last column index of Displacements1 below, giving two columns per stage plus
         ' column 0.
         ModelData.CountAw = 2 * UBound(G_StageConstruction)
-        SimulationState.NodeCount = NoRegions
-        ResultBuffers.Offset = PHI_C_REDUCTION
-        SimulationState.Mass = LoadIncrement
-        SimulationState.Drag = MaxIter
-        SimulationState.Velocity = Tol
-        SimulationState.Code = NoIncrements
-        SimulationState.Bias = InitFos
-        SimulationState.IsDirty = AdjustLoadFactor
+        SimulationState.NumberOfRegions = NoRegions
+        ResultBuffers.PhiCReduction = PHI_C_REDUCTION
+        SimulationState.LoadIncrement = LoadIncrement
+        SimulationState.MaxIterations = MaxIter
+        SimulationState.Tolerance = Tol
+        SimulationState.NumberOfIncrements = NoIncrements
+        SimulationState.InitialSafetyFactor = InitFos
+        SimulationState.AdjustLoadFactor = AdjustLoadFactor
         SimulationState.Slot = ItersD
-        ResultBuffers.Width = UpdateStiffness
-        ResultBuffers.Depth = MohrCoulomb_ReturnAlgorithm
-        ResultBuffers.Height = VonMisses_ReturnAlgorithm
-        SimulationState.Theta = YieldSurfaceReturnErrorTolerance
-        SimulationState.Span = MaxPlasticIterations
+        ResultBuffers.UpdateStiffness = UpdateStiffness
+        ResultBuffers.MohrCoulombReturnAlgorithm = MohrCoulomb_ReturnAlgorithm
+        ResultBuffers.VonMisesReturnAlgorithm = VonMisses_ReturnAlgorithm
+        SimulationState.YieldSurfaceReturnErrorTolerance = YieldSurfaceReturnErrorTolerance
+        SimulationState.MaxPlasticIterations = MaxPlasticIterations
         ' CShort raises OverflowException for values above 32767, and the same applies to the
         ' other CShort conversions in this constructor.
-        ResultBuffers.Iteration = CShort(StageStart)
-        ResultBuffers.IsReady = GWTAnalysis
-        SimulationState.Shift = UnitWeightPoreWater
-        SimulationState.[Step] = CShort(noIteration_FreeSurface)
-        ' CellCount and Dimension must be set here, before the tables below are sized from them.
+        ResultBuffers.StageStart = CShort(StageStart)
+        ResultBuffers.GWTAnalysis = GWTAnalysis
+        SimulationState.UnitWeightPoreWater = UnitWeightPoreWater
+        SimulationState.FreeSurfaceIterations = CShort(noIteration_FreeSurface)
+        ' NumberOfNodes and NumberOfElements must be set here, before the tables below are sized from them.
         ' The earlier self-assignments leave the previous run's values in place until this point.
-        SimulationState.CellCount = UBound(G_Nodes)
-        SimulationState.Dimension = UBound(G_Elements)
-        SimulationState.MinGrade = CShort(UBound(G_FixedNodes))
-        SimulationState.Pressure = CShort(UBound(G_Springs))
-        SimulationState.Temperature = CShort(UBound(G_Loads))
-        SimulationState.Density = CShort(UBound(G_PrescribedDisplacements))
-        SimulationState.Flux = CShort(UBound(G_DistributedLoads))
+        SimulationState.NumberOfNodes = UBound(G_Nodes)
+        SimulationState.NumberOfElements = UBound(G_Elements)
+        SimulationState.NumberOfFixedNodes = CShort(UBound(G_FixedNodes))
+        SimulationState.NumberOfSprings = CShort(UBound(G_Springs))
+        SimulationState.NumberOfLoads = CShort(UBound(G_Loads))
+        SimulationState.NumberOfPrescribedDisplacements = CShort(UBound(G_PrescribedDisplacements))
+        SimulationState.NumberOfDistributedLoads = CShort(UBound(G_DistributedLoads))
         SimulationState.Lift = ItersD
 
         ' A table passed in from the caller is reused as it is. Otherwise an empty table is made
-        ' with CellCount + 3 rows and one column per stage plus 2.
+        ' with NumberOfNodes + 3 rows and one column per stage plus 2.
         If backup_Frm_GroundWaterTable_VSFlexGrid2 Is Nothing Then
-            ModelData.GroundWaterTable2 = New Object(SimulationState.CellCount + 2, UBound(G_StageConstruction) + 1) {}
+            ModelData.GroundWaterTable2 = New Object(SimulationState.NumberOfNodes + 2, UBound(G_StageConstruction) + 1) {}
         Else
             ModelData.GroundWaterTable2 = backup_Frm_GroundWaterTable_VSFlexGrid2
         End If
 
         ModelData.TableY = New Object(17, 14) {}
 
-        ModelData.Displacements1 = New Double(SimulationState.CellCount + 1, ModelData.CountAw) {}
+        ModelData.Displacements1 = New Double(SimulationState.NumberOfNodes + 1, ModelData.CountAw) {}
         ' With 0-based arrays, an upper bound of UBound + 2 - 1 gives UBound + 2 rows. Example:
         ' UBound(G_Geosynthetics) = 5 gives 7 rows and 4 * stages + 1 columns.
         ModelData.Displacements5 = New Object(UBound(G_Geosynthetics) + 2 - 1, 4 * UBound(G_StageConstruction) + 1 - 1) {}
         ModelData.GaussStresses5 = New Object(UBound(G_Geosynthetics) + 2 - 1, 2 * UBound(G_StageConstruction) + 1 - 1) {}
         ModelData.Displacements6 = New Object(UBound(G_BoltElements) + 2 - 1, 4 * UBound(G_StageConstruction) + 1 - 1) {}
         ModelData.GaussStresses6 = New Object(UBound(G_BoltElements) + 2 - 1, 2 * UBound(G_StageConstruction) + 1 - 1) {}
-        ModelData.Displacements2 = New Object(SimulationState.CellCount + 10 - 1, 7 * UBound(G_StageConstruction) + 1 - 1) {}
+        ModelData.Displacements2 = New Object(SimulationState.NumberOfNodes + 10 - 1, 7 * UBound(G_StageConstruction) + 1 - 1) {}
         ModelData.Displacements3 = New Object(UBound(G_LinerElements) + 2 - 1, 6 * UBound(G_StageConstruction) + 1 - 1) {}
         ModelData.GaussStresses4 = New Object(UBound(G_LinerElements) + 2 - 1, 6 * UBound(G_StageConstruction) + 1 - 1) {}
         ' With UBound(G_StageConstruction) = 0 the upper bound is -1, which gives a 2 by 0 table.
@@ -168,7 +168,7 @@ Public Class Solver
         Dim aaColumns As Integer = 7 * UBound(G_StageConstruction)
         Dim agColumns As Integer = 7 * UBound(G_StageConstruction)
 
-        ' Row counts scale with Dimension by a per-type factor. Any ElementType outside 0 to 4
+        ' Row counts scale with NumberOfElements by a per-type factor. Any ElementType outside 0 to 4
         ' leaves these four tables as they were before this constructor ran.
         Select Case ElementType
             Case 0
@@ -177,62 +177,62 @@ Public Class Solver
                 ModelData.GaussStresses2 = New Object(1, aaColumns) {}
                 ModelData.Strains2 = New Object(1, agColumns) {}
             Case 1
-                ModelData.GaussStresses1 = New Object(SimulationState.Dimension + 2 - 1, zColumns) {}
-                ModelData.Strains1 = New Object(SimulationState.Dimension + 2 - 1, afColumns) {}
-                ' The arithmetic gives whole numbers, so CInt rounds nothing. Example: Dimension =
+                ModelData.GaussStresses1 = New Object(SimulationState.NumberOfElements + 2 - 1, zColumns) {}
+                ModelData.Strains1 = New Object(SimulationState.NumberOfElements + 2 - 1, afColumns) {}
+                ' The arithmetic gives whole numbers, so CInt rounds nothing. Example: NumberOfElements =
                 ' 10 gives upper bound 3 * 10 + 1 = 31, which is 32 rows.
-                ModelData.GaussStresses2 = New Object(CInt(3.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
-                ModelData.Strains2 = New Object(CInt(3.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
+                ModelData.GaussStresses2 = New Object(CInt(3.0 * SimulationState.NumberOfElements + 2.0 - 1.0), aaColumns) {}
+                ModelData.Strains2 = New Object(CInt(3.0 * SimulationState.NumberOfElements + 2.0 - 1.0), agColumns) {}
             Case 2
-                ModelData.GaussStresses1 = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), zColumns) {}
-                ModelData.Strains1 = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), afColumns) {}
-                ModelData.GaussStresses2 = New Object(CInt(6.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
-                ModelData.Strains2 = New Object(CInt(6.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
+                ModelData.GaussStresses1 = New Object(CInt(4.0 * SimulationState.NumberOfElements + 2.0 - 1.0), zColumns) {}
+                ModelData.Strains1 = New Object(CInt(4.0 * SimulationState.NumberOfElements + 2.0 - 1.0), afColumns) {}
+                ModelData.GaussStresses2 = New Object(CInt(6.0 * SimulationState.NumberOfElements + 2.0 - 1.0), aaColumns) {}
+                ModelData.Strains2 = New Object(CInt(6.0 * SimulationState.NumberOfElements + 2.0 - 1.0), agColumns) {}
             Case 3
-                ModelData.GaussStresses1 = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), zColumns) {}
-                ModelData.Strains1 = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), afColumns) {}
-                ModelData.GaussStresses2 = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
-                ModelData.Strains2 = New Object(CInt(4.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
+                ModelData.GaussStresses1 = New Object(CInt(5.0 * SimulationState.NumberOfElements + 2.0 - 1.0), zColumns) {}
+                ModelData.Strains1 = New Object(CInt(5.0 * SimulationState.NumberOfElements + 2.0 - 1.0), afColumns) {}
+                ModelData.GaussStresses2 = New Object(CInt(4.0 * SimulationState.NumberOfElements + 2.0 - 1.0), aaColumns) {}
+                ModelData.Strains2 = New Object(CInt(4.0 * SimulationState.NumberOfElements + 2.0 - 1.0), agColumns) {}
             Case 4
-                ModelData.GaussStresses1 = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), zColumns) {}
-                ModelData.Strains1 = New Object(CInt(5.0 * SimulationState.Dimension + 2.0 - 1.0), afColumns) {}
-                ModelData.GaussStresses2 = New Object(CInt(8.0 * SimulationState.Dimension + 2.0 - 1.0), aaColumns) {}
-                ModelData.Strains2 = New Object(CInt(8.0 * SimulationState.Dimension + 2.0 - 1.0), agColumns) {}
+                ModelData.GaussStresses1 = New Object(CInt(5.0 * SimulationState.NumberOfElements + 2.0 - 1.0), zColumns) {}
+                ModelData.Strains1 = New Object(CInt(5.0 * SimulationState.NumberOfElements + 2.0 - 1.0), afColumns) {}
+                ModelData.GaussStresses2 = New Object(CInt(8.0 * SimulationState.NumberOfElements + 2.0 - 1.0), aaColumns) {}
+                ModelData.Strains2 = New Object(CInt(8.0 * SimulationState.NumberOfElements + 2.0 - 1.0), agColumns) {}
         End Select
 
-        SimulationState.IsMuted = InsertReactions
-        SimulationState.Offset = PenaltyMass
-        SimulationState.Cursor = SeismicInput
-        SimulationState.Anchor = MaterialBedRock
-        SimulationState.Pivot = CShort(Number_OF_EARTHQUAKES)
-        SimulationState.IsRunning = RigidBodyDisplacements
-        SimulationState.IsSealed = RelativeDisplacements
-        ResultBuffers.Steps = MODEL_MASS_TYPE
-        SimulationState.IsHidden = UpdateFrequency
-        SimulationState.Tier = CShort(MAXITERATIONS_ELA)
-        SimulationState.Weight = TOLERANCE_ELA
-        SimulationState.Scale = ReducingFactor_ELA
-        SimulationState.Tag = DampingMethod
-        SimulationState.Margin = nDamping
-        ResultBuffers.Threshold = ETOL
-        ResultBuffers.Weight = MAX_ITER
-        SimulationState.Gain = Beta_W
-        SimulationState.Loss = Gamma_W
-        StructuralSolver.ResidualNorm = THETA
-        StructuralSolver.PreviousNorm = fk
-        StructuralSolver.LoadFactor = fm
-        StructuralSolver.NodalDisplacements = DTIM
-        StructuralSolver.ElementsPerStage = nStep
-        SimulationState.Quota = SeismicTypeAnalysis
-        StructuralSolver.YieldLimits = PGATime
-        StructuralSolver.StrainHistory = GroundAccelerations
-        StructuralSolver.CurveStrains = G_su_Gmax
-        StructuralSolver.CurveStresses = Dynamic_DampingRatio
-        StructuralSolver.CurveLimits = Dynamic_EffectiveShearStrain
+        SimulationState.InsertReactions = InsertReactions
+        SimulationState.PenaltyMass = PenaltyMass
+        SimulationState.SeismicInput = SeismicInput
+        SimulationState.MaterialBedRock = MaterialBedRock
+        SimulationState.NumberOfEarthquakes = CShort(Number_OF_EARTHQUAKES)
+        SimulationState.RigidBodyDisplacements = RigidBodyDisplacements
+        SimulationState.RelativeDisplacements = RelativeDisplacements
+        ResultBuffers.ModelMassType = MODEL_MASS_TYPE
+        SimulationState.UpdateFrequency = UpdateFrequency
+        SimulationState.MaxIterationsEla = CShort(MAXITERATIONS_ELA)
+        SimulationState.ToleranceEla = TOLERANCE_ELA
+        SimulationState.ReducingFactorEla = ReducingFactor_ELA
+        SimulationState.DampingMethod = DampingMethod
+        SimulationState.FrequencyRatio = nDamping
+        ResultBuffers.ElaTolerance = ETOL
+        ResultBuffers.MaxIterationsTimeStep = MAX_ITER
+        SimulationState.BetaW = Beta_W
+        SimulationState.GammaW = Gamma_W
+        StructuralSolver.IntegrationTheta = THETA
+        StructuralSolver.StiffnessDampingFactor = fk
+        StructuralSolver.MassDampingFactor = fm
+        StructuralSolver.TimeSteps = DTIM
+        StructuralSolver.StepCounts = nStep
+        SimulationState.SeismicTypeAnalysis = SeismicTypeAnalysis
+        StructuralSolver.PGATime = PGATime
+        StructuralSolver.GroundAccelerations = GroundAccelerations
+        StructuralSolver.ShearModulusCurves = G_su_Gmax
+        StructuralSolver.DampingCurves = Dynamic_DampingRatio
+        StructuralSolver.ShearStrainCurves = Dynamic_EffectiveShearStrain
         ModelData.PrescribedAccelerations = G_PrescribedAccelerations
         ModelData.AbsorbentBoundaries = G_AbsorbentBoundaries
-        ModelData.LoadsSecondary = G_DynamicLoads
-        SimulationState.Queue = MonitorisedNodes
+        ModelData.DynamicLoads = G_DynamicLoads
+        SimulationState.MonitorisedNodes = MonitorisedNodes
 
         ' DTIM must not be Nothing. Index 1 is used only when it exists, and index 0 is never read
         ' here.
@@ -248,7 +248,7 @@ Public Class Solver
             ModelData.CountAv = 6 * (UBound(G_StageConstruction) + Number_OF_EARTHQUAKES - 1)
             ' This replaces the Displacements1 built earlier with one of 2 * Number_OF_EARTHQUAKES + 1
             ' columns, so its width no longer follows CountAw.
-            ModelData.Displacements1 = New Double(SimulationState.CellCount + 1, 2 * Number_OF_EARTHQUAKES) {}
+            ModelData.Displacements1 = New Double(SimulationState.NumberOfNodes + 1, 2 * Number_OF_EARTHQUAKES) {}
         End If
 
         SpectrumSettings.SpectrumType = SpectrumType
@@ -265,9 +265,9 @@ Public Class Solver
             ' This reduces to 2 * NMODES * UBound(G_StageConstruction) - 2. Example: NMODES = 5
             ' and 3 stages give 10 - 2 + 10 * 2 = 28, so the last column index is 30.
             Dim modalColumnsAQ As Integer = 2 * NMODES - 2 + 2 * NMODES * (UBound(G_StageConstruction) - 1)
-            ModelData.ModalShapes = New Object(SimulationState.CellCount + 3, 2 + modalColumnsAQ) {}
+            ModelData.ModalShapes = New Object(SimulationState.NumberOfNodes + 3, 2 + modalColumnsAQ) {}
             Dim modalColumnsAH As Integer = 2 * NMODES - 2 + 2 * NMODES * (UBound(G_StageConstruction) - 1)
-            ModelData.SeismicForces = New Double(SimulationState.CellCount + 2, 2 + modalColumnsAH) {}
+            ModelData.SeismicForces = New Double(SimulationState.NumberOfNodes + 2, 2 + modalColumnsAH) {}
 
             Dim linerElementsCount As Short = CShort(UBound(G_LinerElements))
             Dim linerRows As Integer = 0
@@ -306,66 +306,64 @@ Public Class Solver
 
             Case TipiAnalisi.LinearAnalysis
                 'Analisi Lineare
-                SimulationState.XScale = 1
+                SimulationState.AnalysisStrategy = 1
                 Scelta_Strategia()
 
             Case TipiAnalisi.NonlinearAnalysis_BearingCapacity
                 'Analisi non lineare per il calcolo della capacita' portante
-                SimulationState.XScale = 2
+                SimulationState.AnalysisStrategy = 2
                 Scelta_Strategia()
 
             Case TipiAnalisi.NonlinearAnalysis_SlopeStability
                 'Analisi non lineare per la stabilita' di un versante
-                SimulationState.XScale = 3
+                SimulationState.AnalysisStrategy = 3
                 Scelta_Strategia()
 
             Case Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction
                 'Phased Analysis
-                SimulationState.XScale = 6
+                SimulationState.AnalysisStrategy = 6
 
                 Scelta_Strategia()
 
             ' Modal and the seismic and dynamic cases bypass Scelta_Strategia, so the Yielded
             ' reset and the TableY header writes are not done for them.
             Case Solver.TipiAnalisi.ModalAnalysis
-                SimulationState.XScale = 7
-                ' Steps carries MODEL_MASS_TYPE, Threshold carries ETOL, and Index carries NMODES,
-                ' as set in the constructor.
-                FiniteElementModule.ModelState(ResultBuffers.Steps, ResultBuffers.Threshold, ResultBuffers.Index)
+                SimulationState.AnalysisStrategy = 7
+                FiniteElementModule.ModelState(ResultBuffers.ModelMassType, ResultBuffers.ElaTolerance, ResultBuffers.NumberOfModes)
 
 
-            ' VariableDamping and DynamicAnalysis call the same routine and differ only in XScale
+            ' VariableDamping and DynamicAnalysis call the same routine and differ only in AnalysisStrategy
             ' (8 or 10).
             Case Solver.TipiAnalisi.SeismicAnalysis_VariableDamping
-                SimulationState.XScale = 8 ' VariableDamping_Algorithm 
-                StructuralSolver.RunTimeDomainAnalysis(ResultBuffers.Steps)
+                SimulationState.AnalysisStrategy = 8 ' VariableDamping_Algorithm 
+                StructuralSolver.RunTimeDomainAnalysis(ResultBuffers.ModelMassType)
 
             Case Solver.TipiAnalisi.SeismicAnalysis_ConstantDamping
-                SimulationState.XScale = 9 ' ConstantDamping_Algorithm 
-                StructuralSolver.RunConstantDampingAnalysis(ResultBuffers.Steps)
+                SimulationState.AnalysisStrategy = 9 ' ConstantDamping_Algorithm 
+                StructuralSolver.RunConstantDampingAnalysis(ResultBuffers.ModelMassType)
 
             Case Solver.TipiAnalisi.DynamicAnalysis
-                SimulationState.XScale = 10 ' TrasientAnalysis Algorithm
-                StructuralSolver.RunTimeDomainAnalysis(ResultBuffers.Steps)
+                SimulationState.AnalysisStrategy = 10 ' TrasientAnalysis Algorithm
+                StructuralSolver.RunTimeDomainAnalysis(ResultBuffers.ModelMassType)
 
             ' This enum value is 11 but maps to strategy 7 through Scelta_Strategia, which calls
-            ' RunIterations. It does not share ModalAnalysis's path, even though both set XScale
+            ' RunIterations. It does not share ModalAnalysis's path, even though both set AnalysisStrategy
             ' to 7.
             Case Solver.TipiAnalisi.SteadyStateAnalisys_7
 
-                SimulationState.XScale = 7
+                SimulationState.AnalysisStrategy = 7
                 Scelta_Strategia()
 
             Case Solver.TipiAnalisi.SteadyStateAnalisys_4
                 'Analisi in stato stazionario di filtrazione
 
-                SimulationState.XScale = 4
+                SimulationState.AnalysisStrategy = 4
                 Scelta_Strategia()
 
             Case Solver.TipiAnalisi.SteadyStateAnalisys_OnlyGWT
                 'Analisi in stato stazionario di filtrazione ( Solo GWT)
 
-                SimulationState.XScale = 0
+                SimulationState.AnalysisStrategy = 0
                 Scelta_Strategia()
 
         End Select
@@ -461,8 +459,8 @@ Public Class Solver
 
         Dim STRATEGY As Short, i As Short
 
-        ' YScale holds GeoStaticStress.
-        If SimulationState.YScale = 2 Then Call FiniteElementKernels.ComputeMaxRegionHeight(SimulationState.Ratio, ResultBuffers.Iteration)
+        ' GeoStaticStress holds GeoStaticStress.
+        If SimulationState.GeoStaticStress = 2 Then Call FiniteElementKernels.ComputeMaxRegionHeight(SimulationState.Ratio, ResultBuffers.StageStart)
 
 
         ' Element arrays are used from index 1, with UBound as the element count. Yielded is
@@ -478,44 +476,44 @@ Public Class Solver
 
         ' TableY must already exist. The constructor sizes it 18 by 15, and these writes fill the
         ' first column of rows 1 to 3.
-        ModelData.TableY(1, 1) = SimulationState.CellCount
-        ModelData.TableY(2, 1) = SimulationState.Dimension
-        ModelData.TableY(3, 1) = SimulationState.ColumnCount
+        ModelData.TableY(1, 1) = SimulationState.NumberOfNodes
+        ModelData.TableY(2, 1) = SimulationState.NumberOfElements
+        ModelData.TableY(3, 1) = SimulationState.HalfBandWidth
 
         'Scelta della strategia di soluzione
-        STRATEGY = SimulationState.XScale
-        ' XScale codes are not the TipiAnalisi values. For example, SteadyStateAnalisys_4 (12)
+        STRATEGY = SimulationState.AnalysisStrategy
+        ' AnalysisStrategy codes are not the TipiAnalisi values. For example, SteadyStateAnalisys_4 (12)
         ' runs case 4, and SteadyStateAnalisys_OnlyGWT (13) runs case 0.
         Select Case STRATEGY
             Case 0
                 'Calcolo GWT (Steady_State_Only_GWT)
                 AnalysisRunner.ComputeInterfaceNodes()
             Case 1
-                SimulationState.RunStep(SimulationState.ZScale)
+                SimulationState.RunStep(SimulationState.SolutionType)
             Case 2
-                ' Level holds WaterStrategy. Only 1 and 2 start a solver, and any other value
+                ' Only WaterStrategy 1 and 2 start a solver, and any other value
                 ' leaves this case doing nothing.
-                If ResultBuffers.Level = 2 Then
-                    ElementMath.Initializer(SimulationState.Code, SimulationState.Velocity, SimulationState.Drag)
-                ElseIf ResultBuffers.Level = 1 Then
-                    AnalysisRunner.AnalysisSettings(SimulationState.Code, SimulationState.Velocity, SimulationState.Drag)
+                If ResultBuffers.WaterStrategy = 2 Then
+                    ElementMath.Initializer(SimulationState.NumberOfIncrements, SimulationState.Tolerance, SimulationState.MaxIterations)
+                ElseIf ResultBuffers.WaterStrategy = 1 Then
+                    AnalysisRunner.AnalysisSettings(SimulationState.NumberOfIncrements, SimulationState.Tolerance, SimulationState.MaxIterations)
                 End If
             Case 3
-                If ResultBuffers.Level = 2 Then
-                    ElementMath.RunSolver(SimulationState.Code, SimulationState.Velocity, SimulationState.Drag, SimulationState.Bias)
-                ElseIf ResultBuffers.Level = 1 Then
-                    NonlinearSolver.AnalysisConfig(SimulationState.Code, SimulationState.Velocity, SimulationState.Drag)
+                If ResultBuffers.WaterStrategy = 2 Then
+                    ElementMath.RunSolver(SimulationState.NumberOfIncrements, SimulationState.Tolerance, SimulationState.MaxIterations, SimulationState.InitialSafetyFactor)
+                ElseIf ResultBuffers.WaterStrategy = 1 Then
+                    NonlinearSolver.AnalysisConfig(SimulationState.NumberOfIncrements, SimulationState.Tolerance, SimulationState.MaxIterations)
                 End If
             Case 4
                 AnalysisRunner.InitializeModel()
             Case 5
                 AnalysisRunner.InitializeModel()
-                SimulationState.RunStep(SimulationState.ZScale)
+                SimulationState.RunStep(SimulationState.SolutionType)
             Case 6
-                If ResultBuffers.Level = 2 Then
-                    ElementMath.Initializer(SimulationState.Code, SimulationState.Velocity, SimulationState.Drag)
-                ElseIf ResultBuffers.Level = 1 Then
-                    AnalysisRunner.AnalysisSettings(SimulationState.Code, SimulationState.Velocity, SimulationState.Drag)
+                If ResultBuffers.WaterStrategy = 2 Then
+                    ElementMath.Initializer(SimulationState.NumberOfIncrements, SimulationState.Tolerance, SimulationState.MaxIterations)
+                ElseIf ResultBuffers.WaterStrategy = 1 Then
+                    AnalysisRunner.AnalysisSettings(SimulationState.NumberOfIncrements, SimulationState.Tolerance, SimulationState.MaxIterations)
                 End If
             Case 7
                 AnalysisRunner.RunIterations()
@@ -542,10 +540,10 @@ Public Class Solver
 
     Public Function GeneraRisultati() As Solver.RisultatiAnalisi
 
-        ' The arguments map as follows: nrNoduri is CellCount (UBound of nodes), noRegions is
-        ' NodeCount, nrElemente is Dimension (UBound of elements), and analysis is XScale, the
+        ' The arguments map as follows: nrNoduri is NumberOfNodes (UBound of nodes), noRegions is
+        ' NumberOfRegions, nrElemente is NumberOfElements (UBound of elements), and analysis is AnalysisStrategy, the
         ' strategy code rather than the TipiAnalisi value.
-        Return New Solver.RisultatiAnalisi(Me.m_TipoAnalisi, SimulationState.CellCount, SimulationState.NodeCount, SimulationState.Dimension, SimulationState.[Variant], SimulationState.XScale, SimulationState.Rank, ModelData.GaussStresses1, ModelData.GaussStresses2, ModelData.GaussStresses3, ModelData.GaussStresses4, ModelData.GaussStresses5, ModelData.GaussStresses6, ModelData.Strains1, ModelData.Strains2, ModelData.Displacements1, ModelData.Displacements2, ModelData.Displacements3, ModelData.Displacements4, ModelData.Displacements5, ModelData.Displacements6, ModelData.GroundWaterTable2, ResultBuffers.Index, ModelData.NonlinearReport, ModelData.TimeHistoryNodes, SimulationState.Pivot, ModelData.SeismicForces, ModelData.ModalShapes, BoltSegmentSolver.Segments, ModelData.VectorList)
+        Return New Solver.RisultatiAnalisi(Me.m_TipoAnalisi, SimulationState.NumberOfNodes, SimulationState.NumberOfRegions, SimulationState.NumberOfElements, SimulationState.ElementType, SimulationState.AnalysisStrategy, SimulationState.PlaneState, ModelData.GaussStresses1, ModelData.GaussStresses2, ModelData.GaussStresses3, ModelData.GaussStresses4, ModelData.GaussStresses5, ModelData.GaussStresses6, ModelData.Strains1, ModelData.Strains2, ModelData.Displacements1, ModelData.Displacements2, ModelData.Displacements3, ModelData.Displacements4, ModelData.Displacements5, ModelData.Displacements6, ModelData.GroundWaterTable2, ResultBuffers.NumberOfModes, ModelData.NonlinearReport, ModelData.TimeHistoryNodes, SimulationState.NumberOfEarthquakes, ModelData.SeismicForces, ModelData.ModalShapes, BoltSegmentSolver.Segments, ModelData.VectorList)
 
     End Function
 

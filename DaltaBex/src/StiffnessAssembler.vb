@@ -20,7 +20,7 @@ Module StiffnessAssembler
         Dim IndRow As Integer
         Dim IndCol As Integer
 
-        Select Case SimulationState.Variant
+        Select Case SimulationState.ElementType
             Case 1
                 nGDL = 6
                 nNodes = 3
@@ -81,7 +81,7 @@ Module StiffnessAssembler
             Next i
 
             'Calcolo della matrice elementare KP
-            Call FiniteElementKernels.ProcessElementMaterial(SimulationState.Variant, IndMKT, NumCombination, Material, Element_Coord, SimulationState.Grid(1, ModelData.ElementTypes(NumCombination).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(NumCombination).MaterialType), SimulationState.Grid(3, ModelData.ElementTypes(NumCombination).MaterialType), KPS)
+            Call FiniteElementKernels.ProcessElementMaterial(SimulationState.ElementType, IndMKT, NumCombination, Material, Element_Coord, SimulationState.MaterialProperties(1, ModelData.ElementTypes(NumCombination).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(NumCombination).MaterialType), SimulationState.MaterialProperties(3, ModelData.ElementTypes(NumCombination).MaterialType), KPS)
 
             For i = 1 To nGDL
                 For j = 1 To nGDL
@@ -104,9 +104,9 @@ Module StiffnessAssembler
                     IndRow = C(NumCombination, i)
                     If IndRow <> 0 Then
                         ' The kernel's nodal vector is scaled by entries 4 and 3 of this element's
-                        ' material column in Grid and then subtracted. Only free equations receive
+                        ' material column in MaterialProperties and then subtracted. Only free equations receive
                         ' it.
-                        Q(IndRow) = Q(IndRow) - Q_M(i) * SimulationState.Grid(4, ModelData.ElementTypes(NumCombination).MaterialType) * SimulationState.Grid(3, ModelData.ElementTypes(NumCombination).MaterialType)
+                        Q(IndRow) = Q(IndRow) - Q_M(i) * SimulationState.MaterialProperties(4, ModelData.ElementTypes(NumCombination).MaterialType) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(NumCombination).MaterialType)
                     End If
                 Next i
             End If
@@ -194,7 +194,7 @@ Module StiffnessAssembler
         ' only KPS is allocated. KPM, T and Q_M then stay Nothing, which is why the plate, prism
         ' and strut pass and self-weight are skipped in that mode. Arrays are one larger than
         ' needed because indices start at 1.
-        Select Case SimulationState.Variant
+        Select Case SimulationState.ElementType
             Case 1
                 nGDL = 6
                 nNodes = 3
@@ -283,7 +283,7 @@ Module StiffnessAssembler
 
         ' Columns hold two DOFs for every node of both plane elements joined by the plate: 2 × 3 ×
         ' 2 = 12 up to 2 × 8 × 2 = 32.
-        Select Case SimulationState.Variant
+        Select Case SimulationState.ElementType
             Case 1
                 ReDim SimulationState.Matrix(NumPiastre, 12)
             Case 2
@@ -301,7 +301,7 @@ Module StiffnessAssembler
 
                 NumPiastre += 1
 
-                If SimulationState.Variant = 1 Then
+                If SimulationState.ElementType = 1 Then
 
                     ' Plate node numbers are mapped through NodeNums(...).LocalName before the K1
                     ' and K2 lookups.
@@ -322,7 +322,7 @@ Module StiffnessAssembler
                     Call ComputeColumnHeights(MaxA, SimulationState.Matrix, 12, NumPiastre)
                 End If
 
-                If SimulationState.Variant = 2 Then
+                If SimulationState.ElementType = 2 Then
 
                     SimulationState.Matrix(NumPiastre, 1) = K1(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(j).PlaneElement(1)).Nodes(1)).LocalName)
                     SimulationState.Matrix(NumPiastre, 2) = K2(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(j).PlaneElement(1)).Nodes(1)).LocalName)
@@ -353,7 +353,7 @@ Module StiffnessAssembler
                     Call ComputeColumnHeights(MaxA, SimulationState.Matrix, 24, NumPiastre)
                 End If
 
-                If SimulationState.Variant = 3 Then
+                If SimulationState.ElementType = 3 Then
                     SimulationState.Matrix(NumPiastre, 1) = K1(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(j).PlaneElement(1)).Nodes(1)).LocalName)
                     SimulationState.Matrix(NumPiastre, 2) = K2(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(j).PlaneElement(1)).Nodes(1)).LocalName)
                     SimulationState.Matrix(NumPiastre, 3) = K1(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(j).PlaneElement(1)).Nodes(2)).LocalName)
@@ -375,7 +375,7 @@ Module StiffnessAssembler
                     Call ComputeColumnHeights(MaxA, SimulationState.Matrix, 16, NumPiastre)
                 End If
 
-                If SimulationState.Variant = 4 Then
+                If SimulationState.ElementType = 4 Then
 
                     SimulationState.Matrix(NumPiastre, 1) = K1(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(j).PlaneElement(1)).Nodes(1)).LocalName)
                     SimulationState.Matrix(NumPiastre, 2) = K2(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(j).PlaneElement(1)).Nodes(1)).LocalName)
@@ -496,20 +496,20 @@ Module StiffnessAssembler
 
             'Calcolo della matrice elementare KP
             If Not FlagReissnerMindlin Then
-                Call FiniteElementKernels.ProcessElementMaterial(SimulationState.Variant, IndMKT, ModelData.LocalElements(j).GlobalName, Material, Element_Coord, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType), SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType), KPS)
+                Call FiniteElementKernels.ProcessElementMaterial(SimulationState.ElementType, IndMKT, ModelData.LocalElements(j).GlobalName, Material, Element_Coord, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType), SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType), KPS)
                 Call BoltSegmentSolver.AssembleGlobal(ModelData.LocalElements(j).GlobalName, KPM, CurrentStage)
                 ' KPM is added into KPS in place, so KPS holds the combined matrix that is
                 ' scattered next.
                 Call AddMatrixBlock(nGDL, KPS, KPM)
             Else
                 IndMetodo = 1
-                Call ElementMatrixBuilder.BuildElementMatrices(SimulationState.Variant, IndMKT, ModelData.LocalElements(j).GlobalName, Element_Coord, KPS, IndMetodo)
+                Call ElementMatrixBuilder.BuildElementMatrices(SimulationState.ElementType, IndMKT, ModelData.LocalElements(j).GlobalName, Element_Coord, KPS, IndMetodo)
             End If
             Call ScatterElementVector(KT, KPS, C, MaxA, nGDL, j)
 
-            ' Self-weight is not applied in stage 1 when YScale is 2. The region flag is compared
+            ' Self-weight is not applied in stage 1 when GeoStaticStress is 2. The region flag is compared
             ' after UCase, so the match ignores case.
-            If Not (SimulationState.YScale = 2 And CurrentStage = 1) Then
+            If Not (SimulationState.GeoStaticStress = 2 And CurrentStage = 1) Then
                 If UCase(ModelData.GravitationalLoads(CurrentStage).Region(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).RegionType)) = StringTable.a(23722) And Not FlagReissnerMindlin Then
                     Call FiniteElementKernels.IntegrateStiffnessMatrix(IndMKT, Element_Coord, Q_M, CurrentStage)
                     For i = 1 To nGDL
@@ -517,27 +517,27 @@ Module StiffnessAssembler
                         If Local_DOF <> 0 Then
                             ' Same scaling as in AnalysisState: the kernel vector times material
                             ' entries 4 and 3, subtracted from free equations.
-                            Q(Local_DOF) = Q(Local_DOF) - Q_M(i) * SimulationState.Grid(4, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType) * SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType)
+                            Q(Local_DOF) = Q(Local_DOF) - Q_M(i) * SimulationState.MaterialProperties(4, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType)
                         End If
                     Next i
                 End If
             End If
 
             'Calcolo delle azioni distribuite (vettore Q_M)
-            If SimulationState.IsActive Then
-                ' Level 1 folds the nodal values into Q, scaled by material entry 3. Level 2
+            If SimulationState.PorePressureEffect Then
+                ' WaterStrategy 1 folds the nodal values into Q, scaled by material entry 3. WaterStrategy 2
                 ' passes them to AssembleBodyLoads together with Ms, which is handed on as given
                 ' and is Nothing when the caller omits it.
-                Select Case ResultBuffers.Level
+                Select Case ResultBuffers.WaterStrategy
                     Case 1
-                        If ResultBuffers.Limit = 2 Then
+                        If ResultBuffers.WaterInfluence = 2 Then
                             For i = 1 To nNodes
                                 ' Table rows are the node number plus 1. Displacements2 uses column 4 ×
                                 ' CurrentStage - 1, so stage 2 reads column 7, and GroundWaterTable2 uses
                                 ' column CurrentStage.
                                 FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.Displacements2(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, 4 * CurrentStage - 1))
                             Next i
-                        ElseIf ResultBuffers.Limit = 1 Then
+                        ElseIf ResultBuffers.WaterInfluence = 1 Then
                             For i = 1 To nNodes
                                 FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.GroundWaterTable2(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, CurrentStage))
                             Next i
@@ -546,16 +546,16 @@ Module StiffnessAssembler
                         For i = 1 To nGDL
                             Local_DOF = C(j, i)
                             If Local_DOF <> 0 Then
-                                Q(Local_DOF) = Q(Local_DOF) - Q_M(i) * SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType)
+                                Q(Local_DOF) = Q(Local_DOF) - Q_M(i) * SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).MaterialType)
                             End If
                         Next i
 
                     Case 2
-                        If ResultBuffers.Limit = 2 Then
+                        If ResultBuffers.WaterInfluence = 2 Then
                             For i = 1 To nNodes
                                 FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.Displacements2(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, 4 * CurrentStage - 1))
                             Next i
-                        ElseIf ResultBuffers.Limit = 1 Then
+                        ElseIf ResultBuffers.WaterInfluence = 1 Then
                             For i = 1 To nNodes
                                 FiUniforme(i) = NumericConverter.ObjectToDouble(ModelData.GroundWaterTable2(ModelData.ElementTypes(ModelData.LocalElements(j).GlobalName).Nodes(i) + 1, CurrentStage))
                             Next i
@@ -574,7 +574,7 @@ Module StiffnessAssembler
                     NumPiastreAttive += 1
                     ' Every variant builds T with ElementGeometry.ComputeProperties. T is reused from
                     ' plate to plate.
-                    Select Case SimulationState.Variant
+                    Select Case SimulationState.ElementType
                         Case 1
                             Call ElementGeometry.ComputeProperties(T, j)
                             Call ScatterElementVector(KT, T, SimulationState.Matrix, MaxA, 12, NumPiastreAttive)

@@ -80,7 +80,7 @@ Module StressRecovery
         ReDim Sigma(ModelOrder)
 
         '''>Nodes and degrees of freedom per element
-        Select Case SimulationState.Variant
+        Select Case SimulationState.ElementType
             Case 1
                 NodesPerElement = 3
                 DofPerElement = 6
@@ -117,7 +117,7 @@ Module StressRecovery
         Z1O = 0
 
         '''>Integration points
-        Select Case SimulationState.Variant
+        Select Case SimulationState.ElementType
             Case 1
                 NumberOfGaussPoints = 1
                 ReDim SigmaGlobal(NumberOfGaussPoints, ModelOrder)
@@ -157,18 +157,18 @@ Module StressRecovery
             '''>Elasticity matrix of the element material
             Select Case ModelAnalysisDimension
                 ' The constitutive matrix depends only on ModelAnalysisDimension, not on the
-                ' element layout chosen by SimulationState.Variant.
+                ' element layout chosen by SimulationState.ElementType.
                 Case 1
-                    Call FiniteElementKernels.BuildElasticityMatrixTriangle(CMat, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType))
+                    Call FiniteElementKernels.BuildElasticityMatrixTriangle(CMat, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType))
                 Case 2
-                    Call FiniteElementKernels.BuildElasticityMatrixQuad(CMat, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType))
+                    Call FiniteElementKernels.BuildElasticityMatrixQuad(CMat, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType))
                 Case 3
-                    Call FiniteElementKernels.BuildElasticityMatrixAxisymmetric(CMat, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType))
+                    Call FiniteElementKernels.BuildElasticityMatrixAxisymmetric(CMat, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(ElmntNo).GlobalName).MaterialType))
             End Select
 
             '''>Prepare Results for Counter
             'write the element name and the element number
-            Select Case SimulationState.Variant
+            Select Case SimulationState.ElementType
 
                 Case 1
                     ' With one integration point each element uses a single row, (GlobalName - 1)
@@ -244,7 +244,7 @@ Module StressRecovery
             '''>Loop for Stress and Strain at the integration points
             For I = 1 To NumberOfGaussPoints
 
-                Select Case SimulationState.Variant
+                Select Case SimulationState.ElementType
                     Case 1
                         Call FiniteElementKernels.ComputeLinearShapeDerivatives(ShapeFcnDeriv, ShapeFcn, GaussPoints, I)
                     Case 2
@@ -301,7 +301,7 @@ Module StressRecovery
                 For J = 0 To NumberOfGaussPoints - 1
                     ' Only the one-point layout has no centre row, so its stride is
                     ' NumberOfGaussPoints rather than NumberOfGaussPoints + 1.
-                    If SimulationState.Variant <> 1 Then
+                    If SimulationState.ElementType <> 1 Then
                         ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J, I + maxTopArrayDimension) = SigmaGlobal(J + 1, I)
                         ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J, I + maxTopArrayDimension) = EpsilonGlobal(J + 1, I)
                     Else
@@ -312,7 +312,7 @@ Module StressRecovery
             Next
 
             '''>Store the stresses and strains at the element centre
-            Select Case SimulationState.Variant
+            Select Case SimulationState.ElementType
                 Case 2
                     ' Equal weights of 1/3, the third being 1 - ar - dr, make the centre value the
                     ' plain mean of the three integration-point values.
@@ -381,7 +381,7 @@ Module StressRecovery
                 ' is 4. With s1 = s2 = 0 and s3 = 50 it is about 86.6.
                 PrincipalValues(4, J) = Math.Sqrt((SigmaGlobal(J, 1) + SigmaGlobal(J, 2)) ^ 2 - 3 * (SigmaGlobal(J, 1) * SigmaGlobal(J, 2) - SigmaGlobal(J, 3) ^ 2))
 
-                If SimulationState.Variant <> 1 Then
+                If SimulationState.ElementType <> 1 Then
                     For I = 1 To 4
                         ModelData.GaussStresses1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
                     Next
@@ -392,7 +392,7 @@ Module StressRecovery
                 End If
             Next
 
-            Select Case SimulationState.Variant
+            Select Case SimulationState.ElementType
                 Case 2
                     ar = (1 / 3)
                     dr = (1 / 3)
@@ -443,7 +443,7 @@ Module StressRecovery
                 ' 0.001.
                 PrincipalValues(4, J) = 1 / 2 * Math.Sqrt((EpsilonGlobal(J, 1) - EpsilonGlobal(J, 2)) ^ 2 + 4 * EpsilonGlobal(J, 3) ^ 2)
 
-                If SimulationState.Variant <> 1 Then
+                If SimulationState.ElementType <> 1 Then
                     For I = 1 To 4
                         ModelData.Strains1((ModelData.LocalElements(ElmntNo).GlobalName - 1) * (NumberOfGaussPoints + 1) + 2 + J - 1, ModelOrder + I + maxTopArrayDimension) = PrincipalValues(I, J)
                     Next
@@ -454,7 +454,7 @@ Module StressRecovery
                 End If
             Next
 
-            Select Case SimulationState.Variant
+            Select Case SimulationState.ElementType
                 Case 2
                     ar = (1 / 3)
                     dr = (1 / 3)
@@ -486,9 +486,9 @@ Module StressRecovery
 
         Next
 
-        ModelData.TableY(1, 1) = SimulationState.CellCount
-        ModelData.TableY(2, 1) = SimulationState.Dimension
-        ModelData.TableY(3, 1) = SimulationState.ColumnCount
+        ModelData.TableY(1, 1) = SimulationState.NumberOfNodes
+        ModelData.TableY(2, 1) = SimulationState.NumberOfElements
+        ModelData.TableY(3, 1) = SimulationState.HalfBandWidth
 
     End Sub
 

@@ -6,56 +6,56 @@ Option Explicit On
 ''' </summary>
 Module StructuralSolver
 
-    Public ResidualNorm As Double
-    Public PreviousNorm As Double
-    Public LoadFactor As Double
-    Public NodalDisplacements() As Double
-    Public ElementsPerStage() As Integer
+    Public IntegrationTheta As Double
+    Public StiffnessDampingFactor As Double
+    Public MassDampingFactor As Double
+    Public TimeSteps() As Double
+    Public StepCounts() As Integer
     Public TimeStep As Double
     ''' <summary>
-    ''' YieldLimits is indexed by recordIndex. When the record is not open, ComputePlasticStress and
+    ''' PGATime is indexed by recordIndex. When the record is not open, ComputePlasticStress and
     ''' ApplyNodalForces compare currentValue against it to set stopRequested.
     ''' </summary>
-    Public YieldLimits() As Single
+    Public PGATime() As Single
     ''' <summary>
-    ''' StrainHistory is a zero-based List of per-record sample arrays read at stepIndex.
-    ''' ComputePlasticStress picks StrainHistory(recordIndex), and ApplyNodalForces always picks
-    ''' StrainHistory(1).
+    ''' GroundAccelerations is a zero-based List of per-record sample arrays read at stepIndex.
+    ''' ComputePlasticStress picks GroundAccelerations(recordIndex), and ApplyNodalForces always picks
+    ''' GroundAccelerations(1).
     ''' </summary>
-    Public StrainHistory As List(Of Single())
+    Public GroundAccelerations As List(Of Single())
     ''' <summary>
-    ''' CurveStrains(m, 0) holds the number of curve points for material m. Columns 1 to that count
+    ''' ShearModulusCurves(m, 0) holds the number of curve points for material m. Columns 1 to that count
     ''' hold modulus ratios, which ComputeFailureStrains multiplies by GMax.
     ''' </summary>
-    Public CurveStrains(,) As Double
+    Public ShearModulusCurves(,) As Double
     ''' <summary>
-    ''' CurveStresses holds the damping values at the same points, in percent; ComputeFailureStrains
+    ''' DampingCurves holds the damping values at the same points, in percent; ComputeFailureStrains
     ''' divides them by 100.
     ''' </summary>
-    Public CurveStresses(,) As Double
+    Public DampingCurves(,) As Double
     ''' <summary>
-    ''' CurveLimits holds the strain abscissae shared by both curves. It must be ascending for the
+    ''' ShearStrainCurves holds the strain abscissae shared by both curves. It must be ascending for the
     ''' bracketing search to find an interval.
     ''' </summary>
-    Public CurveLimits(,) As Double
+    Public ShearStrainCurves(,) As Double
 
     ''' <summary>
     ''' Resets all module state. Assigning Nothing gives 0 for a Double and Nothing for the arrays
-    ''' and the list, so YieldLimits, StrainHistory, ElementsPerStage and the curve tables must be
+    ''' and the list, so PGATime, GroundAccelerations, StepCounts and the curve tables must be
     ''' filled again before the solver routines use them.
     ''' </summary>
     Public Sub AnalysisSettings()
-        ResidualNorm = Nothing
-        PreviousNorm = Nothing
-        LoadFactor = Nothing
-        NodalDisplacements = Nothing
-        ElementsPerStage = Nothing
+        IntegrationTheta = Nothing
+        StiffnessDampingFactor = Nothing
+        MassDampingFactor = Nothing
+        TimeSteps = Nothing
+        StepCounts = Nothing
         TimeStep = Nothing
-        YieldLimits = Nothing
-        StrainHistory = Nothing
-        CurveStrains = Nothing
-        CurveStresses = Nothing
-        CurveLimits = Nothing
+        PGATime = Nothing
+        GroundAccelerations = Nothing
+        ShearModulusCurves = Nothing
+        DampingCurves = Nothing
+        ShearStrainCurves = Nothing
     End Sub
 
     ''' <summary>
@@ -73,7 +73,7 @@ Module StructuralSolver
 
         ' coordinates and elementLoads are sized for the node count of the variant, with index 0
         ' unused. The 8-node variant gets 16 load entries, two per node.
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 nodeCount = 3
                 coordinates = New Double(3, 2) {}
@@ -92,9 +92,9 @@ Module StructuralSolver
                 elementLoads = New Double(16) {}
         End Select
 
-        ' Elements are taken by global number from 1 to SimulationState.Dimension, not through
+        ' Elements are taken by global number from 1 to SimulationState.NumberOfElements, not through
         ' LocalElements.
-        For elementIndex = 1 To SimulationState.Dimension
+        For elementIndex = 1 To SimulationState.NumberOfElements
             For nodeIndex = 1 To nodeCount
                 coordinates(nodeIndex, 1) = ModelData.NodeTypes(ModelData.ElementTypes(elementIndex).Nodes(nodeIndex)).x
                 coordinates(nodeIndex, 2) = ModelData.NodeTypes(ModelData.ElementTypes(elementIndex).Nodes(nodeIndex)).Y
@@ -140,7 +140,7 @@ Module StructuralSolver
         Dim stressRow(,) As Double
 
         dimensions = 2
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 localDerivatives = New Double(2, 3) {}
                 globalDerivatives = New Double(2, 3) {}
@@ -174,7 +174,7 @@ Module StructuralSolver
         integrated = New Double(dofCount) {}
         strainMatrix = New Double(componentCount, dofCount) {}
         stressRow = New Double(1, componentCount) {}
-        If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+        If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
             FiniteElementKernels.SetQuadratureRule(gaussPoints, gaussWeights, gaussCount)
         Else
             GaussTables.FillGaussRule(gaussPoints, gaussWeights, gaussCount)
@@ -192,7 +192,7 @@ Module StructuralSolver
             For componentIndex = 1 To componentCount
                 stressRow(1, componentIndex) = stresses(componentIndex, elementIndex, gaussPoint)
             Next
-            Select Case SimulationState.[Variant]
+            Select Case SimulationState.ElementType
                 Case 1
                     FiniteElementKernels.ComputeLinearShapeDerivatives(localDerivatives, shapeValues, gaussPoints, gaussPoint)
                 Case 2
@@ -216,7 +216,7 @@ Module StructuralSolver
             ' Triangle variants carry an extra 0.5, the area of the reference triangle, because
             ' their Jacobian determinant is twice the element area. Quadrilateral weights are used
             ' as they are.
-            If SimulationState.[Variant] = 1 Or SimulationState.[Variant] = 2 Then
+            If SimulationState.ElementType = 1 Or SimulationState.ElementType = 2 Then
                 weight = 0.5 * determinant * gaussWeights(gaussPoint) * weightFactor
             Else
                 weight = determinant * gaussWeights(gaussPoint) * weightFactor
@@ -291,7 +291,7 @@ Module StructuralSolver
         ' Reserve is dropped up front and rebuilt further down from the liners active in this
         ' stage.
         SimulationState.Reserve = Nothing
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 dofCount = 6
                 nodeCount = 3
@@ -354,7 +354,7 @@ Module StructuralSolver
                 boltCount += 1
             End If
         Next
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 boltDofs = New Integer(boltCount, 12) {}
             Case 2
@@ -373,7 +373,7 @@ Module StructuralSolver
                 boltCount += 1
                 ' Each row holds all x and y equations of PlaneElement(1) followed by those of
                 ' PlaneElement(2), so a pair of 3-node elements gives 12 entries.
-                If SimulationState.[Variant] = 1 Then
+                If SimulationState.ElementType = 1 Then
                     boltDofs(boltCount, 1) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(1)).LocalName)
                     boltDofs(boltCount, 2) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(1)).LocalName)
                     boltDofs(boltCount, 3) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(2)).LocalName)
@@ -391,7 +391,7 @@ Module StructuralSolver
                         bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 6)
                     End If
                 End If
-                If SimulationState.[Variant] = 2 Then
+                If SimulationState.ElementType = 2 Then
                     boltDofs(boltCount, 1) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(1)).LocalName)
                     boltDofs(boltCount, 2) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(1)).LocalName)
                     boltDofs(boltCount, 3) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(2)).LocalName)
@@ -421,7 +421,7 @@ Module StructuralSolver
                         bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 12)
                     End If
                 End If
-                If SimulationState.[Variant] = 3 Then
+                If SimulationState.ElementType = 3 Then
                     boltDofs(boltCount, 1) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(1)).LocalName)
                     boltDofs(boltCount, 2) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(1)).LocalName)
                     boltDofs(boltCount, 3) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(2)).LocalName)
@@ -443,7 +443,7 @@ Module StructuralSolver
                         bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 8)
                     End If
                 End If
-                If SimulationState.[Variant] = 4 Then
+                If SimulationState.ElementType = 4 Then
                     boltDofs(boltCount, 1) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(1)).LocalName)
                     boltDofs(boltCount, 2) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(1)).LocalName)
                     boltDofs(boltCount, 3) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(1)).Nodes(2)).LocalName)
@@ -558,17 +558,17 @@ Module StructuralSolver
         Next
 
         ' For soil elements, the stiffness from ProcessElementMaterial is combined with the stage
-        ' matrix from BoltSegmentSolver before assembly. Mass uses Grid row 4 divided by 10 as
+        ' matrix from BoltSegmentSolver before assembly. Mass uses MaterialProperties row 4 divided by 10 as
         ' density, the same scaling used in AssembleMaterialStiffness and ComputeTributaryLoads.
         For elementIndex = 1 To elementCount
             For index = 1 To nodeCount
                 coordinates(index, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).Nodes(index)).x
                 coordinates(index, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).Nodes(index)).Y
             Next
-            FiniteElementKernels.ProcessElementMaterial(SimulationState.[Variant], analysisKind, ModelData.LocalElements(elementIndex).GlobalName, SimulationState.Rank, coordinates, moduli(elementIndex), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), elementStiffness)
+            FiniteElementKernels.ProcessElementMaterial(SimulationState.ElementType, analysisKind, ModelData.LocalElements(elementIndex).GlobalName, SimulationState.PlaneState, coordinates, moduli(elementIndex), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), elementStiffness)
             BoltSegmentSolver.AssembleGlobal(ModelData.LocalElements(elementIndex).GlobalName, stageMatrix, stage)
             StiffnessAssembler.AddMatrixBlock(dofCount, elementStiffness, stageMatrix)
-            FiniteElementModule.FormElementStiffness(SimulationState.[Variant], analysisKind, elementIndex, coordinates, SimulationState.Grid(4, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType) / 10, elementMass, storageMode)
+            FiniteElementModule.FormElementStiffness(SimulationState.ElementType, analysisKind, elementIndex, coordinates, SimulationState.MaterialProperties(4, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType) / 10, elementMass, storageMode)
             ' storageMode 1 assembles a full mass band. Mode 2 keeps only the mass diagonals in
             ' lumpedMass and uses the symmetric stiffness assembly.
             Select Case storageMode
@@ -610,7 +610,7 @@ Module StructuralSolver
             If ModelData.BoltElementTypes(elementIndex).ModelType = StringTable.a(22963) And ModelData.BoltElementTypes(elementIndex).Stage <= stage Then
                 boltIndex += 1
                 ' Every variant builds bolt stiffness with ElementGeometry.ComputeProperties.
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
                         ElementGeometry.ComputeProperties(boltStiffness, elementIndex)
                         Select Case storageMode
@@ -703,7 +703,7 @@ Module StructuralSolver
         Dim coordinates(,) As Double = Nothing
         Dim linerStiffness(,) As Double
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 dofCount = 6
                 nodeCount = 3
@@ -787,29 +787,29 @@ Module StructuralSolver
                 coordinates(index, 1) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).Nodes(index)).x
                 coordinates(index, 2) = ModelData.NodeTypes(ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).Nodes(index)).Y
             Next
-            ComputeElementForces(SimulationState.[Variant], gaussCount, ModelData.LocalElements(elementIndex).GlobalName, SimulationState.Rank, coordinates, elementModuli(elementIndex), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.Grid(3, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), elementStiffness)
-            CondenseStiffness(SimulationState.[Variant], gaussCount, elementIndex, coordinates, SimulationState.Grid(4, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType) / 10, elementMass, massMode)
-            ' dampingMode 1 takes alpha and beta directly from Grid rows 9 and 10 of the element's
+            ComputeElementForces(SimulationState.ElementType, gaussCount, ModelData.LocalElements(elementIndex).GlobalName, SimulationState.PlaneState, coordinates, elementModuli(elementIndex), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.MaterialProperties(3, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), elementStiffness)
+            CondenseStiffness(SimulationState.ElementType, gaussCount, elementIndex, coordinates, SimulationState.MaterialProperties(4, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType) / 10, elementMass, massMode)
+            ' dampingMode 1 takes alpha and beta directly from MaterialProperties rows 9 and 10 of the element's
             ' material.
             If dampingMode = 1 Then
-                alpha = SimulationState.Grid(9, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType)
-                beta = SimulationState.Grid(10, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType)
+                alpha = SimulationState.MaterialProperties(9, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType)
+                beta = SimulationState.MaterialProperties(10, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType)
             Else
                 ' Single-frequency Rayleigh form: alpha = moduli(e)·frequency and beta =
                 ' moduli(e)/frequency. The damping ratio at a frequency w is alpha/(2w) +
                 ' beta·w/2, so mass and stiffness each supply half the target at that frequency.
                 ' With 0.05 and 10, alpha is 0.5 and beta is 0.005, which gives 0.025 + 0.025 =
                 ' 0.05.
-                If SimulationState.Tag = StringTable.a(22652) Then
+                If SimulationState.DampingMethod = StringTable.a(22652) Then
                     alpha = moduli(elementIndex) * frequency
                     beta = moduli(elementIndex) / frequency
                 End If
-                ' Two-frequency Rayleigh form. The second frequency is Margin times the first, and
-                ' the ratio equals moduli(e) at both frequencies. With 0.05, 10 and Margin 3 the
+                ' Two-frequency Rayleigh form. The second frequency is FrequencyRatio times the first, and
+                ' the ratio equals moduli(e) at both frequencies. With 0.05, 10 and FrequencyRatio 3 the
                 ' second frequency is 30, alpha = 2·0.05·10·30/40 = 0.75 and beta = 0.1/40 =
                 ' 0.0025. At 30 this gives 0.75/60 + 0.0025·15 = 0.05.
-                If SimulationState.Tag = StringTable.a(22618) Then
-                    secondFrequency = SimulationState.Margin * frequency
+                If SimulationState.DampingMethod = StringTable.a(22618) Then
+                    secondFrequency = SimulationState.FrequencyRatio * frequency
                     alpha = 2 * moduli(elementIndex) * frequency * secondFrequency / (frequency + secondFrequency)
                     beta = 2 * moduli(elementIndex) * 1 / (frequency + secondFrequency)
                 End If
@@ -855,7 +855,7 @@ Module StructuralSolver
     ''' <summary>
     ''' Forms the element stiffness as the sum over points of transposed strain matrix times
     ''' elasticity times strain matrix. Each point is scaled by determinant, weight, radius factor
-    ''' and thickness. AssembleMaterialStiffness passes Grid rows 2 and 3 as poisson and thickness.
+    ''' and thickness. AssembleMaterialStiffness passes MaterialProperties rows 2 and 3 as poisson and thickness.
     ''' </summary>
     Public Sub ComputeElementForces(ByRef elementKind As Integer, ByRef gaussCount As Integer, ByRef elementName As Integer, ByRef analysisType As Integer, ByRef coordinates(,) As Double, ByRef modulus As Double, ByRef poisson As Single, ByRef thickness As Single, ByRef elementMatrix(,) As Double)
         Dim weight As Double
@@ -962,10 +962,10 @@ Module StructuralSolver
                     radiusFactor = 1
                 Case 3
                     ' Axisymmetric elements use the radius-dependent strain matrix only when
-                    ' SimulationState.XScale is 1, and ComputeLoadVector then sets radiusFactor.
+                    ' SimulationState.AnalysisStrategy is 1, and ComputeLoadVector then sets radiusFactor.
                     ' Otherwise the plane strain matrix is used with radiusFactor 1, and the
                     ' fourth row stays zero from the clearing above.
-                    If SimulationState.XScale = 1 Then
+                    If SimulationState.AnalysisStrategy = 1 Then
                         FiniteElementKernels.ComputeLoadVector(strainMatrix, globalDerivatives, shapeValues, coordinates, radiusFactor, nodeCount)
                     Else
                         FiniteElementKernels.TransposeStrainMatrix(strainMatrix, globalDerivatives, nodeCount)
@@ -989,7 +989,7 @@ Module StructuralSolver
     ''' <summary>
     ''' Forms the element mass matrix by integrating the shape functions, expanded to x and y DOFs,
     ''' scaled by density. massMode 2 then lumps it. In AssembleMaterialStiffness, density arrives
-    ''' as Grid row 4 divided by 10.
+    ''' as MaterialProperties row 4 divided by 10.
     ''' </summary>
     Public Sub CondenseStiffness(ByRef elementKind As Integer, ByRef gaussCount As Integer, ByRef elementIndex As Integer, ByRef coordinates(,) As Double, ByRef density As Single, ByRef massMatrix(,) As Double, ByRef massMode As Integer)
         Dim column As Integer
@@ -1168,16 +1168,16 @@ Module StructuralSolver
             End If
         Next
 
-        ' With ground-motion input Cursor 2, every prescribed-acceleration node gets addedMass on
+        ' With ground-motion input SeismicInput 2, every prescribed-acceleration node gets addedMass on
         ' its x diagonal, whatever its stage range. The matching force is written by ComputePlasticStress.
-        If SimulationState.Cursor = 2 Then
+        If SimulationState.SeismicInput = 2 Then
             For index = 1 To UBound(ModelData.PrescribedAccelerations)
                 nodeName = ModelData.PrescribedAccelerations(index).Name
                 mass(diagonalIndex(dofX(ModelData.NodeNums(nodeName).LocalName))) = mass(diagonalIndex(dofX(ModelData.NodeNums(nodeName).LocalName))) + addedMass
             Next
         End If
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 nodesPerElement = 3
             Case 2
@@ -1191,7 +1191,7 @@ Module StructuralSolver
         For index = 1 To UBound(ModelData.AbsorbentBoundaries)
             nodeName = ModelData.AbsorbentBoundaries(index).Name
             ' Density and both wave speeds are averaged over every element slot that contains the
-            ' node. A node shared by three elements takes one third of each sum. Density uses Grid
+            ' node. A node shared by three elements takes one third of each sum. Density uses MaterialProperties
             ' row 4 divided by 10, the same scaling as mass assembly.
             sharedCount = 0
             density = 0
@@ -1201,9 +1201,9 @@ Module StructuralSolver
                 For nodeIndex = 1 To nodesPerElement
                     If ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).Nodes(nodeIndex) = nodeName Then
                         sharedCount += 1
-                        density += SimulationState.Grid(4, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType) / 10
-                        shearVelocity += SimulationState.Grid(14, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType)
-                        compressionVelocity += SimulationState.Grid(15, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType)
+                        density += SimulationState.MaterialProperties(4, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType) / 10
+                        shearVelocity += SimulationState.MaterialProperties(14, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType)
+                        compressionVelocity += SimulationState.MaterialProperties(15, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType)
                     End If
                 Next
             Next
@@ -1230,14 +1230,14 @@ Module StructuralSolver
                                 damping(diagonalIndex(dofY(ModelData.NodeNums(nodeName).LocalName))) = damping(diagonalIndex(dofY(ModelData.NodeNums(nodeName).LocalName))) + density * shearVelocity * ModelData.AbsorbentBoundaries(boundaryIndex).TributaryLength
                             End If
                         ' Under the second direction value the properties come from
-                        ' MaterialTypes(SimulationState.Anchor) instead of the averages. The roles
+                        ' MaterialTypes(SimulationState.MaterialBedRock) instead of the averages. The roles
                         ' also swap: x takes the shear speed and y the compression speed. These
                         ' assignments replace the averaged values for the rest of this node's
                         ' entries.
                         Case StringTable.a(22764)
-                            density = ModelData.MaterialTypes(SimulationState.Anchor).Density
-                            shearVelocity = ModelData.MaterialTypes(SimulationState.Anchor).ShearVelocity
-                            compressionVelocity = ModelData.MaterialTypes(SimulationState.Anchor).CompressionVelocity
+                            density = ModelData.MaterialTypes(SimulationState.MaterialBedRock).Density
+                            shearVelocity = ModelData.MaterialTypes(SimulationState.MaterialBedRock).ShearVelocity
+                            compressionVelocity = ModelData.MaterialTypes(SimulationState.MaterialBedRock).CompressionVelocity
                             If ModelData.AbsorbentBoundaries(boundaryIndex).x = StringTable.a(22759) And ModelData.AbsorbentBoundaries(boundaryIndex).Y = StringTable.a(22748) Then
                                 damping(diagonalIndex(dofX(ModelData.NodeNums(nodeName).LocalName))) = damping(diagonalIndex(dofX(ModelData.NodeNums(nodeName).LocalName))) + density * shearVelocity * ModelData.AbsorbentBoundaries(boundaryIndex).TributaryLength
                             End If
@@ -1281,7 +1281,7 @@ Module StructuralSolver
 
     ''' <summary>
     ''' Sets stopRequested when the record is not open and currentValue has reached
-    ''' YieldLimits(recordIndex). It then writes the input force for stepIndex into the x equation
+    ''' PGATime(recordIndex). It then writes the input force for stepIndex into the x equation
     ''' of each prescribed-acceleration node active in this stage. Stopping is only flagged; the
     ''' loads are still written on this call.
     ''' </summary>
@@ -1293,7 +1293,7 @@ Module StructuralSolver
         Dim density As Double
         Dim shearVelocity As Double
 
-        If Not SimulationState.IsOpen AndAlso currentValue >= YieldLimits(recordIndex) Then
+        If Not SimulationState.IsOpen AndAlso currentValue >= PGATime(recordIndex) Then
             stopRequested = True
         End If
 
@@ -1301,14 +1301,14 @@ Module StructuralSolver
             For index = 1 To UBound(ModelData.PrescribedAccelerations)
                 If ModelData.PrescribedAccelerations(index).StageStart <= stage And ModelData.PrescribedAccelerations(index).StageEnd >= stage Then
                     nodeName = ModelData.PrescribedAccelerations(index).Name
-                    record = StrainHistory(recordIndex)
-                    ' Cursor 2 pairs with the added mass placed by ComputeTributaryLoads: the
+                    record = GroundAccelerations(recordIndex)
+                    ' SeismicInput 2 pairs with the added mass placed by ComputeTributaryLoads: the
                     ' force is factor times the negated record sample. If factor equals that added
                     ' mass, the node's acceleration follows the record. Both branches assign
                     ' rather than add, so any other load already on that x equation is replaced.
-                    If SimulationState.Cursor = 2 Then
+                    If SimulationState.SeismicInput = 2 Then
                         loads(dofX(ModelData.NodeNums(nodeName).LocalName)) = factor * -record(stepIndex)
-                    ElseIf SimulationState.Cursor = 1 Then
+                    ElseIf SimulationState.SeismicInput = 1 Then
                         loads(dofX(ModelData.NodeNums(nodeName).LocalName)) = 0
                         ' The integral is redone from the first sample on every call, so the cost
                         ' of each call grows with stepIndex.
@@ -1326,23 +1326,23 @@ Module StructuralSolver
 
     ''' <summary>
     ''' Uses the same stop test as ComputePlasticStress. Each active load entry sets its node's x
-    ''' and y loads to the stored amplitudes times sample stepIndex of StrainHistory(1), replacing
+    ''' and y loads to the stored amplitudes times sample stepIndex of GroundAccelerations(1), replacing
     ''' what was there. stepIndex 0 writes nothing.
     ''' </summary>
     Public Sub ApplyNodalForces(ByRef count As Integer, ByRef dofX() As Integer, ByRef dofY() As Integer, ByRef loads() As Double, ByRef stage As Integer, ByRef stepIndex As Integer, ByRef stopRequested As Boolean, ByRef currentValue As Double, ByRef recordIndex As Integer)
         Dim index As Integer
         Dim nodeName As Integer
 
-        If Not SimulationState.IsOpen AndAlso currentValue >= YieldLimits(recordIndex) Then
+        If Not SimulationState.IsOpen AndAlso currentValue >= PGATime(recordIndex) Then
             stopRequested = True
         End If
 
         If stepIndex <> 0 Then
             For index = 1 To count
-                If ModelData.LoadsSecondary(index).StageStart <= stage And ModelData.LoadsSecondary(index).StageEnd >= stage Then
-                    nodeName = ModelData.LoadsSecondary(index).Name
-                    loads(dofX(ModelData.NodeNums(nodeName).LocalName)) = ModelData.LoadsSecondary(index).x * StrainHistory(1)(stepIndex)
-                    loads(dofY(ModelData.NodeNums(nodeName).LocalName)) = ModelData.LoadsSecondary(index).Y * StrainHistory(1)(stepIndex)
+                If ModelData.DynamicLoads(index).StageStart <= stage And ModelData.DynamicLoads(index).StageEnd >= stage Then
+                    nodeName = ModelData.DynamicLoads(index).Name
+                    loads(dofX(ModelData.NodeNums(nodeName).LocalName)) = ModelData.DynamicLoads(index).x * GroundAccelerations(1)(stepIndex)
+                    loads(dofY(ModelData.NodeNums(nodeName).LocalName)) = ModelData.DynamicLoads(index).Y * GroundAccelerations(1)(stepIndex)
                 End If
             Next
         End If
@@ -1432,11 +1432,11 @@ Module StructuralSolver
         ' A table is created only on the first call for a recordIndex and keeps that size; later
         ' calls reuse it. TimeHistoryNodes is zero-based, hence recordIndex − 1.
         If ModelData.TimeHistoryNodes.Count < recordIndex Then
-            ' Rows cover the listed Queue nodes, or every node when UBound(Queue) is 0. With 10
+            ' Rows cover the MonitorisedNodes, or every node when UBound(MonitorisedNodes) is 0. With 10
             ' nodes, rowCount is 10 + 10 − 9 = 11, so the array runs to row 12, the row of node
             ' 10.
-            rowCount = If(UBound(SimulationState.Queue) = 0, nodeCount + 10, UBound(SimulationState.Queue) + 10)
-            columnCount = 6 * ElementsPerStage(recordIndex) + 1
+            rowCount = If(UBound(SimulationState.MonitorisedNodes) = 0, nodeCount + 10, UBound(SimulationState.MonitorisedNodes) + 10)
+            columnCount = 6 * StepCounts(recordIndex) + 1
             rowCount = rowCount - 9
             columnCount = columnCount - 8
             Do While ModelData.TimeHistoryNodes.Count < recordIndex
@@ -1455,11 +1455,11 @@ Module StructuralSolver
         ModelData.TimeHistoryNodes(recordIndex - 1)(1, 5 + columnOffset) = time
         ModelData.TimeHistoryNodes(recordIndex - 1)(1, 6 + columnOffset) = time
 
-        lastRow = If(UBound(SimulationState.Queue) = 0, nodeCount, UBound(SimulationState.Queue))
+        lastRow = If(UBound(SimulationState.MonitorisedNodes) = 0, nodeCount, UBound(SimulationState.MonitorisedNodes))
         For index = 1 To lastRow
-            ' With a Queue only the listed nodes are written, in Queue order; otherwise nodes 1 to
+            ' With MonitorisedNodes listed, only those nodes are written, in their order; otherwise nodes 1 to
             ' nodeCount are written.
-            nodeIndex = If(UBound(SimulationState.Queue) = 0, index, SimulationState.Queue(index))
+            nodeIndex = If(UBound(SimulationState.MonitorisedNodes) = 0, index, SimulationState.MonitorisedNodes(index))
             ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 0) = nodeIndex
             ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 1 + columnOffset) = displacements(2 * nodeIndex - 1)
             ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 2 + columnOffset) = displacements(2 * nodeIndex)
@@ -1469,9 +1469,9 @@ Module StructuralSolver
             ModelData.TimeHistoryNodes(recordIndex - 1)(index + 2, 6 + columnOffset) = accelerations(2 * nodeIndex)
         Next
 
-        ' Liner columns also shift by stage: 2·ElementsPerStage(recordIndex) columns per earlier
+        ' Liner columns also shift by stage: 2·StepCounts(recordIndex) columns per earlier
         ' stage, on top of the six columns per step.
-        columnOffset = 6 * stepIndex - 6 + 2 * ElementsPerStage(recordIndex) * (stage - 1)
+        columnOffset = 6 * stepIndex - 6 + 2 * StepCounts(recordIndex) * (stage - 1)
         linerCount = 0
         lastLiner = UBound(ModelData.LinerElementTypes)
         For index = 1 To lastLiner
@@ -1486,7 +1486,7 @@ Module StructuralSolver
                     If UBound(ModelData.LinerElementTypes) = 0 Then
                         objectTable = New Object(1, 5) {}
                     Else
-                        objectTable = New Object(UBound(ModelData.LinerElementTypes) + 3, 6 * ElementsPerStage(recordIndex) * UBound(ModelData.StagedTypes)) {}
+                        objectTable = New Object(UBound(ModelData.LinerElementTypes) + 3, 6 * StepCounts(recordIndex) * UBound(ModelData.StagedTypes)) {}
                     End If
                     ModelData.TableList.Add(objectTable)
                 Loop
@@ -1589,7 +1589,7 @@ Module StructuralSolver
         strainVector = New Double(componentCount) {}
         stressVector = New Double(componentCount) {}
 
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 nodeCount = 3
                 dofCount = 6
@@ -1612,7 +1612,7 @@ Module StructuralSolver
 
         ' Fixed point counts per variant: 1, 3, 4, 4. They must match the points used when
         ' stresses and strains were sized and when BuildElementLoads reads them.
-        Select Case SimulationState.[Variant]
+        Select Case SimulationState.ElementType
             Case 1
                 pointCount = 1
                 stressesAtPoints = New Double(pointCount, componentCount) {}
@@ -1648,11 +1648,11 @@ Module StructuralSolver
 
         For elementIndex = 1 To elementCount
             ' An element's rows start at (GlobalName − 1)·(pointCount + 1) + 2: one row per point
-            ' plus a centre row. Variant 1 has a single point and no centre row, so its block is
+            ' plus a centre row. ElementType 1 has a single point and no centre row, so its block is
             ' pointCount rows long. Element 5 of variant 3 occupies rows 22 to 26, and row 26 is
             ' the centre.
             If writeTables Then
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
                         ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
                         ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * pointCount + 2, 0) = CStr(ModelData.LocalElements(elementIndex).GlobalName)
@@ -1692,11 +1692,11 @@ Module StructuralSolver
 
             Select Case analysisType
                 Case 1
-                    FiniteElementKernels.BuildElasticityMatrixTriangle(elasticity, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType))
+                    FiniteElementKernels.BuildElasticityMatrixTriangle(elasticity, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType))
                 Case 2
-                    FiniteElementKernels.BuildElasticityMatrixQuad(elasticity, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType))
+                    FiniteElementKernels.BuildElasticityMatrixQuad(elasticity, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType))
                 Case 3
-                    FiniteElementKernels.BuildElasticityMatrixAxisymmetric(elasticity, SimulationState.Grid(1, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.Grid(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType))
+                    FiniteElementKernels.BuildElasticityMatrixAxisymmetric(elasticity, SimulationState.MaterialProperties(1, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType), SimulationState.MaterialProperties(2, ModelData.ElementTypes(ModelData.LocalElements(elementIndex).GlobalName).MaterialType))
             End Select
 
             ' Equation 0 marks a DOF without an equation, which is taken as zero displacement.
@@ -1713,7 +1713,7 @@ Module StructuralSolver
             Next
 
             For index = 1 To pointCount
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 1
                         FiniteElementKernels.ComputeLinearShapeDerivatives(localDerivatives, shapeValues, gaussPoints, index)
                     Case 2
@@ -1752,7 +1752,7 @@ Module StructuralSolver
             If writeTables Then
                 For index = 1 To componentCount
                     For component = 0 To pointCount - 1
-                        If SimulationState.[Variant] <> 1 Then
+                        If SimulationState.ElementType <> 1 Then
                             ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component, index + columnOffset) = stressesAtPoints(component + 1, index)
                             ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component, index + columnOffset) = strainsAtPoints(component + 1, index)
                         Else
@@ -1765,7 +1765,7 @@ Module StructuralSolver
                 ' The centre value for six-node triangles is the plain mean of the three points,
                 ' 1/3 each. For quadrilaterals xi = eta = 0 makes all four bilinear weights 0.25,
                 ' which is again the mean.
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 2
                         xi = 1 / 3
                         eta = 1 / 3
@@ -1818,7 +1818,7 @@ Module StructuralSolver
                     ' The fourth value equals the square root of sx² − sx·sy + sy² + 3·shear².
                     ' With sx = 100, sy = 0 and shear 0 it is 100.
                     principal(4, component) = Math.Sqrt((stressesAtPoints(component, 1) + stressesAtPoints(component, 2)) ^ 2 - 3 * (stressesAtPoints(component, 1) * stressesAtPoints(component, 2) - stressesAtPoints(component, 3) ^ 2))
-                    If SimulationState.[Variant] <> 1 Then
+                    If SimulationState.ElementType <> 1 Then
                         For index = 1 To 4
                             ModelData.GaussStresses1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
                         Next
@@ -1829,7 +1829,7 @@ Module StructuralSolver
                     End If
                 Next
 
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 2
                         xi = 1 / 3
                         eta = 1 / 3
@@ -1869,7 +1869,7 @@ Module StructuralSolver
                         principal(3, component) = 0
                     End If
                     principal(4, component) = 0.5 * Math.Sqrt((strainsAtPoints(component, 1) - strainsAtPoints(component, 2)) ^ 2 + 4 * strainsAtPoints(component, 3) ^ 2)
-                    If SimulationState.[Variant] <> 1 Then
+                    If SimulationState.ElementType <> 1 Then
                         For index = 1 To 4
                             ModelData.Strains1((ModelData.LocalElements(elementIndex).GlobalName - 1) * (pointCount + 1) + 2 + component - 1, componentCount + index + columnOffset) = principal(index, component)
                         Next
@@ -1880,7 +1880,7 @@ Module StructuralSolver
                     End If
                 Next
 
-                Select Case SimulationState.[Variant]
+                Select Case SimulationState.ElementType
                     Case 2
                         xi = 1 / 3
                         eta = 1 / 3
@@ -1985,29 +1985,29 @@ Module StructuralSolver
                 ' ratios 0.9 and 0.6 give 0.75 at strain 5.5e-4, and with GMax 80000 that is
                 ' 60000. Damping values of 2 and 8 percent give 5, stored as 0.05. A strain
                 ' exactly on an inner limit matches two intervals, and both yield the same value.
-                For point = 1 To CurveStrains(material, 0) - 1
-                    If effectiveStrains(element) >= CurveLimits(material, point) And effectiveStrains(element) <= CurveLimits(material, point + 1) Then
-                        shearModuli(element) = CurveStrains(material, point) + (CurveStrains(material, point + 1) - CurveStrains(material, point)) * (effectiveStrains(element) - CurveLimits(material, point)) / (CurveLimits(material, point + 1) - CurveLimits(material, point))
+                For point = 1 To ShearModulusCurves(material, 0) - 1
+                    If effectiveStrains(element) >= ShearStrainCurves(material, point) And effectiveStrains(element) <= ShearStrainCurves(material, point + 1) Then
+                        shearModuli(element) = ShearModulusCurves(material, point) + (ShearModulusCurves(material, point + 1) - ShearModulusCurves(material, point)) * (effectiveStrains(element) - ShearStrainCurves(material, point)) / (ShearStrainCurves(material, point + 1) - ShearStrainCurves(material, point))
                         shearModuli(element) = shearModuli(element) * ModelData.MaterialTypes(ModelData.ElementTypes(element).MaterialType).GMax
                         changes(element) = Math.Abs(previousModulus - shearModuli(element))
-                        dampingRatios(element) = CurveStresses(material, point) + (CurveStresses(material, point + 1) - CurveStresses(material, point)) * (effectiveStrains(element) - CurveLimits(material, point)) / (CurveLimits(material, point + 1) - CurveLimits(material, point))
+                        dampingRatios(element) = DampingCurves(material, point) + (DampingCurves(material, point + 1) - DampingCurves(material, point)) * (effectiveStrains(element) - ShearStrainCurves(material, point)) / (ShearStrainCurves(material, point + 1) - ShearStrainCurves(material, point))
                         dampingRatios(element) = dampingRatios(element) / 100
                     End If
                 Next
                 ' Below the first limit the first point's values are used unchanged; above the
                 ' last limit the last point's values are used.
-                If effectiveStrains(element) < CurveLimits(material, 1) Then
-                    shearModuli(element) = CurveStrains(material, 1)
+                If effectiveStrains(element) < ShearStrainCurves(material, 1) Then
+                    shearModuli(element) = ShearModulusCurves(material, 1)
                     shearModuli(element) = shearModuli(element) * ModelData.MaterialTypes(ModelData.ElementTypes(element).MaterialType).GMax
                     changes(element) = Math.Abs(previousModulus - shearModuli(element))
-                    dampingRatios(element) = CurveStresses(material, 1)
+                    dampingRatios(element) = DampingCurves(material, 1)
                     dampingRatios(element) = dampingRatios(element) / 100
                 End If
-                If effectiveStrains(element) > CurveLimits(material, CInt(CurveStrains(material, 0))) Then
-                    shearModuli(element) = CurveStrains(material, CInt(CurveStrains(material, 0)))
+                If effectiveStrains(element) > ShearStrainCurves(material, CInt(ShearModulusCurves(material, 0))) Then
+                    shearModuli(element) = ShearModulusCurves(material, CInt(ShearModulusCurves(material, 0)))
                     shearModuli(element) = shearModuli(element) * ModelData.MaterialTypes(ModelData.ElementTypes(element).MaterialType).GMax
                     changes(element) = Math.Abs(previousModulus - shearModuli(element))
-                    dampingRatios(element) = CurveStresses(material, CInt(CurveStrains(material, 0)))
+                    dampingRatios(element) = DampingCurves(material, CInt(ShearModulusCurves(material, 0)))
                     dampingRatios(element) = dampingRatios(element) / 100
                 End If
             End If
