@@ -496,13 +496,9 @@ Public Class Form_AnalisiModale
 
     Private Sub B_Calcola_Click(sender As Object, e As EventArgs) Handles B_Calcola.Click
         ' This branch runs re-entrantly from the DoEvents loop in Calcola, which is still lower on
-        ' the stack. The wait keeps pumping messages until the solver stops after seeing the
-        ' cancelled token.
+        ' the stack; that loop waits until the solver stops after seeing the cancelled token.
         If threadCalcolo IsNot Nothing AndAlso threadCalcolo.IsAlive Then
             InterrompiCalcolo()
-            Do While threadCalcolo.IsAlive
-                Application.DoEvents()
-            Loop
 
         ElseIf Not MdiForm1.gestoreFileCorrente.FileModificato_ConCheckRisultati() Then
             ' The calculation proceeds only when this check returns True.

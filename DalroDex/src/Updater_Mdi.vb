@@ -1,7 +1,6 @@
 Option Explicit On
 
 Imports System.Threading
-Imports System.Diagnostics
 
 <System.Runtime.Versioning.SupportedOSPlatform("windows")>
 Public Class Updater_Mdi
