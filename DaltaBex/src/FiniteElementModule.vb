@@ -112,7 +112,7 @@ Module FiniteElementModule
                 For jdx = 1 To UBound(ModelData.LinerElementTypes)
                     If ModelData.LinerElementTypes(jdx).Stage <= stage Then
                         If linerNode = ModelData.LinerElementTypes(jdx).LNodes(1) Or linerNode = ModelData.LinerElementTypes(jdx).LNodes(2) Then
-                            If ModelData.NodeNums(ModelData.NodeLinerTypes(idx).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(idx).GlobalNode > UBound(ModelData.NodeTypes) Then
+                            If ModelData.NodeLinerTypes(idx).GlobalNode > UBound(ModelData.NodeTypes) OrElse ModelData.NodeNums(ModelData.NodeLinerTypes(idx).GlobalNode).LocalName = 0 Then
                                 extraDofs += 3
                             Else
                                 extraDofs += 1
@@ -425,8 +425,8 @@ Module FiniteElementModule
                     boltConnectivity(boltCount, 11) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(2)).Nodes(3)).LocalName)
                     boltConnectivity(boltCount, 12) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(2)).Nodes(3)).LocalName)
                     StiffnessAssembler.ComputeColumnHeights(columnHeights, boltConnectivity, 12, boltCount)
-                    If bandwidth < ArrayHelpers(boltConnectivity, boltCount, 6) Then
-                        bandwidth = ArrayHelpers(boltConnectivity, boltCount, 6)
+                    If bandwidth < ArrayHelpers(boltConnectivity, boltCount, 12) Then
+                        bandwidth = ArrayHelpers(boltConnectivity, boltCount, 12)
                     End If
                 End If
 
@@ -456,8 +456,8 @@ Module FiniteElementModule
                     boltConnectivity(boltCount, 23) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(2)).Nodes(6)).LocalName)
                     boltConnectivity(boltCount, 24) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(2)).Nodes(6)).LocalName)
                     StiffnessAssembler.ComputeColumnHeights(columnHeights, boltConnectivity, 24, boltCount)
-                    If bandwidth < ArrayHelpers(boltConnectivity, boltCount, 12) Then
-                        bandwidth = ArrayHelpers(boltConnectivity, boltCount, 12)
+                    If bandwidth < ArrayHelpers(boltConnectivity, boltCount, 24) Then
+                        bandwidth = ArrayHelpers(boltConnectivity, boltCount, 24)
                     End If
                 End If
 
@@ -479,8 +479,8 @@ Module FiniteElementModule
                     boltConnectivity(boltCount, 15) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(2)).Nodes(4)).LocalName)
                     boltConnectivity(boltCount, 16) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(2)).Nodes(4)).LocalName)
                     StiffnessAssembler.ComputeColumnHeights(columnHeights, boltConnectivity, 16, boltCount)
-                    If bandwidth < ArrayHelpers(boltConnectivity, boltCount, 8) Then
-                        bandwidth = ArrayHelpers(boltConnectivity, boltCount, 8)
+                    If bandwidth < ArrayHelpers(boltConnectivity, boltCount, 16) Then
+                        bandwidth = ArrayHelpers(boltConnectivity, boltCount, 16)
                     End If
                 End If
 
@@ -518,8 +518,8 @@ Module FiniteElementModule
                     boltConnectivity(boltCount, 31) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(2)).Nodes(8)).LocalName)
                     boltConnectivity(boltCount, 32) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(element).PlaneElement(2)).Nodes(8)).LocalName)
                     StiffnessAssembler.ComputeColumnHeights(columnHeights, boltConnectivity, 32, boltCount)
-                    If bandwidth < ArrayHelpers(boltConnectivity, boltCount, 16) Then
-                        bandwidth = ArrayHelpers(boltConnectivity, boltCount, 16)
+                    If bandwidth < ArrayHelpers(boltConnectivity, boltCount, 32) Then
+                        bandwidth = ArrayHelpers(boltConnectivity, boltCount, 32)
                     End If
                 End If
             End If

@@ -387,8 +387,8 @@ Module StructuralSolver
                     boltDofs(boltCount, 11) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(2)).Nodes(3)).LocalName)
                     boltDofs(boltCount, 12) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(2)).Nodes(3)).LocalName)
                     StiffnessAssembler.ComputeColumnHeights(columnHeights, boltDofs, 12, boltCount)
-                    If bandWidth < FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 6) Then
-                        bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 6)
+                    If bandWidth < FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 12) Then
+                        bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 12)
                     End If
                 End If
                 If SimulationState.ElementType = 2 Then
@@ -417,8 +417,8 @@ Module StructuralSolver
                     boltDofs(boltCount, 23) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(2)).Nodes(6)).LocalName)
                     boltDofs(boltCount, 24) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(2)).Nodes(6)).LocalName)
                     StiffnessAssembler.ComputeColumnHeights(columnHeights, boltDofs, 24, boltCount)
-                    If bandWidth < FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 12) Then
-                        bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 12)
+                    If bandWidth < FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 24) Then
+                        bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 24)
                     End If
                 End If
                 If SimulationState.ElementType = 3 Then
@@ -439,8 +439,8 @@ Module StructuralSolver
                     boltDofs(boltCount, 15) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(2)).Nodes(4)).LocalName)
                     boltDofs(boltCount, 16) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(2)).Nodes(4)).LocalName)
                     StiffnessAssembler.ComputeColumnHeights(columnHeights, boltDofs, 16, boltCount)
-                    If bandWidth < FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 8) Then
-                        bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 8)
+                    If bandWidth < FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 16) Then
+                        bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 16)
                     End If
                 End If
                 If SimulationState.ElementType = 4 Then
@@ -477,8 +477,8 @@ Module StructuralSolver
                     boltDofs(boltCount, 31) = dofX(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(2)).Nodes(8)).LocalName)
                     boltDofs(boltCount, 32) = dofY(ModelData.NodeNums(ModelData.ElementTypes(ModelData.BoltElementTypes(elementIndex).PlaneElement(2)).Nodes(8)).LocalName)
                     StiffnessAssembler.ComputeColumnHeights(columnHeights, boltDofs, 32, boltCount)
-                    If bandWidth < FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 16) Then
-                        bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 16)
+                    If bandWidth < FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 32) Then
+                        bandWidth = FiniteElementModule.ArrayHelpers(boltDofs, boltCount, 32)
                     End If
                 End If
             End If
