@@ -28,7 +28,8 @@ Public Class SolverStaticTests
 
     ''' <summary>
     ''' Half of a strip footing (half-width 1) on weightless undrained clay, loaded up to twice Prandtl's collapse
-    ''' pressure q = (2 + pi) cu. Settlement grows linearly up to the first yield, at pi cu (0.61 q), then faster;
+    ''' pressure q = (2 + pi) cu. The settlement (the report's largest displacement) grows linearly up to the first
+    ''' yield, at pi cu (0.61 q), then faster, the step up to q over three times the first;
     ''' the last converged load lies within 30% above q.
     ''' </summary>
     <Fact>
@@ -46,7 +47,7 @@ Public Class SolverStaticTests
             Dim u1 = CDbl(t(1, 2))
             Assert.Equal(0.1, CDbl(t(1, 0)), 6)
             Assert.Equal(5, CDbl(t(5, 2)) / u1, 1)
-            Assert.True(CDbl(t(10, 2)) > 1.5 * 10 * u1)
+            Assert.True(CDbl(t(10, 2)) - CDbl(t(9, 2)) > 3 * u1)
             Dim collasso = UltimoConvergente(t, m.MaxNumberOfIterationsStep)
             Assert.InRange(collasso, 0.9, 1.3)
         Next
@@ -82,11 +83,16 @@ Public Class SolverStaticTests
         For Each rigidezza In {1S, 2S}
             Dim m As New SolverModello(1, 4, 1, H, 1, True) With {.selfWeight = rigidezza}
             m.Materiale(E, Nu, Gamma, ClassDefaultValues.sf(61195))
-            Assert.Equal(cedimento, Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction).Frm_Displacements_VSFlexGrid1(m.Nodo(0, 4) + 1, 2), 4)
+            Dim r = Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction)
+            Assert.Equal(cedimento, r.Frm_Displacements_VSFlexGrid1(m.Nodo(0, 4) + 1, 2), 4)
+            ' The report's last row gives the largest displacement, the top's.
+            Assert.Equal(-cedimento, CDbl(r.Frm_NonlinearRepot_VSFlexGrid1(r.Frm_NonlinearRepot_VSFlexGrid1.GetLength(0) - 1, 2)), 4)
         Next
         Dim fs As New SolverModello(1, 4, 1, H, 1, True) With {.If_SafetyFactor_SetPhi = True, .initialSafetyFactor = 1, .MaxNumberOfLoadSteps = 3}
         fs.Materiale(E, Nu, Gamma, StringTable.a(24237), c:=100, phi:=30)
-        Assert.Equal(cedimento, Esegui(fs, Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability).Frm_Displacements_VSFlexGrid1(fs.Nodo(0, 4) + 1, 2), 4)
+        Dim rfs = Esegui(fs, Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability)
+        Assert.Equal(cedimento, rfs.Frm_Displacements_VSFlexGrid1(fs.Nodo(0, 4) + 1, 2), 4)
+        Assert.Equal(-cedimento, CDbl(rfs.Frm_NonlinearRepot_VSFlexGrid1(rfs.Frm_NonlinearRepot_VSFlexGrid1.GetLength(0) - 1, 2)), 4)
     End Sub
 
     ''' <summary>
@@ -221,6 +227,11 @@ Public Class SolverStaticTests
             Dim forze = Esegui(m, caso.tipo).Frm_GaussSTresses_VSFlexGrid3
             Assert.NotNull(forze(2, 1))
             Assert.NotNull(forze(2, 7))
+            ' The strength reduction started at stage 2 runs with the nail.
+            If caso.rigidezza = 1 AndAlso caso.tipo <> Solver.TipiAnalisi.LinearAnalysis Then
+                m.initialStageStart = 2 : m.If_SafetyFactor_SetPhi = True : m.initialSafetyFactor = 1 : m.MaxNumberOfLoadSteps = 2
+                Assert.NotNull(Esegui(m, Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability).Frm_NonlinearRepot_VSFlexGrid1(1, 2))
+            End If
         Next
     End Sub
 
@@ -238,6 +249,25 @@ Public Class SolverStaticTests
         Next
         For n = 1 To 15
             Assert.Equal(u(0)(n + 1, 1), u(1)(n + 1, 1), 6)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A spring on the loaded top node holds it alike with the full and the modified Newton-Raphson update (TangentStiffness
+    ''' 1 and 0), in the staged analysis and in the strength reduction.
+    ''' </summary>
+    <Fact>
+    Public Sub MollaConNewtonRaphsonModificato()
+        For Each tipo In {Solver.TipiAnalisi.NonlinearAnalysis_StagedConstruction, Solver.TipiAnalisi.NonlinearAnalysis_SlopeStability}
+            Dim u(1) As Double
+            For Each k In {0S, 1S}
+                Dim m As New SolverModello(2, 2, 2, 2) With {.TangentStiffness = k, .If_SafetyFactor_SetPhi = True, .initialSafetyFactor = 1, .MaxNumberOfLoadSteps = 2}
+                m.Materiale(1000, 0.3, 20, StringTable.a(24237), c:=100, phi:=30)
+                m.Carico(m.Nodo(1, 2), 10, -10)
+                m.Molle = {Nothing, New Springs_Type With {.Name = m.Nodo(1, 2), .x = 1000, .Y = 1000, .StageStart = 1, .StageEnd = 1}}
+                u(k) = Esegui(m, tipo).Frm_Displacements_VSFlexGrid1(m.Nodo(1, 2) + 1, 2)
+            Next
+            Assert.Equal(u(1), u(0), 4)
         Next
     End Sub
 

@@ -218,7 +218,7 @@ Module AnalysisRunner
                 For j = 1 To UBound(ModelData.LinerElementTypes)
                     If ModelData.LinerElementTypes(j).Stage <= stage Then
                         If linerNode = ModelData.LinerElementTypes(j).LNodes(1) Or linerNode = ModelData.LinerElementTypes(j).LNodes(2) Then
-                            If ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes) Then
+                            If ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes) OrElse ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Then
                                 extraDofs += 3
                             Else
                                 extraDofs += 1
@@ -380,12 +380,13 @@ Module AnalysisRunner
                         Exit For
                     End If
 
-                    StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
-                    If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
-                        StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, pointLoads, stage)
-                    End If
-                    ' The matrix is refactorised only when it was rebuilt in this iteration.
+                    ' The matrix takes the springs and prescribed displacements and is refactorised
+                    ' only when it was rebuilt in this iteration.
                     If ResultBuffers.UpdateStiffness = 1 Then
+                        StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, stage)
+                        If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
+                            StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, kdiag, kv, ResultBuffers.Buckets, ResultBuffers.Indices, pointLoads, stage)
+                        End If
                         MatrixSolvers.FactorCholeskyBand(kv, kdiag, neq)
                     End If
 
@@ -411,7 +412,7 @@ Module AnalysisRunner
                 If SimulationState.ResetDisplacementsToZero And stage = 1 Then
                     FiniteElementKernels.ClearVector(totalDisp, 2 * SimulationState.NumberOfNodes)
                 End If
-                ElementMath.FindMaxAbsValue(totalDisp, neq, maxDisp)
+                ElementMath.FindMaxAbsValue(totalDisp, 2 * SimulationState.NumberOfNodes, maxDisp)
 
                 ' ReDim Preserve can resize only the last dimension, so the rows are grown by
                 ' copying by hand. The table grows to at least loadStep + 1 rows, never shrinks
@@ -1155,12 +1156,13 @@ Module AnalysisRunner
         Next
 
         ' Structural stiffness is added only when kv is being rebuilt. Yielded bolts and
-        ' geosynthetics are left out, and liners of active stages always go in.
+        ' geosynthetics are left out, and liners of active stages always go in. The counts pick the
+        ' row of the DOF tables, which have one for every active member, yielded or not.
         If ResultBuffers.UpdateStiffness = 1 Then
             boltIndex = 0
             For iel = 1 To UBound(ModelData.BoltElementTypes)
+                If ModelData.BoltElementTypes(iel).ModelType = StringTable.GetString(22847) And ModelData.BoltElementTypes(iel).Stage <= stage Then boltIndex += 1
                 If ModelData.BoltElementTypes(iel).ModelType = StringTable.GetString(22847) And ModelData.BoltElementTypes(iel).Stage <= stage And Not ModelData.BoltElementTypes(iel).Yielded Then
-                    boltIndex += 1
                     Select Case SimulationState.ElementType
                         Case 1
                             ElementGeometry.ComputeProperties(kBolt, iel)
@@ -1180,8 +1182,8 @@ Module AnalysisRunner
 
             barCount = 0
             For iel = 1 To UBound(ModelData.GeosyntheticElementTypes)
+                If ModelData.GeosyntheticElementTypes(iel).Stage <= stage Then barCount += 1
                 If ModelData.GeosyntheticElementTypes(iel).Stage <= stage And Not ModelData.GeosyntheticElementTypes(iel).Yielded Then
-                    barCount += 1
                     ReDim kBar(4, 4)
                     BoltSegmentSolver.AssembleBarElement(kBar, iel)
                     StiffnessAssembler.ScatterElementVector(kv, kBar, SimulationState.Backup, kdiag, 4, barCount)

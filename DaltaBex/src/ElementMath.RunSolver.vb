@@ -85,7 +85,7 @@ Partial Module ElementMath
                     If localNode = ModelData.LinerElementTypes(j).LNodes(1) Or localNode = ModelData.LinerElementTypes(j).LNodes(2) Then
                         ' A liner node that has no local name, or whose global number lies past
                         ' the mesh nodes, gets 3 extra unknowns. Any other liner node gets 1.
-                        If ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) Then
+                        If ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) OrElse ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Then
                             extraDofs += 3
                         Else
                             extraDofs += 1

@@ -283,7 +283,7 @@ e_u:
                 For j = 1 To UBound(ModelData.LinerElementTypes, 1)
                     If ModelData.LinerElementTypes(j).Stage <= stageIndex Then
                         If linerNode = ModelData.LinerElementTypes(j).LNodes(1) Or linerNode = ModelData.LinerElementTypes(j).LNodes(2) Then
-                            If ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) Then
+                            If ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) OrElse ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Then
                                 extraDofs = extraDofs + 3
                             Else
                                 extraDofs = extraDofs + 1
@@ -434,7 +434,7 @@ e_u:
                 If SimulationState.ResetDisplacementsToZero And stageIndex = 1 Then
                     FiniteElementKernels.ClearVector(nodalTotals, 2 * SimulationState.NumberOfNodes)
                 End If
-                FindMaxAbsValue(nodalTotals, dofCount, maxValue)
+                FindMaxAbsValue(nodalTotals, 2 * SimulationState.NumberOfNodes, maxValue)
 
                 ' NonlinearReport grows to at least stepIndex+1 rows while keeping existing cells, and each
                 ' stage takes its own four columns, as in AnalysisRunner. NonlinearReport must

@@ -237,9 +237,8 @@ Module ExcavationStageSolver
         For LinerIndex = 1 To UBound(ModelData.NodeLinerTypes)
             ' A liner node has three dofs. If its GlobalNode is not a live solid node (LocalName
             ' 0, or a number beyond the solid node table), all three are fresh numbers after
-            ' DofOffset. Or evaluates both operands, so NodeNums must have an entry for GlobalNode
-            ' even when the second test is true.
-            If ModelData.NodeNums(ModelData.NodeLinerTypes(LinerIndex).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(LinerIndex).GlobalNode > UBound(ModelData.NodeTypes) Then
+            ' DofOffset. The table bound is tested first, as NodeNums has no entry past it.
+            If ModelData.NodeLinerTypes(LinerIndex).GlobalNode > UBound(ModelData.NodeTypes) OrElse ModelData.NodeNums(ModelData.NodeLinerTypes(LinerIndex).GlobalNode).LocalName = 0 Then
                 SimulationState.Ids(LinerIndex) = 3 * LinerIndex - 2 - PointCounter + DofOffset
                 SimulationState.Lows(LinerIndex) = 3 * LinerIndex - 1 - PointCounter + DofOffset
                 SimulationState.Highs(LinerIndex) = 3 * LinerIndex - PointCounter + DofOffset

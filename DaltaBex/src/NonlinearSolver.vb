@@ -139,8 +139,8 @@ Module NonlinearSolver
         For i = 1 To UBound(BoltSegmentSolver.Segments, 1)
             BoltSegmentSolver.Segments(i).Yielded = False
         Next i
-        ' These force arrays are allocated only on the first stage.
-        If CurrentStage = 1 Then
+        ' These force arrays are allocated for the stage the run starts from.
+        If CurrentStage = ResultBuffers.StageStart Then
             ReDim SegmentForcesTotal(UBound(BoltSegmentSolver.Segments, 1), 6)
             ReDim SegmentForces(UBound(BoltSegmentSolver.Segments, 1), 6)
             For i = 1 To UBound(BoltSegmentSolver.Segments, 1)
@@ -178,7 +178,7 @@ Module NonlinearSolver
             For j = 1 To UBound(ModelData.LinerElementTypes, 1)
                 If ModelData.LinerElementTypes(j).Stage <= CurrentStage Then
                     If LinerNode = ModelData.LinerElementTypes(j).LNodes(1) Or LinerNode = ModelData.LinerElementTypes(j).LNodes(2) Then
-                        If ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) Then
+                        If ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) OrElse ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Then
                             ExtraDofs += 3
                         Else
                             ExtraDofs += 1
@@ -351,11 +351,13 @@ Module NonlinearSolver
                 ' RunState updates Stresses and the member yield flags and fills InternalForces.
                 ' When UpdateStiffness = 1 it also scatters the new stiffness.
                 RunState(CurrentStage, StiffnessProfile, ColumnHeights, DeltaDisp, ActiveElements, ElementDofs, Stresses, Converged, Iter, MaxIterations, InternalForces, LoadFactors(iStep), YieldState, SegmentForces, BoltForces, GeoForces)
-                StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
-                If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
-                    StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, ExtraLoads, CurrentStage)
-                End If
+                ' Springs and prescribed displacements go into the rebuilt stiffness only; the factor
+                ' kept otherwise already holds them.
                 If ResultBuffers.UpdateStiffness = 1 Then
+                    StiffnessAssembler.ApplyStageForces(SimulationState.NumberOfSprings, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, CurrentStage)
+                    If SimulationState.NumberOfPrescribedDisplacements <> 0 Then
+                        StiffnessAssembler.ApplyPointLoads(SimulationState.NumberOfPrescribedDisplacements, ColumnHeights, StiffnessProfile, ResultBuffers.Buckets, ResultBuffers.Indices, ExtraLoads, CurrentStage)
+                    End If
                     MatrixSolvers.FactorCholeskyBand(StiffnessProfile, ColumnHeights, NumDofs)
                 End If
                 ' Residual is external minus internal force, set only at DOFs that active elements
@@ -380,8 +382,8 @@ Module NonlinearSolver
                     Converged = 1
                 End If
             Loop While Converged = 0 And Iter <> MaxIterations
-            ' MaxDisplacement is taken over the first NumDofs entries of NodeDisplacements.
-            ElementMath.FindMaxAbsValue(NodeDisplacements, NumDofs, MaxDisplacement)
+            ' MaxDisplacement is taken over every node's two entries of NodeDisplacements.
+            ElementMath.FindMaxAbsValue(NodeDisplacements, 2 * SimulationState.NumberOfNodes, MaxDisplacement)
             ' ReDim Preserve can resize only the last dimension. The table therefore gains a row
             ' by copying into a new array of iStep + 1 rows with the same column count.
             ' ModelData.NonlinearReport must already be allocated.
@@ -863,12 +865,13 @@ Module NonlinearSolver
         Next i
 
         ' Yielded bolts and geosynthetics get no stiffness, while liners always do once active.
-        ' Each running count selects the row of the DOF table passed to the scatter.
+        ' Each running count selects the row of the DOF table passed to the scatter, and counts
+        ' every active member, yielded or not, as the tables have a row for each.
         If ResultBuffers.UpdateStiffness = 1 Then
             BoltCount = 0
             For iel = 1 To UBound(ModelData.BoltElementTypes, 1)
+                If ModelData.BoltElementTypes(iel).ModelType = StringTable.GetString(24256) And ModelData.BoltElementTypes(iel).Stage <= CurrentStage Then BoltCount += 1
                 If ModelData.BoltElementTypes(iel).ModelType = StringTable.GetString(24256) And ModelData.BoltElementTypes(iel).Stage <= CurrentStage And Not ModelData.BoltElementTypes(iel).Yielded Then
-                    BoltCount += 1
                     Select Case SimulationState.ElementType
                         Case 1
                             ElementGeometry.ComputeProperties(BoltStiffness, iel)
@@ -887,8 +890,8 @@ Module NonlinearSolver
             Next iel
             GeoCount = 0
             For iel = 1 To UBound(ModelData.GeosyntheticElementTypes, 1)
+                If ModelData.GeosyntheticElementTypes(iel).Stage <= CurrentStage Then GeoCount += 1
                 If ModelData.GeosyntheticElementTypes(iel).Stage <= CurrentStage And Not ModelData.GeosyntheticElementTypes(iel).Yielded Then
-                    GeoCount += 1
                     ReDim GeoStiffness(4, 4)
                     BoltSegmentSolver.AssembleBarElement(GeoStiffness, iel)
                     StiffnessAssembler.ScatterElementVector(StiffnessProfile, GeoStiffness, SimulationState.Backup, ColumnHeights, 4, GeoCount)

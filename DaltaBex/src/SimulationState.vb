@@ -323,10 +323,8 @@ Module SimulationState
                 For j = 1 To CShort(UBound(ModelData.LinerElementTypes, 1))
                     If ModelData.LinerElementTypes(j).Stage <= stageIndex Then
                         If localNode = ModelData.LinerElementTypes(j).LNodes(1) Or localNode = ModelData.LinerElementTypes(j).LNodes(2) Then
-                            ' VB Or evaluates both sides, so NodeNums(GlobalNode) is indexed even
-                            ' when GlobalNode exceeds NodeTypes. GlobalNode must stay within
-                            ' 0..NumberOfNodes.
-                            If ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) Then
+                            ' The table bound is tested first, as NodeNums has no entry past it.
+                            If ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes, 1) OrElse ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Then
                                 extraDofs = extraDofs + 3
                             Else
                                 extraDofs = extraDofs + 1

@@ -68,7 +68,7 @@ Partial Module StructuralSolver
             For i = 1 To UBound(ModelData.NodeLinerTypes)
                 For Each liner In ModelData.LinerElementTypes.Skip(1)
                     If liner.Stage <= stage And (ModelData.NodeLinerTypes(i).LocalNode = liner.LNodes(1) Or ModelData.NodeLinerTypes(i).LocalNode = liner.LNodes(2)) Then
-                        n += If(ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0 Or ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes), 3, 1)
+                        n += If(ModelData.NodeLinerTypes(i).GlobalNode > UBound(ModelData.NodeTypes) OrElse ModelData.NodeNums(ModelData.NodeLinerTypes(i).GlobalNode).LocalName = 0, 3, 1)
                         Exit For
                     End If
                 Next
