@@ -126,41 +126,82 @@ Public Class MeshEditorTests
         Assert.Equal({22.5, 7.5}, Dividi(New PointF(10, 5), New PointF(5, 8)))
     End Sub
 
+    ''' <summary>A cut from the upper region's first vertex (0;5) to its last (0;8), the closing edge, leaves it whole.</summary>
+    <Fact>
+    Public Sub DividiLungoIlLatoDiChiusuraNonTaglia()
+        Assert.Equal({30.0}, Dividi(New PointF(0, 5), New PointF(0, 8)))
+    End Sub
+
     ''' <summary>Vertex (10;5) to the middle of the closing edge (0;8)-(0;5).</summary>
     <Fact>
     Public Sub DividiDalVerticeAlLatoDiChiusura()
         Assert.Equal({7.5, 22.5}, Dividi(New PointF(10, 5), New PointF(0, 6.5F)))
     End Sub
 
-    ''' <summary>An edit that leaves the first empty row empty adds no point.</summary>
+    ''' <summary>An edit that leaves the first empty row empty adds no point; copying the points takes the rows before it.</summary>
     <Fact>
     Public Sub RigaVuotaNonAggiungePunti()
+        Dim copiate As Integer
         Using mdi As New MdiForm1
-            Assert.Equal(0, GeneraBlocco(mdi, Sub(f) Scrivi(Membro(f, "Fg_Points"), 7, 1, Nothing)))
+            Assert.Equal(0, GeneraBlocco(mdi, Sub(f)
+                                                  Scrivi(Membro(f, "Fg_Points"), 7, 1, Nothing)
+                                                  Chiama(f, "DataToGrid")
+                                                  Chiama(f, "CopiaPunti", Nothing, EventArgs.Empty)
+                                                  copiate = Membro(f, "Fg_Points").Selection.Clip.Split({vbCrLf}, StringSplitOptions.None).Length
+                                              End Sub))
             Assert.Equal(6, mesh.Punti.Count)
+            Assert.Equal(6, copiate)
         End Using
     End Sub
 
-    ''' <summary>The retaining wall in blocks, with the template's own fields, meshes.</summary>
+    ''' <summary>
+    ''' The retaining wall in blocks and the works, with the templates' own fields, mesh; each of the works' regions
+    ''' has eight distinct points, four corners and four side middles.
+    ''' </summary>
     <Fact>
-    Public Sub MuroABlocchiDelModelloSiGenera()
-        Dim passo As Integer
+    Public Sub MuroABlocchiEOpereDelModelloSiGenerano()
+        For Each opera In {(indice:=4, regioni:=7), (indice:=3, regioni:=15)}
+            Dim passo As Integer = 0
+            Using mdi As New MdiForm1
+                Chiama(mdi, "NuovoProgetto", True, False)
+                Assert.Equal(0, Genera(mdi, Function(f)
+                                                If f.Name = "Form_Template" AndAlso passo = 1 Then
+                                                    passo = 2
+                                                    DirectCast(Membro(f, "CB_Tipologia"), ComboBox).SelectedIndex = opera.indice
+                                                    Membro(f, "CmdOk").PerformClick()
+                                                ElseIf TypeOf f Is Form_GenerazioneMesh AndAlso (passo = 0 OrElse passo = 2) Then
+                                                    Premi(f, If(passo = 0, "RB_Template", "B_Genera"))
+                                                    passo += 1
+                                                End If
+                                                Return TypeOf f Is Form_GenerazioneMesh OrElse f.Name = "Form_Template"
+                                            End Function))
+                Assert.Equal(opera.regioni, mesh.Regioni.Count)
+                Assert.True(elementiPiani.Count > 0)
+                If opera.indice = 3 Then Assert.All(mesh.Regioni, Sub(r) Assert.Equal({8, 8}, {r.IDPoints.Length, r.IDPoints.Distinct().Count()}))
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A DXF whose polyline gives its corners as VERTEX entities after the header's point (old style), imported by the
+    ''' editor over the typed block: one region of the four corners, moved to the origin, meshed whole.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportaDxfConPolilineaAVertici()
+        Dim dxf = IO.Path.GetTempFileName()
+        Dim righe As New List(Of String) From {"0", "SECTION", "2", "ENTITIES", "0", "POLYLINE", "8", "0", "66", "1", "10", "0", "20", "0", "30", "0", "70", "1"}
+        For Each v In {(2, 1), (12, 1), (12, 9), (2, 9)}
+            righe.AddRange({"0", "VERTEX", "8", "0", "10", v.Item1.ToString, "20", v.Item2.ToString, "30", "0"})
+        Next
+        righe.AddRange({"0", "SEQEND", "0", "ENDSEC", "0", "EOF"})
+        IO.File.WriteAllLines(dxf, righe)
         Using mdi As New MdiForm1
-            Chiama(mdi, "NuovoProgetto", True, False)
-            Assert.Equal(0, Genera(mdi, Function(f)
-                                            If f.Name = "Form_Template" AndAlso passo = 1 Then
-                                                passo = 2
-                                                DirectCast(Membro(f, "CB_Tipologia"), ComboBox).SelectedIndex = 4
-                                                Membro(f, "CmdOk").PerformClick()
-                                            ElseIf TypeOf f Is Form_GenerazioneMesh AndAlso (passo = 0 OrElse passo = 2) Then
-                                                Premi(f, If(passo = 0, "RB_Template", "B_Genera"))
-                                                passo += 1
-                                            End If
-                                            Return TypeOf f Is Form_GenerazioneMesh OrElse f.Name = "Form_Template"
-                                        End Function))
-            Assert.Equal(7, mesh.Regioni.Count)
-            Assert.True(elementiPiani.Count > 0)
+            Assert.Equal(0, GeneraBlocco(mdi, Sub(f) Chiama(f, "DXFImport", dxf)))
+            Assert.Equal({New PointF(0, 0), New PointF(10, 0), New PointF(10, 8), New PointF(0, 8)}, mesh.Punti)
+            Assert.Single(mesh.Regioni)
+            Assert.Equal(80, elementiPiani.Sum(Function(e) Area(e)), 3)
         End Using
+        IO.File.Delete(dxf)
     End Sub
 
     ''' <summary>A paint of the editor's canvas while the mesh is generated, after the editor held a reference image.</summary>

@@ -337,6 +337,7 @@ Partial Public Class Form_GenerazioneMesh
     Private Sub CaricaPuntiDXF(percorso As String, ByRef polilinee As List(Of List(Of GCadPoint)), ByRef puntiLiberi As List(Of GCadPoint), origine0 As Boolean)
 
         Dim polilineaChiusa As Boolean = False
+        Dim verticiPolilinea As Boolean = False
         Dim puntoLibero As Boolean = False
         Dim entitySection As Boolean = False
 
@@ -399,6 +400,14 @@ Partial Public Class Form_GenerazioneMesh
                         ' Code 0 starts a new entity, so the pending last vertex and the polyline,
                         ' or the free point, are stored before the state is reset.
                         Case "0"
+                            ' An old-style POLYLINE gives its vertices as VERTEX entities. The point
+                            ' read before the first is the header's, not a vertex; each vertex is
+                            ' stored when the next one's code 10 or the closing SEQEND comes.
+                            If polilineaChiusa AndAlso line = "VERTEX" Then
+                                If Not verticiPolilinea Then p = Nothing
+                                verticiPolilinea = True
+                                Exit Select
+                            End If
                             If polilineaChiusa AndAlso p IsNot Nothing Then
                                 pl.Add(p)
                                 If p.x < minX Then
@@ -425,6 +434,7 @@ Partial Public Class Form_GenerazioneMesh
                                 End If
                             End If
                             polilineaChiusa = False
+                            verticiPolilinea = False
                             puntoLibero = False
                             p = Nothing
                             ' Contains also matches LWPOLYLINE; entities other than polylines and

@@ -44,14 +44,15 @@ Partial Public Class Form_GenerazioneMesh
     Private Sub CopiaPunti(sender As Object, e As EventArgs)
 
         Dim rr As Integer = 1
-        ' Stops at the first row whose first cell is Nothing or has ValR 0.
+        ' Stops at the first row whose first cell is Nothing or has ValR 0; the rows before it
+        ' are copied.
         While rr <= Fg_Points.Rows.Count - 1
             If Fg_Points(rr, 0) Is Nothing OrElse ValR(Fg_Points(rr, 0)) = 0 Then
                 Exit While
             End If
             rr += 1
         End While
-        Fg_Points.Select(1, 0, rr, Fg_Points.Cols.Count - 1)
+        Fg_Points.Select(1, 0, rr - 1, Fg_Points.Cols.Count - 1)
         Flex_Copia_Incolla_Seleziona(Fg_Points, OPERAZIONEFLEX.FLxCOPIA, False)
 
     End Sub
@@ -287,8 +288,9 @@ Partial Public Class Form_GenerazioneMesh
 
                     If TrovatoP1 AndAlso TrovatoP2 Then
 
-                        ' Consecutive positions share a side, so there is nothing to cut.
-                        If Math.Abs(Array.IndexOf(r.IDPoints, IndiceP1) - Array.IndexOf(r.IDPoints, IndiceP2)) = 1 Then
+                        ' Consecutive positions share a side, and so do the first and the last (the
+                        ' closing side), so there is nothing to cut.
+                        If {1, r.IDPoints.Count - 1}.Contains(Math.Abs(Array.IndexOf(r.IDPoints, IndiceP1) - Array.IndexOf(r.IDPoints, IndiceP2))) Then
                             'i punti sono sullo stesso lato della regione. 
                             'if the points had been connected on a side no division should have been requested
 

@@ -616,8 +616,8 @@ Partial Friend Class Form_Template
                     .Add(New Regione({0, 1, 2, 3, 4, 5, 6, 7}, mIdx, False)) 'S1
                     .Add(New Regione({2, 8, 9, 10, 11, 12, 4, 3}, mIdx, False)) 'S2
                     .Add(New Regione({9, 13, 14, 15, 16, 17, 11, 10}, mIdx, False)) 'SB1
-                    .Add(New Regione({14, 18, 19, 20, 21, 22, 16, 15, 14}, mIdx, False)) 'SB2
-                    .Add(New Regione({19, 23, 24, 25, 26, 27, 21, 20, 19}, mIdx, False)) 'SB3
+                    .Add(New Regione({14, 18, 19, 20, 21, 22, 16, 15}, mIdx, False)) 'SB2
+                    .Add(New Regione({19, 23, 24, 25, 26, 27, 21, 20}, mIdx, False)) 'SB3
 
                     .Add(New Regione({6, 5, 4, 28, 29, 30, 31, 32}, mIdx, False)) 'H1
                     .Add(New Regione({4, 12, 11, 33, 34, 35, 29, 28}, mIdxNoT, False)) 'H2
