@@ -236,6 +236,11 @@ Public Class AnalysisFormsTests
         Assert.Equal(itr, Module_Dati.accelerogrammi.Single.Nome)
         Assert.Equal(0.01F, Module_Dati.accelerogrammi(0).Passo)
         Assert.Equal({0, 0.5F, 1, -0.8F, 0.3F, 0}, Module_Dati.accelerogrammi(0).GroundAcceleration)
+        ' The preview of the paste window with nothing pasted shows no record.
+        Using d As New Form_LetturaAccelerogrammi
+            Clic(d, "B_Genera")
+            Assert.Equal({2, 1}, {Membro(d, "fg_output").Rows.Count, Membro(d, "fg_output").Cols.Count})
+        End Using
         ' A step finer than the samples' spacing, as typed in the reading window, still reaches the last sample.
         Assert.Equal(1.0F, New Accelerogramma("passo", {0, 0.02F, 0.04F}, {0, 0, 1}, 0.01F).GroundAcceleration.Last)
     End Sub
@@ -299,6 +304,15 @@ Public Class AnalysisFormsTests
                 Assert.True(Avanzamento(f) > 0)
                 ' The first natural frequency, taken with the supports held (without them it comes out 0).
                 Assert.True(CDbl(CStr(Membro(Membro(f, "PB_ProModalAnalysis2"), "CustomText")).Split(" "c).Last) > 0)
+            End Using
+            ' The report's settings name the window's analysis type, the equivalent non-linear one.
+            Dim relazione = Path.Combine(Path.GetTempPath(), "relazione_sismica.docx")
+            Dim disegno As Form = Membro(mdi, "Form_Disegno")
+            disegno.Show()
+            Call New ReportXMLGenerator(relazione, New Form_ReportSetting.RobaStampabile With {.ImpostazioniAnalisi = True}).GeneraRelazione(Threading.CancellationToken.None)
+            disegno.Close()
+            Using doc = DocumentFormat.OpenXml.Packaging.WordprocessingDocument.Open(relazione, False)
+                Assert.Contains("Analisi modificata non lineare punto per punto", doc.MainDocumentPart.Document.Body.InnerText)
             End Using
         End Using
     End Sub

@@ -1257,7 +1257,7 @@ ErroreSegmenti:
                     Qm = ValR(risultati.RisultatiCore.Frm_GaussSTresses_VSFlexGrid6(jf + 1, 1 + contatorel))
 
                     ' From here, a runtime error jumps to label 1 and ends the anchor yield pass.
-                    ' This handler stays in force until the next On Error statement.
+                    ' There the error is cleared and a failing statement is skipped again.
                     On Error GoTo 1
                     If risultati.RisultatiCore.Frm_GaussSTresses_VSFlexGrid6(jf + 1, 1 + contatorel).ToString = "ZONA_DI_SNERVAMENTO" Then
 
@@ -1286,6 +1286,8 @@ ErroreSegmenti:
             Next jf
         End If
 1:
+        On Error GoTo -1
+        On Error Resume Next
         Dim it0 As Short = 0
 
         If Pr3 = 1 And mostraAC = 1 Then

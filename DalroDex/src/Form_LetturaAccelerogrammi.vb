@@ -313,12 +313,15 @@ Public Class Form_LetturaAccelerogrammi
 
                              End Sub)
         th.IsBackground = True
+        ' The button is off while the worker runs, so a second press pumped below starts no other.
+        B_Genera.Enabled = False
         th.Start()
         ' Messages are pumped while the worker runs so the marquee keeps moving and the window
         ' stays responsive.
         While (th.IsAlive)
             Application.DoEvents()
         End While
+        B_Genera.Enabled = True
         If _errore IsNot Nothing Then
             ProgressBar1.Style = ProgressBarStyle.Continuous
             ProgressBar1.Value = 0
@@ -335,7 +338,7 @@ Public Class Form_LetturaAccelerogrammi
             fg_output.Rows.Count = fg_input.Rows.Count
             fg_output(0, 0) = ""
             fg_output.Cols.Count = 1 + 2 * Accelerogrammi.Count
-            Dim Nmax As Single = Single.MinValue
+            Dim Nmax As Single = 0
             For Each acc In Accelerogrammi
                 If Nmax < acc.AccelerogramTime.Count Then Nmax = acc.AccelerogramTime.Count
             Next

@@ -1026,11 +1026,11 @@ Public Class ReportXMLGenerator
             wg.AggiungiSottoSottoCapitolo(Lr(1244, "Tipo analisi"), False, False)
             wg.AggiungiTesto(sf(64494), False)
             If .TipoAnalisi = Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.NonLineareEquivalente Then
-                wg.AggiungiTesto(Lr(1474, "Analisi lineare equivalente (smorzamento costante)"), True)
+                wg.AggiungiTesto(Lr(1474, "Analisi modificata non lineare punto per punto"), True)
             ElseIf .TipoAnalisi = Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.LineareConSmorzamentoVariabile Then
                 wg.AggiungiTesto(Lr(1475, "Analisi lineare equivalente (smorzamento variabile)"), True)
             ElseIf .TipoAnalisi = Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.LineareConSmorzamentoCostante Then
-                wg.AggiungiTesto(Lr(1476, "Analisi modificata non lineare punto per punto"), True)
+                wg.AggiungiTesto(Lr(1476, "Analisi lineare equivalente (smorzamento costante)"), True)
             ElseIf .TipoAnalisi = Settaggi_FormAnalisiRispostaSismica.TipiAnalisi.Dinamica Then
                 wg.AggiungiTesto(Lr(1477, "Analisi dinamica"), True)
             End If
